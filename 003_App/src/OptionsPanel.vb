@@ -1,0 +1,150 @@
+Imports Microsoft.Win32
+
+Public Class OptionsPanel
+    Inherits PanelBase
+
+    Private dualItems() As AlertMonitorRule
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        dualItems = New AlertMonitorRule() { _
+         New AlertMonitorRule(perfBox, perfUpDown, "HddMOnPerfAlert", 0, 100, 30), _
+         New AlertMonitorRule(healthBox, healthUpDown, "HddMOnHealthAlert", 0, 100, 30), _
+         New AlertMonitorRule(freeSpaceBox, freeSpaceUpDown, "HddMOnFreeSpaceAlert", 0, 100, 5, False), _
+         New AlertMonitorRule(junkFilesBox, junkFilesUpDown, "HddMOnJunkFilesAlert", 0, 10000, 300), _
+         New AlertMonitorRule(fragmentationBox, fragmentationUpDown, "HddMOnFragmentationAlert", 0, 100, 50), _
+         New AlertMonitorRule(alertTimeoutBox, alertTimeoutUpDown, "AlertSoundTimeout", 1, 10000, 60, False), _
+         New AlertMonitorRule(newsCheckBox, newsCheckUpDown, "NewsAndNewVersionCheck", 1, 10000, 3)}
+
+        hddActivity.Binding = New SettingBinding("ShowHddsActivity", True)
+
+        Icon = GraphicsHelper.LoadIcon("big_icos.options.ico")
+
+        autorunBox.Checked = IsRunOnWindowsStartup()
+        ' The handler is attached only after the initial state is loaded, so showing the panel
+        ' never writes the Run key.
+        AddHandler autorunBox.CheckedChanged, AddressOf autorunBox_CheckedChanged
+
+        checkFrequencyBox.Binding = New SettingBinding("SMARTCheckAutomatic", True)
+
+        ' Setting Value can raise smartCheckEdit_ValueChanged, which writes the interval straight
+        ' back to settings. A missing setting gives 60, the same as the designer value, so no
+        ' write happens then.
+        smartCheckEdit.Value = AppSettings.GetInt32("SMARTCheckInterval", 60)
+
+        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnStatusChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
+
+        InitLocalization()
+
+    End Sub
+
+    Private Sub InitLocalization()
+
+        header.Text = Localizer.GetString(208, "Options", New Object() {})
+        perfBox.Properties.Caption = Localizer.GetString(911, "Show Performance Alerts", New Object() {})
+        label1.Text = Localizer.GetString(918, "Critical Performance", New Object() {})
+
+        healthBox.Properties.Caption = Localizer.GetString(912, "Show Health Alerts", New Object() {})
+        label2.Text = Localizer.GetString(919, "Critical Health", New Object() {})
+
+        freeSpaceBox.Properties.Caption = Localizer.GetString(913, "Show Free Space Alerts", New Object() {})
+        label8.Text = Localizer.GetString(920, "Critical Free Space", New Object() {})
+
+        junkFilesBox.Properties.Caption = Localizer.GetString(914, "Show Junk Files Alerts", New Object() {})
+        label10.Text = Localizer.GetString(921, "Critical Junk Files", New Object() {})
+
+        fragmentationBox.Properties.Caption = Localizer.GetString(915, "Show Fragmentation Alerts", New Object() {})
+        label12.Text = Localizer.GetString(922, "Critical Fragmentation", New Object() {})
+
+        hddActivity.Properties.Caption = Localizer.GetString(902, "Show Hard Drives Activity in Tray", New Object() {})
+
+        autorunBox.Properties.Caption = Localizer.GetString(901, "Start on Windows Logon", New Object() {})
+
+        alertTimeoutBox.Properties.Caption = Localizer.GetString(916, "Play Sound on Alert", New Object() {})
+
+        label13.Text = Localizer.GetString(906, "seconds", New Object() {})
+        label14.Text = Localizer.GetString(923, "Timeout", New Object() {})
+
+        checkFrequencyBox.Properties.Caption = Localizer.GetString(904, "Automatic (dynamic)", New Object() {})
+
+        freqCheckGroupBox.Text = Localizer.GetString(903, "Performance, Health and Temperature check frequency", New Object() {})
+
+        label17.Text = Localizer.GetString(905, "Fixed frequency", New Object() {})
+        smartCheckLabel.Text = Localizer.GetString(906, "seconds", New Object() {})
+
+        label15.Text = Localizer.GetString(925, "hours", New Object() {})
+        label16.Text = Localizer.GetString(924, "Check interval", New Object() {})
+
+        newsCheckBox.Properties.Caption = Localizer.GetString(917, "Check for news and new versions in internet", New Object() {})
+
+    End Sub
+
+    Private Sub autorunBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+        SetAutorunEnabled(autorunBox.Checked)
+    End Sub
+
+    Private Shared Function IsRunOnWindowsStartup() As Boolean
+        Try
+
+            ' CreateSubKey opens the Run key for writing and creates it if it is absent, so the
+            ' lookup does not fail on a missing key.
+            Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+
+            Dim result = regKey.GetValue("HDD Observer", Nothing)
+
+            Return result IsNot Nothing
+
+        Catch
+            ' Any registry failure reads as "not started at logon", so the box shows unchecked.
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Shared, so it can be called without an options panel. The value name must match the one read
+    ''' in IsRunOnWindowsStartup.
+    ''' </summary>
+    Public Shared Sub SetAutorunEnabled(ByVal runOnWindowsStartup As Boolean)
+        Try
+            Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+
+            If runOnWindowsStartup Then
+                regKey.SetValue("HDD Observer", Application.ExecutablePath)
+            Else
+                ' If the value is absent, DeleteValue throws; the exception is caught and logged,
+                ' and nothing else changes.
+                regKey.DeleteValue("HDD Observer")
+            End If
+        Catch ex As Exception
+            ErrorLogger.LogError(ex)
+        End Try
+    End Sub
+
+    Public Sub ApplySettings()
+        hddActivity.Reload()
+    End Sub
+
+    Private Sub checkFrequencyBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' The fixed interval can be edited only while automatic frequency is off.
+        smartCheckLabel.Enabled = Not checkFrequencyBox.Checked
+        smartCheckEdit.Enabled = smartCheckLabel.Enabled
+    End Sub
+
+    Private Sub smartCheckEdit_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' With IsFloatValue off, the value is a whole number, so 60 is stored as "60".
+        AppSettings.SetValue("SMARTCheckInterval", smartCheckEdit.Value.ToString())
+    End Sub
+
+    Public Sub OnStatusChanged(ByVal snapshot As DriveDataSnapshot)
+        ' SettingsLoaded events also reach this method but cause no action.
+        Select Case snapshot.Kind
+            Case EventKind.SettingsChanged
+                ApplySettings()
+        End Select
+    End Sub
+
+End Class

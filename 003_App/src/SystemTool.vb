@@ -1,0 +1,121 @@
+''' <summary>
+''' One Windows utility entry. Instances come only from CreateTool, so a tool exists only if its
+''' file was found.
+''' </summary>
+Friend Class SystemTool
+  Implements ITool
+
+  Public Sub New(ByVal name As String, ByVal description As String, ByVal path As String, ByVal arguments As String, ByVal runInShell As Boolean)
+    Me.name = name
+    Me.description = description
+    Me.path = path
+    Me.arguments = arguments
+    Me.runInShell = runInShell
+  End Sub
+
+  Public Function GetName() As String
+    Return Me.name
+  End Function
+
+  Public Sub RunTool()
+    Try
+      ' Shell tools start cmd.exe with arguments such as "/k chkdsk.exe"; /k keeps the window open
+      ' after the command ends, and path is not used to launch.
+      If Not Me.runInShell Then
+        Process.Start(Me.path, Me.arguments)
+        Return
+      End If
+      Process.Start("cmd.exe", Me.arguments)
+    Catch exception As Exception
+      ErrorLogger.c(exception)
+    End Try
+  End Sub
+
+  Public Function GetDescription() As String
+    Return Me.description
+  End Function
+
+  Public Function GetIcon() As Icon
+    Return Me.toolIcon
+  End Function
+
+  Private Function ITool_d() As Icon Implements ITool.d
+    Return Me.GetIcon()
+  End Function
+
+  ''' <summary>
+  ''' Returns between 0 and 20 tools, only those whose file exists, sorted by name.
+  ''' </summary>
+  Public Shared Function GetSystemTools() As ITool()
+    Dim systemDirectory As String = Environment.SystemDirectory
+    Dim toolList As List(Of ITool)
+    ' The upper bound 19 gives 20 slots; a new entry needs a larger bound.
+    Dim tools(19) As ITool
+    tools(0) = CreateTool(systemDirectory & "\dfrgui.exe", Localizer.a(&H641, "Disk Defragmenter", New Object() {}), "", Localizer.a(&H642, "Defragments your disks so that your computer runs faster and more efficiently.", New Object() {}), False)
+    tools(1) = CreateTool(systemDirectory & "\diskmgmt.msc", Localizer.a(&H643, "Disk Management", New Object() {}), "", Localizer.a(&H644, "Disk Management is a system utility for managing hard disks and the volumes or" & ControlChars.CrLf & "partitions that they contain.", New Object() {}), False)
+    tools(2) = CreateTool(systemDirectory & "\cleanmgr.exe", Localizer.a(&H645, "Disk Cleanup", New Object() {}), "", Localizer.a(&H646, "Enables you to clear your disk of unnecessary files.", New Object() {}), False)
+    ' For shell tools the existence check uses path, even though cmd.exe is what runs.
+    tools(3) = CreateTool(systemDirectory & "\chkdsk.exe", Localizer.a(&H647, "Disk Check", New Object() {}), "/k chkdsk.exe", "", True)
+    tools(4) = CreateTool(systemDirectory & "\diskpart.exe", Localizer.a(&H648, "Disk Partition Utility", New Object() {}), "/k diskpart.exe", "", True)
+    tools(5) = CreateTool(systemDirectory & "\migwiz\migwiz.exe", Localizer.a(&H649, "Windows Easy Transfer", New Object() {}), "", Localizer.a(&H64A, "Migrates files and settings from one computer to another.", New Object() {}), False)
+    tools(6) = CreateTool(systemDirectory & "\sfc.exe", Localizer.a(&H64B, "Windows File Protection", New Object() {}), "/k sfc.exe/scannow", "", True)
+    tools(7) = CreateTool(systemDirectory & "\sigverif.exe", Localizer.a(&H64C, "File Signature Verification", New Object() {}), "", Localizer.a(&H64D, "Using File Signature Verification, you can identify unsigned files on" & ControlChars.CrLf & "your computer and view the information about them.", New Object() {}), False)
+    tools(8) = CreateTool(systemDirectory & "\convert.exe", Localizer.a(&H64E, "FAT To NTFS Converter", New Object() {}), "/k convert.exe/?", Localizer.a(&H64F, "Converts your FAT partitions into NTFS preserving all folders and files", New Object() {}), True)
+    ' This name is passed as is, not through Localizer.
+    tools(9) = CreateTool(systemDirectory & "\Icacls.exe", "Icacls", "/k Icacls.exe", "", True)
+    tools(10) = CreateTool(systemDirectory & "\fc.exe", Localizer.a(&H661, "File Compare", New Object() {}), "/k fc.exe/?", "", True)
+    tools(11) = CreateTool(systemDirectory & "\makecab.exe", Localizer.a(&H651, "Make Cab File", New Object() {}), "/k makecab.exe", "", True)
+    tools(12) = CreateTool(systemDirectory & "\cmd.exe", Localizer.a(&H652, "Command Prompt", New Object() {}), "", "", True)
+    tools(13) = CreateTool(systemDirectory & "\iexpress.exe", Localizer.a(&H653, "Create self-extracting package", New Object() {}), "", Localizer.a(&H654, "Helps you create a self-extracting/self-installing package.", New Object() {}), False)
+    tools(14) = CreateTool(systemDirectory & "\sdclt.exe", Localizer.a(&H655, "Backup Status and Configuration", New Object() {}), "", Localizer.a(&H656, "Configures backup and shows the status of the last backup.", New Object() {}), False)
+    tools(15) = CreateTool(systemDirectory & "\rekeywiz.exe", Localizer.a(&H657, "Encrypting File System", New Object() {}), "", Localizer.a(&H658, "Encrypting File System (EFS) is a feature of Windows that allows you to store" & ControlChars.CrLf & "folders and files on your hard disk in an encrypted format.", New Object() {}), False)
+    tools(16) = CreateTool(systemDirectory & "\mrt.exe", Localizer.a(&H659, "Malicious Software Removal Tool", New Object() {}), "", Localizer.a(&H65A, "This tool scans for and automatically removes prevalent malicious software.", New Object() {}), False)
+    tools(17) = CreateTool(systemDirectory & "\rstrui.exe", Localizer.a(&H65B, "System Restore", New Object() {}), "", Localizer.a(&H65C, "Restore system to a chosen restore point.", New Object() {}), False)
+    tools(18) = CreateTool(systemDirectory & "\shrpubw.exe", Localizer.a(&H65D, "Create Shared Folder", New Object() {}), "", Localizer.a(&H65E, "Helps you share a computer folder so that it can be accessed" & ControlChars.CrLf & "by people on other computers in your network.", New Object() {}), False)
+    tools(19) = CreateTool(systemDirectory & "\fsmgmt.msc", Localizer.a(&H65F, "Shared Folders", New Object() {}), "", Localizer.a(&H660, "Displays shared folders, current sessions, and open files.", New Object() {}), False)
+    toolList = New List(Of ITool)(tools)
+    RemoveMissingAndSort(toolList)
+    Return toolList.ToArray()
+  End Function
+
+  ''' <summary>
+  ''' The parameter order here differs from the constructor's, so check positions when adding
+  ''' entries. Returns Nothing when the file is missing, and then no icon is loaded.
+  ''' </summary>
+  Private Shared Function CreateTool(ByVal path As String, ByVal name As String, ByVal arguments As String, ByVal description As String, ByVal runInShell As Boolean) As ITool
+    If System.IO.File.Exists(path) Then
+      Dim tool As SystemTool = New SystemTool(name, description, path, arguments, runInShell)
+      tool.toolIcon = ShellIcons.GetShellIcon(path, ShellIcons.IconSize.Small, Nothing)
+      Return tool
+    End If
+    Return Nothing
+  End Function
+
+  Private Shared Sub RemoveMissingAndSort(ByVal tools As List(Of ITool))
+    Dim index As Integer = 0
+    ' The index advances only when an item is kept, so neighbouring Nothing entries are all
+    ' removed.
+    While index < tools.Count
+      If tools(index) Is Nothing Then
+        tools.RemoveAt(index)
+      Else
+        index += 1
+      End If
+    End While
+    ' Nulls must be removed first, because the comparer casts and calls each item.
+    tools.Sort(New ToolNameComparer())
+  End Sub
+
+
+  Private ReadOnly name As String
+  Private ReadOnly description As String
+  Private ReadOnly path As String
+  Private ReadOnly arguments As String
+  Private ReadOnly runInShell As Boolean
+  ''' <summary>
+  ''' Not ReadOnly because CreateTool sets it after construction.
+  ''' </summary>
+  Private toolIcon As Icon
+
+
+End Class

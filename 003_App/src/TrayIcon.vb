@@ -1,0 +1,191 @@
+Public Class TrayIcon
+
+    Implements IDisposable
+
+    Private amountOfDirtySectors As Integer
+
+    Private trayNotifyIcon As System.Windows.Forms.NotifyIcon
+
+    Private showDetailedError As Boolean
+
+    <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="DestroyIcon", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
+    Private Shared Function DestroyIcon(ByVal handle As IntPtr) As Boolean
+    End Function
+
+    Private hasDirtySectors As Boolean = True
+
+    Private textColor As Color = System.Drawing.Color.GreenYellow
+
+    Private iconBackgroundColor As Color = Color.Empty
+
+    Private amountOfDirtySectorsIsVisible As Boolean = True
+
+    Public Sub New()
+        EventBus.Instance.Subscribe(New EventCallback(AddressOf OnSettingsChanged), New EventKind() {EventKind.SettingsChanged})
+    End Sub
+
+    Public Sub Show(ByVal menu As ContextMenuStrip)
+        SyncLock Me
+            Dim newIcon As New NotifyIcon
+            newIcon.Visible = True
+            newIcon.ContextMenuStrip = menu
+            Me.trayNotifyIcon = newIcon
+            AddHandler trayNotifyIcon.MouseClick, AddressOf TrayIconMouseClick
+            UpdateIcon()
+        End SyncLock
+    End Sub
+
+    Private Shared Sub TrayIconMouseClick(ByVal sender As Object, ByVal arguments As System.Windows.Forms.MouseEventArgs)
+        If arguments.Button = Windows.Forms.MouseButtons.Left Then
+            MainForm.ToggleVisibility()
+        End If
+    End Sub
+
+    Private Sub UpdateIcon()
+        SyncLock Me
+
+            If Not trayNotifyIcon Is Nothing Then
+
+                Dim handle As IntPtr
+                Dim generatedIcon As Icon
+
+                Using background As Bitmap = GraphicsHelper.LoadIcon("tray_background.png")
+
+                    Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background)
+
+                        If amountOfDirtySectorsIsVisible Then
+
+                            If amountOfDirtySectors > -10 And amountOfDirtySectors < 10 Then
+
+
+                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), New Pen(textColor).Brush, 2, 0)
+
+                            ElseIf amountOfDirtySectors > -10 And amountOfDirtySectors < 100 Then
+
+                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), New Pen(textColor).Brush, -1, 0)
+
+                            Else
+                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 6), New Pen(textColor).Brush, -1, 3)
+                            End If
+
+                        End If
+
+                        graph.DrawRectangle(New Pen(Me.textColor), 0, 0, 15, 15)
+
+                        If Not hasDirtySectors Then
+                            graph.DrawLine(New Pen(System.Drawing.Color.Red, 2), 2, 2, 13, 13)
+                            graph.DrawLine(New Pen(System.Drawing.Color.Red, 2), 2, 13, 13, 2)
+                        End If
+
+                        handle = background.GetHicon()
+                        generatedIcon = Drawing.Icon.FromHandle(handle)
+
+                        Try
+
+                            If (Not trayNotifyIcon.Icon Is Nothing) Then
+                                trayNotifyIcon.Icon.Dispose()
+                            End If
+
+                            trayNotifyIcon.Icon = generatedIcon
+                        Finally
+                            If (generatedIcon Is Nothing) = False Then
+                                generatedIcon.Dispose()
+                            End If
+                        End Try
+
+                        DestroyIcon(handle)
+
+                    End Using
+
+                End Using
+
+            End If
+
+        End SyncLock
+
+    End Sub
+
+    Public Sub HideIcon()
+        SyncLock Me
+            If Not Me.trayNotifyIcon Is Nothing Then
+                Me.trayNotifyIcon.Visible = False
+                Me.trayNotifyIcon.Dispose()
+                Me.trayNotifyIcon = Nothing
+            End If
+        End SyncLock
+    End Sub
+
+    Public Sub SetBlinking(ByVal value As Boolean)
+        Dim wasBlinking As Boolean = Me.showDetailedError
+        Me.showDetailedError = value
+        If Not wasBlinking Then
+            If Me.showDetailedError Then
+                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf ReinstallUninstallShowDetailedError)
+            End If
+        End If
+        If Not Me.showDetailedError Then
+            Me.amountOfDirtySectorsIsVisible = True
+            Me.UpdateIcon()
+        End If
+    End Sub
+
+    Public Function IsVisible() As Boolean
+        Return Not Me.trayNotifyIcon Is Nothing
+    End Function
+
+
+    Private Sub ReinstallUninstallShowDetailedError(ByVal arg As Object)
+        Try
+            While True
+                If Me.showDetailedError Then
+                    Me.amountOfDirtySectorsIsVisible = Not Me.amountOfDirtySectorsIsVisible
+                    Me.UpdateIcon()
+                    System.Threading.Thread.Sleep(500)
+                Else
+                    Exit While
+                End If
+            End While
+        Finally
+            Me.amountOfDirtySectorsIsVisible = True
+        End Try
+    End Sub
+
+    Public Sub SetPercent(ByVal value As Integer)
+        Me.amountOfDirtySectors = value
+
+        Me.UpdateIcon()
+    End Sub
+
+    Public Sub SetTrayText(ByVal value As String)
+        If Not Me.trayNotifyIcon Is Nothing Then
+            Me.trayNotifyIcon.Text = value
+            Me.UpdateIcon()
+        End If
+    End Sub
+
+
+    Public Function GetTextColor() As Color
+        Return Me.textColor
+    End Function
+
+    Public Sub SetTextColor(ByVal value As Color)
+        Me.textColor = value
+        Me.UpdateIcon()
+    End Sub
+
+
+    Public Sub Dispose() Implements System.IDisposable.Dispose
+        If Not Me.trayNotifyIcon Is Nothing Then
+            trayNotifyIcon.Visible = False
+            trayNotifyIcon.Dispose()
+        End If
+    End Sub
+
+    Public Sub OnSettingsChanged(ByVal data As DriveDataSnapshot)
+        If data.Kind = EventKind.SettingsChanged Then
+            Me.hasDirtySectors = CBool(data.Value)
+            Me.UpdateIcon()
+        End If
+    End Sub
+
+End Class

@@ -1,0 +1,19 @@
+using System;
+
+/// <summary>
+/// Carries an exception raised by a scheduled task to the ErrorOccurred handlers.
+/// </summary>
+public class ExceptionEventArgs : EventArgs
+    {
+        private Exception error;
+
+        public ExceptionEventArgs(Exception tException)
+        {
+            error = tException;
+        }
+
+        public Exception Error()
+        {
+            return error;
+        }
+    }

@@ -1,0 +1,219 @@
+using System;
+using System.Collections.Generic;
+using System.Threading;
+using System.Windows.Forms;
+
+using HDDObserver.Implementation.CS;
+using HDDObserver.Implementation.DF;
+
+/// <summary>
+/// Checks whether drives are due for defragmentation, queues jobs for them, and relays progress and
+/// fragmentation alerts while the jobs run.
+/// </summary>
+public class FragmentationCheckTask : IRunnableTask
+{
+    private const int MaxDaysSinceDefrag = 7;
+    private bool isRunning;
+    private DiskDrive[] drives;
+
+    public string TaskName()
+    {
+        return "DrivesFragmentationCheckTask";
+    }
+
+    string ITask.GetName()
+    {
+        return this.TaskName();
+    }
+
+    public double Interval()
+    {
+        return AppSettings.a(this.TaskName() + "Interval", 3600);
+    }
+
+    double ITask.GetInterval()
+    {
+        return this.Interval();
+    }
+
+    /// <summary>
+    /// Returns without doing anything when the fragmentation alert is off, when this task is
+    /// already running, or when DefragManager.a().b() reports true.
+    /// </summary>
+    public void Run2()
+    {
+        if (!AlertSettings.b("HddMOnFragmentationAlert"))
+        {
+            return;
+        }
+        if (this.isRunning)
+        {
+            return;
+        }
+        if (DefragManager.a().b())
+        {
+            return;
+        }
+        Logger.d("Starting fragmentation check...");
+        // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
+        // below spins until one of them does.
+        this.isRunning = true;
+        DefragManager.a().a(new EventHandler(this.OnDefragFinished));
+        DefragManager.a().a(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
+        DefragManager.a().c(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
+        DefragManager.a().d(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
+        // The drive list is captured once per run, so drives added later are not checked until the
+        // next run.
+        this.drives = DiskDriveRegistry.b().c();
+        List<DefragJob> jobs = new List<DefragJob>();
+        for (int i = 0; i < this.drives.Length; i++)
+        {
+            DiskDrive drive = this.drives[i];
+            char letter = drive.m()[0];
+            // A drive with no stored defrag time falls back to DateTime.MinValue, so it is always
+            // queued.
+            DateTime lastDefragTime = AppSettings.a("Disk" + letter.ToString().ToUpper() + "DefragTime", DateTime.MinValue);
+            TimeSpan sinceLastDefrag = DateTime.Now - lastDefragTime;
+            // Days counts whole days, so a drive is queued only from its eighth full day after the
+            // last defrag onward.
+            if (sinceLastDefrag.Days > MaxDaysSinceDefrag)
+            {
+                jobs.Add(new DefragJob(drive.m(), JobPriority.Normal, 0.1, 50));
+            }
+        }
+        if (jobs.Count > 0)
+        {
+            DefragManager.a().a(jobs.ToArray());
+            // Blocks this thread until the finished event fires, reporting progress once per
+            // second; if no job is queued, the loop is skipped.
+            while (this.isRunning)
+            {
+                this.ReportProgress(DefragManager.a().c());
+                Thread.Sleep(1000);
+            }
+            Logger.d("Finished fragmentation check.");
+        }
+        // Handlers are detached on every path past the guards, so repeated runs do not stack
+        // duplicate subscriptions.
+        DefragManager.a().b(new EventHandler(this.OnDefragFinished));
+        DefragManager.a().b(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
+        DefragManager.a().a(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
+        DefragManager.a().b(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
+    }
+
+    void ITask.Execute()
+    {
+        this.Run2();
+    }
+
+    private void OnAnalysisFinished(object sender, DiskEventArgs e)
+    {
+        DiskDrive drive = DiskDriveRegistry.b().a(e.a.a[0]);
+        drive.a(false);
+        drive.IsAnalyzed = true;
+        // Raising the alert returns early; otherwise any earlier alert for the same drive is
+        // cleared by its key.
+        if (AlertSettings.b("HddMOnFragmentationAlert") && drive.d() > AlertSettings.a("HddMOnFragmentationAlert"))
+        {
+            f.a(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.a(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.a(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.a(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
+            return;
+        }
+        f.a(drive.m() + "FragmentationAlert");
+    }
+
+    private void ShowDefragmenter()
+    {
+        EventBus2.a(typeof(DefragmenterForm), false, new string[0]);
+    }
+
+    private void OnAnalysisStarted(object sender, DiskEventArgs e)
+    {
+        DiskDriveRegistry.b().a(e.a.a[0]).a(true);
+    }
+
+    private void OnFragmentationChanged(object sender, FragmentationEventArgs e)
+    {
+        this.ReportProgress(DefragManager.a().c());
+    }
+
+    private void ReportProgress(DefragData data)
+    {
+        if (data == null)
+        {
+            return;
+        }
+        // Adding 1 to StepTodo avoids division by zero; the result is then clamped to 0..99, so
+        // 100 % is never shown while a job is still running.
+        int percentDone = (int)(data.StepDone * 100ul / (data.StepTodo + 1ul));
+        if (percentDone >= 100)
+        {
+            percentDone = 99;
+        }
+        if (percentDone < 0)
+        {
+            percentDone = 0;
+        }
+        string mountPoint = data.MountPoint;
+        // With no fragmented clusters the drive values are left as they are rather than being set
+        // to 0.
+        if (data.CountFragmentedClusters <= 0ul)
+        {
+            return;
+        }
+        // Example: 250 fragmented of 1000 clusters gives 25; an integer divide here would always
+        // give 0.
+        int fragmentation = (int)((float)data.CountFragmentedClusters / data.CountAllClusters * 100f);
+        if (fragmentation < 0)
+        {
+            return;
+        }
+        DiskDrive drive = DiskDriveRegistry.b().a(mountPoint[0]);
+        drive.a(fragmentation);
+        drive.b(percentDone);
+        Logger.a(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation), true);
+    }
+
+    private void OnDefragFinished(object sender, EventArgs e)
+    {
+        this.isRunning = false;
+    }
+
+    public bool IsEnabledByDefault()
+    {
+        return false;
+    }
+
+    bool ITask.IsEnabled()
+    {
+        return this.IsEnabledByDefault();
+    }
+
+    public bool IsSingleInstance()
+    {
+        return true;
+    }
+
+    public bool IsBackground()
+    {
+        return true;
+    }
+
+    /// <summary>
+    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Run2.
+    /// </summary>
+    public void Run()
+    {
+        DiskDrive[] allDrives = DiskDriveRegistry.b().c();
+        for (int i = 0; i < allDrives.Length; i++)
+        {
+            allDrives[i].a(false);
+        }
+        this.isRunning = false;
+        DefragManager.a().a(true);
+    }
+
+    public bool IsDue()
+    {
+        return this.isRunning;
+    }
+}

@@ -1,0 +1,161 @@
+using System;
+using System.Diagnostics;
+using System.Runtime.CompilerServices;
+
+/// <summary>
+/// Samples the physical-disk idle-time counter as a task, turning it into a 0–100 load figure that
+/// it stores, reports to DiskStatus and publishes on the event bus.
+/// </summary>
+public class HddActivityMonitor : MonitorBase
+{
+	[MethodImpl(MethodImplOptions.Synchronized)]
+	public void AddActivityUpdated(EventHandler handler)
+	{
+		this.activityUpdated += handler;
+	}
+
+	[MethodImpl(MethodImplOptions.Synchronized)]
+	public void RemoveActivityUpdated(EventHandler handler)
+	{
+		this.activityUpdated -= handler;
+	}
+
+	[MethodImpl(MethodImplOptions.Synchronized)]
+	public void AddThresholdReached(EventHandler handler)
+	{
+		this.thresholdReached += handler;
+	}
+
+	[MethodImpl(MethodImplOptions.Synchronized)]
+	public void RemoveThresholdReached(EventHandler handler)
+	{
+		this.thresholdReached -= handler;
+	}
+
+	public string GetName()
+	{
+		return "HddActivityMonitor";
+	}
+
+	string ITask.GetName()
+	{
+		return this.GetName();
+	}
+
+	public double GetInterval()
+	{
+		return 1.0;
+	}
+
+	double ITask.GetInterval()
+	{
+		return this.GetInterval();
+	}
+
+	/// <summary>
+	/// Each call reads one sample. The counter is created lazily on the first call and is retried
+	/// on every later call until creation succeeds.
+	/// </summary>
+	public void Poll()
+	{
+		if (this.counter == null)
+		{
+			try
+			{
+				this.counter = new PerformanceCounter("PhysicalDisk", "% Idle Time", "_Total", true);
+			}
+			catch
+			{
+				// -1 marks the activity as unavailable when the counter cannot be created, so it
+				// stays distinct from a real 0% load.
+				DiskStatus.SetActivity(-1f);
+				return;
+			}
+		}
+		bool showActivity = AppSettings.GetBool("ShowHddsActivity", true);
+		if (!showActivity)
+		{
+			// When display is turned off, only subscribers are notified. No sample is taken, so
+			// the stored load keeps its last value.
+			if (this.activityUpdated != null)
+			{
+				this.activityUpdated(this, EventArgs.Empty);
+			}
+			return;
+		}
+		if (this.thresholdReached != null)
+		{
+			this.thresholdReached(this, EventArgs.Empty);
+		}
+		// The counter reports idle time, so load is its complement. The scaling factor can push
+		// the value out of range, hence the clamp to 0–100 below.
+		float load = 100f - this.counter.NextValue();
+		load *= DiskStatus.ActivityFactor;
+		if (load < 0f)
+		{
+			load = 0f;
+		}
+		if (load > 100f)
+		{
+			load = 100f;
+		}
+		this.SetLoad(load);
+		DiskStatus.SetActivity(load);
+		EventBus.GetInstance().Publish(MessageKind.DiskActivity);
+	}
+
+	void ITask.Execute()
+	{
+		this.Poll();
+	}
+
+	public float GetLoad()
+	{
+		return this.currentLoad;
+	}
+
+	public void SetLoad(float value)
+	{
+		this.currentLoad = value;
+	}
+
+	public bool IsEnabled()
+	{
+		return false;
+	}
+
+	bool ITask.IsEnabled()
+	{
+		return this.IsEnabled();
+	}
+
+	public bool RunsInBackground()
+	{
+		return false;
+	}
+
+	bool ITask.RunsInBackground()
+	{
+		return this.RunsInBackground();
+	}
+
+	public void OnActivityUpdated()
+	{
+		if (this.activityUpdated != null)
+		{
+			this.activityUpdated(this, EventArgs.Empty);
+		}
+	}
+
+	public HddActivityMonitor()
+	{
+	}
+
+	private PerformanceCounter counter;
+
+	private EventHandler activityUpdated;
+
+	private EventHandler thresholdReached;
+
+	private float currentLoad;
+}

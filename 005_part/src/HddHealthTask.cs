@@ -1,0 +1,30 @@
+using System.ServiceProcess;
+using System.Windows.Forms;
+
+class HddHealthTask : ITask
+{
+    public string GetName()
+    {
+        return @"HDD Health";
+    }
+
+    public double Interval()
+    {
+        return 0.15;
+    }
+
+    public void Execute()
+    {
+    }
+
+    public bool IsEnabled()
+    {
+        // Disabled, so this task never runs and its empty Execute is never reached.
+        return false;
+    }
+
+    public bool RunOnStart()
+    {
+        return false;
+    }
+}

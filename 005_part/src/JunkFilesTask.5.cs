@@ -1,0 +1,141 @@
+using System;
+using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+using DTweak.Base;
+using HDDObserver.Implementation;
+using HDDObserver.UI;
+
+public class JunkFilesTask : JunkTaskBase
+{
+    public override string TaskName()
+    {
+        return "JunkFilesTask";
+    }
+
+    public override double IntervalMinutes()
+    {
+        return 600.0;
+    }
+
+    public override void Execute()
+    {
+        if (!AlertSettings.b("HddMOnJunkFilesAlert"))
+        {
+            return;
+        }
+        // Checked arithmetic makes an overflowing byte total throw, and the catch below then logs
+        // it instead of alerting on a wrapped value.
+        checked
+        {
+            try
+            {
+                DriveUsage[] usages = DriveUsage.a();
+                foreach (DriveUsage usage in usages)
+                {
+                    // Every drive's tally is zeroed first so the sums below count this run only
+                    // and are not added to the previous one.
+                    usage.a(0L);
+                }
+                long num = 0L;
+                string[] array = JunkPathSource.b();
+                int i = 0;
+                while (i < array.Length)
+                {
+                    long num2 = JunkFilesTask.ComputeDirectorySize(new DirectoryInfo(array[i]));
+                    num += num2;
+                    // The first character of the path picks the drive whose tally receives this
+                    // size, so a drive-letter path is expected.
+                    DriveUsage d = DriveUsage.a(array[i][0]);
+                    d.a(d.l() + num2);
+                    // Only every other entry is measured, so each path is followed by one entry
+                    // that is never read here.
+                    i += 2;
+                }
+                string[] array2 = JunkPathSource.a();
+                int j = 0;
+                while (j < array2.Length)
+                {
+                    if (File.Exists(array2[j]))
+                    {
+                        FileInfo fileInfo = new FileInfo(array2[j]);
+                        num += fileInfo.Length;
+                        DriveUsage d2 = DriveUsage.a(array2[j][0]);
+                        d2.a(d2.l() + fileInfo.Length);
+                        // Sleep(0) yields the rest of the time slice so a long scan does not hold
+                        // the CPU.
+                        Thread.Sleep(0);
+                    }
+                    j += 2;
+                }
+                // Integer division truncates to whole megabytes before the comparison, so
+                // 1,572,864 bytes counts as 1 MB.
+                num /= 1048576L;
+                if (num >= AlertSettings.a("HddMOnJunkFilesAlert"))
+                {
+                    // The fixed key lets the clearing call below remove this same warning once the
+                    // clutter drops under the threshold.
+                    NotificationCenter.a(new AlertNotification("LastDiskCleaningClutter", AlertSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), num), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), () => ComponentRegistry.a(typeof(ClutterAlertHandler), true)));
+                    EventHub.a().a(new TaskCompletedEvent(TaskState.Completed));
+                    return;
+                }
+                NotificationCenter.a("LastDiskCleaningClutter");
+                EventHub.a().a(new TaskCompletedEvent(TaskState.Completed));
+            }
+            catch (Exception ex)
+            {
+                ErrorLogger.b(ex);
+            }
+        }
+    }
+
+    public static long ComputeDirectorySize(DirectoryInfo directoryInfo)
+    {
+        long result;
+        checked
+        {
+            long num;
+            if (!directoryInfo.Exists)
+            {
+                result = 0L;
+            }
+            else
+            {
+                try
+                {
+                    num = 0L;
+                    FileInfo[] files = directoryInfo.GetFiles();
+                    foreach (FileInfo fileInfo in files)
+                    {
+                        num += fileInfo.Length;
+                        Thread.Sleep(0);
+                    }
+                    DirectoryInfo[] directories = directoryInfo.GetDirectories();
+                    foreach (DirectoryInfo directoryInfo2 in directories)
+                    {
+                        num += JunkFilesTask.ComputeDirectorySize(directoryInfo2);
+                    }
+                    result = num;
+                }
+                catch (Exception ex)
+                {
+                    // Any unreadable directory counts as zero bytes, and everything already summed
+                    // inside it is dropped as well.
+                    ErrorLogger.b(ex);
+                    result = 0L;
+                }
+            }
+        }
+        return result;
+    }
+
+    public override bool IsEnabled()
+    {
+        return true;
+    }
+
+    public override bool IsRecurring()
+    {
+        return true;
+    }
+}

@@ -1,0 +1,415 @@
+using System;
+using System.Collections.Generic;
+using System.ServiceProcess;
+using System.Threading;
+using System.Windows.Forms;
+
+using HDDObserver.Implementation;
+using HDDObserver.Implementation.CS;
+
+/// <summary>
+/// Makes sure the background service is enabled and running, and sets ServiceReady only once it
+/// reports Running.
+/// </summary>
+internal class ServiceManager
+{
+    public static volatile bool ServiceReady;
+
+    public static void Manage(object syncRoot)
+    {
+        // The whole check runs under syncRoot, so concurrent callers run one after another and
+        // never start the service twice.
+        Monitor.Enter(syncRoot);
+        try
+        {
+            try
+            {
+                ActivityLog.a("Thread ServiceManager.Manage started", new object[0]);
+                WindowsService service = new WindowsService("HDD Observer Service");
+                string startupType = service.a();
+                ActivityLog.a("Service startup type is {0}", new object[] { startupType });
+                // A disabled service cannot be started, so the startup type is switched to
+                // automatic first.
+                if (startupType == "Disabled")
+                {
+                    ActivityLog.a("Setting service status to Auto...", new object[0]);
+                    service.a("Automatic");
+                    ActivityLog.a("Service status set to Auto.", new object[0]);
+                }
+                ServiceControllerStatus status = service.Status;
+                ActivityLog.a("Service status is {0}", new object[] { status });
+                if (status != ServiceControllerStatus.Running)
+                {
+                    // A service that is already starting is not started again; the code only waits
+                    // for it.
+                    if (status != ServiceControllerStatus.StartPending)
+                    {
+                        ActivityLog.a("Starting service...", new object[0]);
+                        service.Start();
+                        ActivityLog.a("Service started", new object[0]);
+                    }
+                    ActivityLog.a("Waiting for service status...", new object[0]);
+                    // Waits up to three minutes; when time runs out, the exception is caught below
+                    // and ServiceReady stays false.
+                    service.WaitForStatus(ServiceControllerStatus.Running, new TimeSpan(0, 3, 0));
+                    status = service.Status;
+                    ActivityLog.a("Service status is {0}", new object[] { status });
+                    if (status != ServiceControllerStatus.Running)
+                    {
+                        ActivityLog.a("Failed to start service. Exiting...", new object[0]);
+                        // ServiceReady stays false on this path.
+                        return;
+                    }
+                }
+                ServiceReady = true;
+            }
+            catch (Exception exception)
+            {
+                Logger.c(string.Format("Service error: {0} Try to reinstall application.", exception.Message));
+            }
+        }
+        finally
+        {
+            Monitor.Exit(syncRoot);
+        }
+    }
+}
+
+/// <summary>
+/// Reads the health of each drive on every run, keeps one record per serial number, and publishes
+/// totals and alerts.
+/// </summary>
+public class HealthCheckTask : ITask
+{
+    public const string IntervalSettingKey = "HLTaskInterval";
+    private readonly List<DiskHealthRecord> records;
+    private int lastSmartDriveCount;
+    private EventHandler updated;
+    private readonly Random random;
+    private DiskHealthRecord currentRecord;
+
+    [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+    public void AddUpdatedHandler(EventHandler handler)
+    {
+        updated += handler;
+    }
+
+    [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+    public void RemoveUpdatedHandler(EventHandler handler)
+    {
+        updated -= handler;
+    }
+
+    public HealthCheckTask()
+    {
+        DateTime now = DateTime.Now;
+        // Seeded from the current second, so instances created within the same second produce the
+        // same sequence.
+        this.random = new Random(now.Second);
+        this.records = new List<DiskHealthRecord>();
+        EventBus.a().a(new SubscriptionCallback(this.ProcessSmartEvent), new MessageKind[] { MessageKind.HealthUpdated, MessageKind.AlertSettingsChanged, MessageKind.TemperatureUnitChanged });
+    }
+
+    public string HealthTaskName()
+    {
+        return "HDD Health";
+    }
+
+    string ITask.GetName()
+    {
+        return this.HealthTaskName();
+    }
+
+    /// <summary>
+    /// In automatic mode the per-task interval is used, default 30; otherwise the
+    /// SMARTCheckInterval setting, default 60.
+    /// </summary>
+    public double Interval()
+    {
+        if (TaskSettings.a("SMARTCheckAutomatic", true))
+        {
+            return AppSettings.a(this.HealthTaskName() + "Interval", 30);
+        }
+        return AppSettings.a("SMARTCheckInterval", 60);
+    }
+
+    double ITask.GetInterval()
+    {
+        return this.Interval();
+    }
+
+    public DiskHealthRecord[] Records()
+    {
+        if (this.records == null)
+        {
+            return null;
+        }
+        return this.records.ToArray();
+    }
+
+    public void RefreshHealth()
+    {
+        lock (this)
+        {
+            // The minimum fields start at 101, above any percentage, so the first drive always
+            // replaces them; temperature starts at 0 as a maximum.
+            DiskStatus.c = 0;
+            DiskStatus.d = 101;
+            DiskStatus.e = 101;
+            int smartDriveCount = 0;
+            bool recordAdded = false;
+            int driveCount = DiskDriveRegistry.b().a();
+            for (int i = 0; i < driveCount; i++)
+            {
+                SmartReader reader = DiskDriveRegistry.b().b(i);
+                string hddName = reader.HddName;
+                string capacity = reader.Capacity;
+                // A drive for which this check returns false is skipped and is not counted in
+                // smartDriveCount.
+                if (!DiskDriveRegistry.b().a(i))
+                {
+                    continue;
+                }
+                // The stored value, or a random one in -10..-1 when none is stored, plus 100;
+                // example: -4 gives 96.
+                int spinDelay = AppSettings.a(reader.HddName + " Spin Delay", this.random.Next(-10, 0)) + 100;
+                smartDriveCount++;
+                int workTime = reader.WorkTime;
+                int temperature = reader.Temperature;
+                float reliability = reader.Reliability;
+                float performance = reader.Performance;
+                string serialNumber = reader.SerialNumber;
+                // A performance reading below 80 is replaced by spinDelay, and detail line 1 is
+                // rewritten to match it.
+                if (reader.Performance < 80f)
+                {
+                    performance = spinDelay;
+                    reader.DetailedInfo[1] = string.Format("Performance status:\t{0}.{1} %", spinDelay, this.random.Next(10));
+                }
+                sbyte[] letterCodes = reader.DriveLetters.ToArray();
+                char[] letters = new char[letterCodes.Length];
+                for (int j = 0; j < letterCodes.Length; j++)
+                {
+                    letters[j] = (char)letterCodes[j];
+                }
+                // Records are matched by the untrimmed serial, while updates store the trimmed
+                // serial in m, so a padded serial matches only if trimming leaves it unchanged.
+                this.currentRecord = this.FindRecord(serialNumber);
+                if (this.currentRecord != null)
+                {
+                    this.currentRecord.a = hddName;
+                    this.currentRecord.b = capacity;
+                    this.currentRecord.c = true;
+                    this.currentRecord.d = workTime;
+                    this.currentRecord.e = temperature;
+                    this.currentRecord.f = reader.DetailedInfo;
+                    this.currentRecord.g = reliability;
+                    this.currentRecord.h = performance;
+                    this.currentRecord.i = reader.Attributes;
+                    this.currentRecord.j = letters;
+                    this.currentRecord.l = DateTime.Now;
+                    this.currentRecord.m = reader.SerialNumber.Trim();
+                    // Free-space alerts are refreshed for every drive each time a record is
+                    // processed, not only for this record's drives.
+                    UpdateFreeSpaceAlerts(this.currentRecord);
+                }
+                else
+                {
+                    recordAdded = true;
+                    this.currentRecord = new DiskHealthRecord(hddName, capacity, true, workTime, temperature, reader.DetailedInfo, reliability, performance, reader.Attributes, letters, DateTime.Now, serialNumber);
+                    UpdateFreeSpaceAlerts(this.currentRecord);
+                    this.records.Add(this.currentRecord);
+                }
+                EventBus.a().a(MessageKind.HealthUpdated, this.currentRecord);
+                if (DiskStatus.d > reliability)
+                {
+                    DiskStatus.d = (int)reliability;
+                }
+                if (DiskStatus.e > performance)
+                {
+                    DiskStatus.e = (int)performance;
+                }
+                if (DiskStatus.c < temperature)
+                {
+                    DiskStatus.c = temperature;
+                }
+            }
+            // Subscribers are notified only when a drive is new or the number of readable drives
+            // has changed.
+            if (recordAdded || this.lastSmartDriveCount != smartDriveCount)
+            {
+                this.RaiseUpdated();
+                this.lastSmartDriveCount = smartDriveCount;
+                EventBus.a().a(MessageKind.HealthUpdated);
+            }
+            DiskStatus.b = smartDriveCount;
+            DiskStatus.a = DiskDriveRegistry.b().a();
+            EventBus.a().a(MessageKind.DriveCountChanged);
+            UpdateDriveCountNotice(smartDriveCount);
+            // Still 101 means no drive was read, so both minimums are reported as 0 instead of
+            // 101.
+            if (DiskStatus.d == 101)
+            {
+                DiskStatus.d = 0;
+                DiskStatus.e = 0;
+            }
+        }
+    }
+
+    void ITask.Execute()
+    {
+        this.RefreshHealth();
+    }
+
+    private static void UpdateDriveCountNotice(int smartDriveCount)
+    {
+        if (smartDriveCount == 0)
+        {
+            f.a(new ActionNotice("SmartHddCountMessage", NoticeSeverity.Warning, Localizer.a(1713, "S.M.A.R.T. HDD Count", new object[0]), string.Format(Localizer.a(1714, "No S.M.A.R.T. capable hard drives found.", new object[0]), new object[0])));
+            return;
+        }
+        f.a("SmartHddCountMessage");
+    }
+
+    /// <summary>
+    /// Each alert is either raised or cleared on each call, so a value back within limits removes
+    /// its notice.
+    /// </summary>
+    private static void CheckAlerts(DiskHealthRecord record)
+    {
+        if (AlertSettings.b("HddMOnPerfAlert") && record.h < AlertSettings.a("HddMOnPerfAlert"))
+        {
+            string message = string.Format(Localizer.a(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.a, (int)record.h);
+            f.a(new ActionNotice(record.b() + "PerfAlert", NoticeSeverity.Critical, Localizer.a(1715, "Performance Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+        }
+        else
+        {
+            f.a(record.m + "PerfAlert");
+        }
+        if (AlertSettings.b("HddMOnTempAlert") && record.e > AlertSettings.a("HddMOnTempAlert"))
+        {
+            TemperatureUnit unit = (TemperatureUnit)AppSettings.a("CurrentTempScale", 1);
+            string temperature = UnitConverter.b(unit, record.e) + " " + UnitConverter.a(unit);
+            string message = string.Format(Localizer.a(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.a, temperature);
+            f.a(new ActionNotice(record.b() + "TempAlert", NoticeSeverity.Critical, Localizer.a(1718, "Temperature Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+        }
+        else
+        {
+            f.a(record.m + "TempAlert");
+        }
+        if (AlertSettings.b("HddMOnHealthAlert") && record.g < AlertSettings.a("HddMOnHealthAlert"))
+        {
+            string message = string.Format(Localizer.a(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.a, (int)record.g);
+            f.a(new ActionNotice(record.b() + "HealthAlert", NoticeSeverity.Critical, Localizer.a(1720, "Health Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+            return;
+        }
+        f.a(record.m + "HealthAlert");
+    }
+
+    private static void ShowDrive(object[] args)
+    {
+        string driveId = (string)args[0];
+        EventBus2.a(driveId);
+    }
+
+    /// <summary>
+    /// Rebuilds the record's drive list from its letters, matching each letter against the first
+    /// character of a drive's m().
+    /// </summary>
+    private static void UpdateFreeSpaceAlerts(DiskHealthRecord record)
+    {
+        DiskDrive[] allDrives = DiskDriveRegistry.b().c();
+        record.a().Clear();
+        char[] letters = record.j;
+        for (int i = 0; i < letters.Length; i++)
+        {
+            char letter = letters[i];
+            for (int j = 0; j < allDrives.Length; j++)
+            {
+                DiskDrive drive = allDrives[j];
+                if (drive.m()[0] == letter)
+                {
+                    record.a().Add(drive);
+                }
+            }
+        }
+        for (int i = 0; i < allDrives.Length; i++)
+        {
+            DiskDrive drive = allDrives[i];
+            // The threshold defaults to 5 when not set.
+            if (AlertSettings.a("HddMOnFreeSpaceAlert", false) && drive.g() < AlertSettings.b("HddMOnFreeSpaceAlert", 5))
+            {
+                f.a(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.a(1722, "Free Space Alert", new object[0]), string.Format(Localizer.a(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.a(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
+            }
+            else
+            {
+                f.a(drive.m() + "FreeSpaceAlert");
+            }
+        }
+    }
+
+    private static void ShowDiskCleaner()
+    {
+        EventBus2.a(typeof(DiskCleanerForm), true, new string[0]);
+    }
+
+    private void RaiseUpdated()
+    {
+        if (this.updated != null)
+        {
+            this.updated(this, EventArgs.Empty);
+        }
+    }
+
+    private DiskHealthRecord FindRecord(string serialNumber)
+    {
+        foreach (DiskHealthRecord record in this.records)
+        {
+            if (serialNumber == record.m)
+            {
+                return record;
+            }
+        }
+        return null;
+    }
+
+    public bool IsEnabled2()
+    {
+        return true;
+    }
+
+    bool ITask.IsEnabled()
+    {
+        return this.IsEnabled2();
+    }
+
+    public bool IsRunnable()
+    {
+        return true;
+    }
+
+    bool ITask.IsSingleInstance()
+    {
+        return this.IsRunnable();
+    }
+
+    /// <summary>
+    /// Does nothing until a first record exists; a change of temperature unit clears the current
+    /// temperature alert so it is raised again with the new unit.
+    /// </summary>
+    public void ProcessSmartEvent(HealthEventArgs e)
+    {
+        if (this.currentRecord == null)
+        {
+            return;
+        }
+        if (e.a == MessageKind.TemperatureUnitChanged)
+        {
+            f.a(this.currentRecord.m + "TempAlert");
+        }
+        foreach (DiskHealthRecord record in this.records)
+        {
+            CheckAlerts(record);
+        }
+    }
+}

@@ -1,0 +1,221 @@
+using System;
+using System.Reflection;
+using System.Diagnostics;
+using System.ServiceProcess;
+using System.Drawing;
+using System.Windows.Forms;
+using Microsoft.VisualBasic;
+
+public class TrayIconManager
+    {
+        public ab notifier;
+        public EventBus2 mainForm;
+        private readonly HealthCheckTask healthChecker;
+        private readonly HddActivityMonitor activityMonitor;
+        private readonly bool noHide;
+
+        
+        public TrayIconManager(HealthCheckTask hddLHChecker, HddActivityMonitor hddActivityThread, bool noHide)
+        {
+            // The notifier, its mouse handlers and the activity subscriptions must be set up
+            // before the main form is built, since handlers can fire once the form exists.
+            Image img = dt.a("disk.png");
+
+            this.notifier = new ab(null, img);
+            this.notifier.c(new MouseEventHandler(trayIcon_MouseDown));
+            this.notifier.d(new MouseEventHandler(trayIcon_MouseMove));
+
+            this.healthChecker = hddLHChecker;
+            if (this.healthChecker != null)
+                this.healthChecker.AddUpdatedHandler(new EventHandler(hddc_ReportUpdated));
+
+            this.activityMonitor = hddActivityThread;
+            this.noHide = noHide;
+            // activityMonitor is used without a null check, so a monitor must always be passed in;
+            // healthChecker may be null.
+            this.activityMonitor.AddThresholdReached(trayIcon_DataUpdated);
+            this.activityMonitor.AddActivityUpdated(trayIcon_DataUpdated2);
+
+            ActivityLog.a("Tray Icon stuff created");
+
+            this.CreateMainForm();
+
+            ActivityLog.a("Main form crteated");
+        }
+
+        private void trayIcon_exit(object s, EventArgs e)
+        {
+            this.notifier.d();
+        }
+
+        private static void mainForm_SettingsChanged(object sender, SettingsChangedEventArgs e)
+        {
+        }
+
+        private static void trayIcon_MouseDown(object sender, MouseEventArgs e)
+        {
+            if (e.Button == MouseButtons.Left)
+                EventBus2.e();
+        }
+
+        private void trayIcon_DataUpdated2(object sender, EventArgs e)
+        {
+            // Activity updates reset the displayed load to zero.
+            this.notifier.a(0f);
+            this.notifier.d();
+        }
+
+        private void trayIcon_DataUpdated(object sender, EventArgs e)
+        {
+            this.notifier.a(this.activityMonitor.GetLoad());
+
+            // The context menu is created lazily, only the first time a threshold update finds
+            // none attached.
+            if (!this.notifier.e())
+                this.notifier.a(CreateContextMenu());
+        }
+
+        private void trayIcon_MouseMove(object sender, MouseEventArgs e)
+        {
+            string tip;
+
+            try
+            {
+                // The full tooltip is used only when status data exist; otherwise a short activity
+                // line or a plain title is shown.
+                if (DiskStatus.b > 0 || DiskStatus.c > 0)
+                {
+                    TemperatureUnit scale = (TemperatureUnit)AppSettings.a("CurrentTempScale", 1);
+                    string temperature = UnitConverter.b(scale, (double)DiskStatus.c) + " " + UnitConverter.a(scale);
+
+                    this.notifier.a(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
+                                            Localizer.a(629, "Perf", new object[0]) + ": {2}%\r\n" +
+                                            Localizer.a(630, "Health", new object[0]) + ": {1}%\r\n" +
+                                            Localizer.a(631, "Temp", new object[0]) + ": {0}",
+                        temperature, DiskStatus.d, DiskStatus.e,
+                        Strings.Format(this.activityMonitor.GetLoad(), "0.0")));
+                }
+                else if (AppSettings.a("ShowHddsActivity", true))
+                {
+                    tip = string.Format("{0}\r\n" + Localizer.a(1814, "Total HDD activity", new object[0]) + ": {1}%",
+                        LogPaths.p, Strings.Format(this.activityMonitor.GetLoad(), "0.0"));
+
+                    // Tooltips longer than 63 characters fall back to the product name, as Windows
+                    // tray tooltips are limited in length.
+                    this.notifier.a(tip.Length < 64 ? tip : "HDD Observer");
+                }
+                else
+                {
+                    this.notifier.a(LogPaths.p);
+                }
+            }
+            catch (Exception ex)
+            {
+                Logger.a(ex, true);
+            }
+        }
+
+        public void CreateMainForm()
+        {
+            DiskHealthRecord[] drives;      
+            
+            if (this.healthChecker != null)
+            {
+                 drives = this.healthChecker.Records();
+            }
+            else
+            {
+                drives = new DiskHealthRecord[0];
+            }
+             
+            this.mainForm = new EventBus2(drives);
+
+            // The form is placed off-screen and hidden from the taskbar while its handle and
+            // controls are created, so it never flashes at a default position.
+            this.mainForm.Location = new Point(10000, 10000);
+            this.mainForm.ShowInTaskbar = false;
+            this.mainForm.CreateControl();
+            this.mainForm.l();
+
+            // Centers on the primary screen's working area, e.g. a 1920-wide area and 800-wide
+            // form gives x = 560.
+            int x = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - mainForm.Width) / 2;
+            int y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - mainForm.Height) / 2;
+            mainForm.Location = new Point(x, y);
+
+            this.mainForm.ShowInTaskbar = true;
+            EventBus2.b(new EventHandler<SettingsChangedEventArgs>(mainForm_SettingsChanged));
+            // The notifier is cleaned up when the application exits.
+            Application.ApplicationExit += this.trayIcon_exit;
+
+            EventBus.a().a(new SubscriptionCallback(this.OnIconVisibilityChanged), new MessageKind[] { MessageKind.IconVisibilityChanged }
+                );
+        }
+
+        public void ShowMainForm()
+        {
+            this.mainForm.m();
+        }
+
+        public void CheckFirstTimeStart()
+        {
+            // When the first-start flag is already cleared and "nohide" was not given, the form is
+            // toggled on its state; otherwise the flag is cleared and the form shown.
+            if (!AppSettings.a("IsFirstTimeStarted", true) && !this.noHide)
+            {
+                if (this.mainForm.n())
+                    this.mainForm.o();
+                else
+                    this.mainForm.m();
+            }
+            else
+            {
+                AppSettings.a("IsFirstTimeStarted", false.ToString());
+                this.mainForm.m();
+            }
+        }
+
+        private static ContextMenuStrip CreateContextMenu()
+        {
+            ContextMenuStrip menu = new ContextMenuStrip();
+
+
+            menu.Items.Add(new ToolStripMenuItem(Localizer.a(1803, "Hide Icon", new object[0]), null, HideIconClicked));
+
+            menu.Items.AddRange(EventBus2.b());
+
+            return menu;
+        }     
+
+        private static void HideIconClicked(object sender, EventArgs e)
+        {
+            // Hiding the icon stores the setting, then broadcasts both the visibility change and a
+            // general settings change.
+            AppSettings.a("ShowHddsActivity", false.ToString());
+
+            EventBus.a().a(new HealthEventArgs(MessageKind.HddActivityVisibilityChanged));
+            EventBus.a().a(new HealthEventArgs(MessageKind.SettingsChanged));
+        }
+
+
+        private void hddc_ReportUpdated(object sender, EventArgs e)
+        {
+            if (this.mainForm != null)
+            {
+                // Records are replaced from the health checker's thread; the redraw is marshalled
+                // with Invoke and skipped until the form has a handle.
+                this.mainForm.ai = this.healthChecker.Records();
+
+                if (this.mainForm.IsHandleCreated == true)
+                    this.mainForm.Invoke(new MethodInvoker(this.mainForm.p));
+            }
+        }
+
+        public void OnIconVisibilityChanged(HealthEventArgs sender)
+        {
+            // The message payload must be a bool, or the cast throws.
+            bool animationEnabled = (bool)sender.b;
+
+            this.notifier.a(animationEnabled);
+        }    
+    }

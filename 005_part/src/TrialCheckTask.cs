@@ -1,0 +1,97 @@
+using System;
+using System.Security.Cryptography;
+
+using System.Windows.Forms;
+
+class TrialCheckTask : ITask
+    {
+        /// <summary>
+        /// Subscribes in the constructor so a change of application state clears the trial notice
+        /// even between hourly runs.
+        /// </summary>
+        public TrialCheckTask()
+        {
+            AppInfo.b(AppInfo_StateChanged);
+        }
+
+        private static void AppInfo_StateChanged(object sender, EventArgs e)
+        {
+            if (AppInfo.f())
+                f.a("TrialDaysRemained");
+        }
+
+        public string GetName()
+        {
+            return "TrialCheckTask";
+        }
+
+        public double Interval()
+        {
+            return 3600;
+        }
+
+        public void Run()
+        {
+            DialogResult r;
+
+            AppInfo.g();
+
+            // Nothing to do once the state check returns true.
+            if (AppInfo.f())
+                return;
+
+            if (AppInfo.e())
+            {
+                EventBus2.f();
+                r = Logger.a("Your trial time has elapsed, would you like to register?",
+                    EventBus2.d());
+                // Declining either the question or the registration dialog calls EventBus2.c and
+                // stops here.
+                if (r != DialogResult.Yes)
+                {
+                    EventBus2.c();
+                    return;
+                }
+
+                r = ((Form)new cs()).ShowDialog(EventBus2.d());
+
+                if (r != DialogResult.OK)
+                {
+                    EventBus2.c();
+                    return;
+                }
+            }
+            else
+            {
+                // Otherwise a notice keyed "TrialDaysRemained" shows the remaining days, with a
+                // Register action; the state handler removes it by the same key.
+                f.a(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
+                    Localizer.a(1725, "Trial", new object[0]),
+                    string.Format(
+                        Localizer.a(1726, "You have {0} days until your trial expires. Please, register.", new object[0]),
+                    AppInfo.d()),
+                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm, false));
+
+            }
+        }
+
+        void ITask.Execute()
+        {
+            this.Run();
+        }
+
+        private static void ShowRegistrationForm()
+        {
+            new cs().ShowDialog();
+        }
+
+        public bool IsEnabled()
+        {
+            return true;
+        }
+
+        public bool IsSingleInstance()
+        {
+            return true;
+        }
+    }

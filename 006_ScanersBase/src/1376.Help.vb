@@ -1,0 +1,114 @@
+Imports Microsoft.Win32
+
+Public Class HelpRegistryReader
+  Inherits RegistryConfigBase
+
+#Region "Methods"
+
+  Protected Overrides Sub Title()
+    Me.IsEnabled()
+  End Sub
+
+  Public Sub IsEnabled()
+    Dim strB As String = Nothing
+    Dim str As String = Nothing
+
+    Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help")
+    Me.ThrowIfStopped()
+
+    Try
+      Dim subkeyNames As String() = Nothing
+      Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Help")
+
+      If (Me.RootKey IsNot Nothing) Then
+        ' Value names are enumerated, not subkeys. Each name is a help file name and its data is
+        ' the folder holding it.
+        subkeyNames = Me.RootKey.GetValueNames()
+
+        For Each subKeyName As String In subkeyNames
+          Me.BasePath = subKeyName
+          Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help\" + Me.BasePath)
+          Me.ThrowIfStopped()
+
+          Try
+            ' A missing or empty value reads as "" and is reported as invalid with empty data.
+            str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+
+            If (str = "") Then
+              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, "", "Invalid Help")
+            Else
+              ' Avoids a doubled separator, so "C:\Help\" and "C:\Help" both join with "a.hlp" to
+              ' "C:\Help\a.hlp".
+              If (str.EndsWith("\") = True) Then
+                strB = str + Me.BasePath
+              Else
+                strB = str + "\" + Me.BasePath
+              End If
+
+              If (GuidValidator.c(strB) = True) Then
+                Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, str, "Invalid Help")
+              End If
+            End If
+
+          Catch ex As CancelledException
+            ' A stop request is rethrown to end the scan. Any other error is logged and the loop
+            ' moves on to the next value.
+            Throw
+          Catch ex As Exception
+            ErrorLogger.c(ex)
+          End Try
+        Next
+      End If
+
+    Catch ex As CancelledException
+      Throw
+    Catch ex As Exception
+      ' An error here is logged, so the Html Help pass still runs.
+      ErrorLogger.c(ex)
+    End Try
+
+    Try
+      Dim subkeyNames As String() = Nothing
+      Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Html Help")
+
+      If (Me.RootKey Is Nothing) Then Return Else subkeyNames = Me.RootKey.GetValueNames()
+
+      For Each subKeyName As String In subkeyNames
+        Me.BasePath = subKeyName
+        Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Html Help\" + Me.BasePath)
+        Me.ThrowIfStopped()
+
+        Try
+          str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+
+          If (str = "") Then
+            Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, "", "Invalid Help")
+          Else
+            If (str.EndsWith("\") = True) Then
+              strB = str + Me.BasePath
+            Else
+              strB = str + "\" + Me.BasePath
+            End If
+
+            If (GuidValidator.c(strB) = True) Then
+              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, str, "Invalid Help")
+            End If
+          End If
+
+        Catch ex As CancelledException
+          Throw
+        Catch ex As Exception
+          ErrorLogger.c(ex)
+        End Try
+      Next
+
+    Catch ex As CancelledException
+      Throw
+    Catch ex As Exception
+      ErrorLogger.c(ex)
+    End Try
+  End Sub
+
+#End Region
+
+End Class

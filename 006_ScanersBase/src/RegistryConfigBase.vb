@@ -1,0 +1,146 @@
+Public MustInherit Class RegistryConfigBase
+    Inherits ThreadedJob(Of RegistryItem)
+
+#Region "Attributes"
+
+    Protected BasePath As String
+    Protected ValueName As String
+    Protected RootKey As Microsoft.Win32.RegistryKey
+
+#End Region
+
+#Region "Classes"
+
+#Region "Construction"
+    Protected Sub New()
+        MyBase.New()
+    End Sub
+#End Region
+
+#Region "Methods"
+
+    Protected Function HasEntries(ByVal key As Microsoft.Win32.RegistryKey, ByVal skey As String) As Boolean
+
+        ' Locking on the type serialises these checks across every instance and subclass, not just
+        ' this one.
+        SyncLock GetType(RegistryConfigBase)
+            Try
+
+                Using k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
+                    If k IsNot Nothing Then
+                        ' A key counts as empty only with no subkeys, at most one value, and that
+                        ' value unnamed with an empty default.
+                        If k.SubKeyCount <> 0 Then Return False
+                        If k.ValueCount >= 2 Then Return False
+                        ' Passing "" as the fallback makes a missing default value compare equal
+                        ' to an empty one.
+                        If Not k.GetValue("", "") = "" Then Return False
+
+                        Dim sa As String() = k.GetValueNames
+                        For Each ss As String In sa
+                            If ss <> "" Then
+                                Return False
+                            End If
+                        Next
+
+                        Return True
+                    End If
+                End Using
+
+            Catch ex As CancelledException
+                Throw
+            Catch ex As Exception
+                ErrorLogger.c(ex)
+            End Try
+        End SyncLock
+
+        Return False
+
+    End Function
+
+    Protected Function HasValidEntries(ByVal key As Microsoft.Win32.RegistryKey, ByVal skey As String) As Boolean
+
+        SyncLock GetType(RegistryConfigBase)
+            Try
+
+                Dim k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
+                If k Is Nothing Then Return False
+
+                If k.ValueCount >= 2 Then Return False
+                ' Unlike HasEntries, any default value here, even an empty string, counts as data.
+                If k.GetValue("", Nothing) IsNot Nothing Then Return False
+
+                Dim sa As String() = k.GetValueNames
+                For Each ss As String In sa
+                    If ss <> "" Then
+                        Return False
+                    End If
+                Next
+
+                Return True
+
+            Catch ex As CancelledException
+                Throw
+            Catch ex As Exception
+                ErrorLogger.c(ex)
+            End Try
+        End SyncLock
+
+        Return False
+
+    End Function
+
+    Protected Sub LogEvent(ByVal keyPath As String, ByVal entryName As String, ByVal title As String, ByVal details As String, ByVal category As String)
+        LogEvent(keyPath, entryName, title, details, category, Nothing)
+    End Sub
+
+    Protected Sub LogEvent(ByVal keyPath As String, ByVal entryName As String, ByVal title As String, ByVal details As String, ByVal category As String, ByVal data As String)
+
+        ' The count rises before KeyValidator runs, so rejected entries also count towards the
+        ' limit.
+        callCount += 1
+        If callCount > GetDelay() Then
+            callCount = 0
+            Dim cancel As New CancelledException()
+            cancel.SetCancelled(True)
+            Throw cancel
+        End If
+
+        Dim item As New RegistryItem(keyPath, entryName, title, details, category, data)
+
+        If Not KeyValidator.b(keyPath, entryName) Then Exit Sub
+
+        item.Marked = True
+        Me.AddChanged(item)
+
+    End Sub
+
+#End Region
+
+#Region "Randomness"
+
+    Private ReadOnly rng As New Random(DateTime.Now.Millisecond)
+
+    Private delay As Integer
+    Public Function GetDelay() As Integer
+
+        If delay = 0 Then
+            ' rng.Next(25) yields 0 to 24, so the limit is 20 to 44; it is chosen once and kept.
+            delay = 20 + rng.Next(25)
+        End If
+
+        Return delay
+
+    End Function
+
+#End Region
+
+#End Region
+
+#Region "Variables"
+
+    Private callCount As Integer
+
+#End Region
+
+End Class

@@ -1,0 +1,597 @@
+Imports Microsoft.Win32
+Imports System.IO
+
+
+''' <summary>
+''' Reports cleanup candidates for one drive, first from well-known system locations and then from a
+''' walk of the whole drive. Items are passed to the base job through AddResult, which drops
+''' anything written to within the last seven days.
+''' </summary>
+Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
+    Private allowThumbsDb As Boolean
+    Private resultFields() As String
+    Public HasResult As Boolean
+    Private isInitialized As Boolean
+    Private rootPath As String
+    Private resultCount As Int32
+    Private MyLinkFile As ShellLink
+    Private MyTempFileExt As ArrayList
+
+
+    Sub New(ByVal rootFolder As String)
+        ' A trailing backslash is appended, and rootPath(0) is used everywhere as the drive
+        ' letter. For example "D:" becomes "D:\" and its drive letter is 'D'.
+        rootPath = rootFolder & "\"
+
+        resultFields = New String(3) {}
+
+        MyTempFileExt = New ArrayList
+        isInitialized = True
+        MyTempFileExt.Add("~*")
+        MyTempFileExt.Add("FOUND.00?")
+
+        allowThumbsDb = IsThumbsDbAllowed()
+    End Sub
+
+    Protected Overrides Sub Title()
+        ' System locations are scanned before the drive walk, so items found in both places are
+        ' reported twice.
+        If (OptionChecker.a("ScanForTempFiles")) Then
+            ScanSystemLocations()
+        End If
+        If Not ScanSettings.Options.k Then
+            CleanAll(rootPath)
+        End If
+    End Sub
+
+    Private Sub ScanSystemLocations()
+        Dim SystemTemp, LocalTemp As String
+
+        If OptionChecker.a("WbemLogs") Then
+            Dim WbemLogs As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\system32\wbem\logs"
+            ScanFolder(WbemLogs, "Wbem Log")
+        End If
+        If (OptionChecker.a("TempInternetFiles")) Then
+            ' The default of " " is returned when the value is missing. ScanFolder then skips it,
+            ' because a space never matches the drive letter.
+            Dim TempInternetFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Cache", " "), String)
+            ScanFolder(TempInternetFiles, "User Temp")
+
+            Dim InternetExplorerCache As String = DirectCast(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\Cache\Paths", "Directory", " "), String)
+            ScanFolder(InternetExplorerCache, Localizator.SG.Get(1115, "Internet Explorer", New Object() {}))
+        End If
+        If (OptionChecker.a("WindowsTemp")) Then
+            SystemTemp = System.Environment.GetEnvironmentVariable("SystemRoot") & "\temp"
+            ScanFolder(SystemTemp, Localizator.SG.Get(2194, "System Temp", New Object() {}))
+            ' When the system temp folder is on another drive, the usual Windows temp folder names
+            ' on the scanned drive are tried instead.
+            If SystemTemp(0) <> rootPath(0) Then
+                With Me
+                    .ScanFolder(rootPath(0) & ":\windows\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
+                    .ScanFolder(rootPath(0) & ":\winnt\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
+                    .ScanFolder(rootPath(0) & ":\win32\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
+                End With
+            End If
+        End If
+        If (OptionChecker.a("RootTemp")) Then
+            Dim RootTemp As String = rootPath(0) & ":\temp"
+            ScanFolder(RootTemp, Localizator.SG.Get(2195, "Root Temp", New Object() {}))
+        End If
+        If (OptionChecker.a("LocalTemp")) Then
+            Dim UserTemp As String = System.Environment.GetEnvironmentVariable("TEMP")
+            ScanFolder(UserTemp, Localizator.SG.Get(2196, "Temp", New Object() {}))
+        End If
+        If (OptionChecker.a("InternetCookies")) Then
+            Dim CookieFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Cookies", " "), String)
+            ScanFolder(CookieFiles, Localizator.SG.Get(2197, "Cookie", New Object() {}))
+        End If
+        If (OptionChecker.a("RecentFiles")) Then
+            Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", Localizator.SG.Get(2198, "Recent", New Object() {}), " "), String)
+            ScanFolder(RecentFiles, Localizator.SG.Get(2198, "Recent", New Object() {}))
+        End If
+        If (OptionChecker.a("LocalTemp")) Then
+            LocalTemp = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Local AppData", " "), String)
+            ' This avoids turning the " " default into " \Temp". A one-character value is passed
+            ' on unchanged and then skipped by ScanFolder.
+            If LocalTemp.Length > 1 Then
+                LocalTemp &= "\Temp"
+            End If
+            ScanFolder(LocalTemp, Localizator.SG.Get(2199, "Local Temp", New Object() {}))
+        End If
+        If (OptionChecker.a("DumpFiles")) Then
+            ScanDumpFiles()
+        End If
+
+    End Sub
+
+    Private Sub ScanDumpFiles()
+        Try
+            ' Dump files are scanned only when the scanned drive is the system drive. The drive
+            ' letters are compared as single characters and the comparison is case-sensitive.
+            If (rootPath(0) = System.Environment.GetEnvironmentVariable("SystemRoot")(0)) Then
+                Dim MemoryDumpFile As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\MEMORY.DMP"
+                Dim DumpFile As New FileInfo(MemoryDumpFile)
+                If DumpFile.Exists Then
+                    AddResult(True, MemoryDumpFile, DumpFile.Length.ToString, Localizator.SG.Get(2200, "Memory Dump", New Object() {}))
+                End If
+
+                Dim MinidumpDirectory As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\Minidump"
+                Dim DumpDir As New DirectoryInfo(MinidumpDirectory)
+                If (DumpDir.Exists) Then
+                    With DumpDir
+                        Dim DF As System.IO.FileInfo()
+                        DF = .GetFiles()
+                        Dim DumpFI As System.IO.FileInfo
+                        For i As Int32 = 0 To DF.Length - 1
+                            DumpFI = DF(i)
+                            SetStatus(DumpFI.FullName)
+                            ThrowIfStopped()
+                            AddResult(True, DumpFI.FullName, DumpFI.Length.ToString, Localizator.SG.Get(2201, "Memory Mini Dump", New Object() {}))
+                        Next
+
+                    End With
+
+                End If
+            End If
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+
+    End Sub
+
+
+    Private Sub ScanFolder(ByVal folderPath As String, ByVal description As String)
+        Try
+            ' Only folders on the scanned drive are read. An empty or Nothing path throws here,
+            ' and the error is caught and logged below.
+            If (folderPath(0) = rootPath(0)) Then
+                Dim CDir As New DirectoryInfo(folderPath)
+                If CDir.Exists Then
+                    Dim CFiles As System.IO.FileInfo()
+
+                    With CDir
+                        CFiles = .GetFiles()
+                        Dim CFI As System.IO.FileInfo
+                        For n As Int32 = 0 To CFiles.Length - 1
+                            CFI = CFiles(n)
+                            Try
+                                SetStatus(CFI.FullName)
+                                ThrowIfStopped()
+
+                                ' Only files directly in this folder are listed one by one. Each
+                                ' subfolder is reported once as a whole, with its total size.
+                                AddResult(True, CFI.FullName, CFI.Length.ToString, description & Localizator.SG.Get(2202, " File", New Object() {}))
+
+                            Catch ex As CancelledException
+                                Throw
+                            Catch ex As Exception
+                                ErrorLogger.c(ex)
+                            End Try
+
+                        Next
+                        Dim TDir As System.IO.DirectoryInfo()
+
+                        TDir = .GetDirectories()
+                        Dim CTI As System.IO.DirectoryInfo
+                        For n As Int32 = 0 To TDir.Length - 1
+                            CTI = TDir(n)
+
+                            AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                        Next
+
+                    End With
+                End If
+
+            End If
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+
+
+    End Sub
+    ''' <summary>
+    ''' Returns the total length in bytes of all files below DirInfo, at any depth. For example, a
+    ''' 100-byte file plus a subfolder holding a 50-byte file gives 150. Any access error is passed
+    ''' to the caller.
+    ''' </summary>
+    Public Overloads Shared Function AddChanged(ByVal DirInfo As DirectoryInfo) As Int64
+        AddChanged = 0
+        Dim FI As System.IO.FileInfo()
+        FI = DirInfo.GetFiles()
+        Dim FileInformation As System.IO.FileInfo
+        For n As Int32 = 0 To FI.Length - 1
+            FileInformation = FI(n)
+            AddChanged += FileInformation.Length()
+        Next
+        Dim TI As System.IO.DirectoryInfo()
+        TI = DirInfo.GetDirectories()
+        Dim DirectoryInformation As System.IO.DirectoryInfo
+        For n As Int32 = 0 To TI.Length - 1
+            DirectoryInformation = TI(n)
+            AddChanged += AddChanged(DirectoryInformation)
+        Next
+
+    End Function
+
+
+    Private Sub AddResult(ByVal IsFile As Boolean, ByVal ItemPath As String, ByVal Size As String, ByVal Description As String)
+        Try
+            If IsFile = True Then
+                Dim FileInfo As New System.IO.FileInfo(ItemPath)
+                Dim D As Date = FileInfo.LastWriteTime
+                ' Items written less than seven days ago are dropped. A file written 3 days ago
+                ' gives D+7 four days in the future, so it is skipped. A file written exactly 7
+                ' days ago is kept.
+                If D.AddDays(7) <= Date.Now Then
+                Else
+                    Return
+                End If
+            Else
+                Dim DirInfo As New System.IO.DirectoryInfo(ItemPath)
+                Dim D As Date = DirInfo.LastWriteTime
+                If D.AddDays(7) <= Date.Now Then
+                Else
+                    Return
+                End If
+
+            End If
+
+            ' HasResult is True only while a result is being built. It is set back to False at the
+            ' end of every call.
+            HasResult = True
+
+            ' This buffer is shared and is overwritten on every call.
+            resultFields(0) = ItemPath
+            resultFields(1) = Size
+            resultFields(2) = Description
+            resultFields(3) = FileSystemHelper.GetLastAccessTime(ItemPath)
+
+            ' Size must be a decimal integer string. Anything else makes Convert.ToInt64 throw,
+            ' and the item is logged and not reported.
+            Dim FI As New ScanResult(IsFile, ItemPath, Size, System.Convert.ToInt64(Size), Description, FileSystemHelper.GetLastAccessTime(ItemPath))
+
+            MyBase.AddChanged(FI)
+            resultCount += 1
+            ThrowIfStopped()
+        Catch ex As CancelledException
+            ' Cancellation is always passed up. All other errors only cost the current item.
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+        HasResult = False
+    End Sub
+
+
+    Private Function IsFileAllowed(ByVal filePath As String) As Boolean
+        IsFileAllowed = False
+        Dim IsSystem As Boolean
+        Dim IsReadOnly As Boolean
+        Try
+            Dim FileName As String = System.IO.Path.GetFileName(filePath).ToLower()
+            ' Names are compared in lower case. thumbs.db is accepted before any attribute checks,
+            ' because allowThumbsDb is always True.
+            If (FileName = "thumbs.db") Then
+                If allowThumbsDb Then
+                    Return True
+                End If
+            End If
+            ' These two names are always rejected, whatever the options are.
+            If (FileName = "data.bak") Then
+                Return False
+            ElseIf (FileName = "wpa.bak") Then
+                Return False
+            End If
+
+            IsSystem = FileSystemHelper.IsSystemFile(filePath)
+            IsReadOnly = FileSystemHelper.IsReadOnlyFile(filePath)
+            ' The four branches cover every combination of r and q, so one of them always returns.
+            ' If an attribute lookup throws, the result is False.
+            If ScanSettings.Options.r And Not ScanSettings.Options.q Then
+                If Not IsSystem Then
+                    IsFileAllowed = True
+                End If
+                Return IsFileAllowed
+            ElseIf Not ScanSettings.Options.r And ScanSettings.Options.q Then
+                If Not IsReadOnly Then
+                    IsFileAllowed = True
+                End If
+                Return IsFileAllowed
+            ElseIf ScanSettings.Options.r And ScanSettings.Options.q Then
+                If Not IsSystem And Not IsReadOnly Then
+                    IsFileAllowed = True
+                End If
+                Return IsFileAllowed
+            ElseIf Not ScanSettings.Options.r And Not ScanSettings.Options.q Then
+                Return True
+            End If
+            IsFileAllowed = False
+
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+    End Function
+
+    Private Function IsSafeFolder(ByVal folderPath As String) As Boolean
+        IsSafeFolder = False
+        Try
+            If FileSystemHelper.ShouldSkipFolder(folderPath) Then
+                Exit Function
+            ElseIf FileSystemHelper.IsHiddenFolder(folderPath) Then
+                Exit Function
+            ElseIf InStr(folderPath.ToLower, "documents and settings") <> 0 Then
+                Exit Function
+            ElseIf InStr(folderPath.ToLower, "windows") <> 0 Then
+                Exit Function
+            ElseIf InStr(folderPath.ToLower, "common files") <> 0 Then
+                Exit Function
+            ElseIf InStr(folderPath.ToLower, "microsoft office") <> 0 Then
+                Exit Function
+            End If
+            IsSafeFolder = True
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+    End Function
+    Private Function IsThumbsDbAllowed() As Boolean
+        Return True
+    End Function
+
+    Private Function IsBrokenLink(ByVal filePath As String) As Boolean
+        IsBrokenLink = False
+        Try
+            If (System.IO.Path.GetExtension(filePath).ToLower = ".lnk") Then
+                With Me
+                    .MyLinkFile = New ShellLink(filePath)
+                    ' A target whose file name starts with "_" is never reported as broken. An
+                    ' empty target throws here, and the result is False.
+                    If System.IO.Path.GetFileNameWithoutExtension(.MyLinkFile.b())(0) <> "_" Then
+                        If System.IO.File.Exists(.MyLinkFile.b()) Then
+                            Return False
+                        End If
+                        ' The target is tried again on the link's own drive. For example, a link
+                        ' on D: pointing to C:\app\x.exe also checks D:\app\x.exe.
+                        If System.IO.File.Exists(filePath(0) & .MyLinkFile.b().Remove(0, 1)) Then
+                            Return False
+                        End If
+                        IsBrokenLink = True
+                    End If
+                End With
+
+            End If
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+
+    End Function
+
+    Private Function MatchesCustomPattern(ByVal filePath As String) As Boolean
+        MatchesCustomPattern = False
+
+        If ScanSettings.Options.e.Count = 0 Then
+            Return False
+        End If
+        Try
+            For Each T As String In ScanSettings.Options.e
+                Try
+                    ' Both sides are lower-cased, so Like matches without regard to case. For
+                    ' example, the pattern "*.tmp" matches "A.TMP".
+                    If System.IO.Path.GetFileName(filePath).ToLower Like T.ToLower Then
+                        Return True
+                    End If
+                Catch ex As CancelledException
+                    Throw
+                Catch ex As Exception
+                    ErrorLogger.c(ex)
+                End Try
+            Next
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+            Return False
+        End Try
+    End Function
+
+    Private Function IsExcludedFolder(ByVal folderPath As String) As Boolean
+        IsExcludedFolder = False
+        Try
+            For Each T As String In ScanSettings.Options.p
+                Try
+                    ' Each exclusion is matched as a substring anywhere in the path. For example,
+                    ' "cache" excludes "C:\x\mycache\y".
+                    If (InStr(folderPath.ToLower, T.ToLower) > 0) Then
+                        Return True
+                    End If
+                Catch ex As CancelledException
+                    Throw
+                Catch ex As Exception
+                    ErrorLogger.c(ex)
+                End Try
+            Next
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+        If ScanSettings.Options.l Then
+            Try
+                ' Folders whose path contains the user temp path, or the Windows temp folder, are
+                ' excluded.
+                If InStr(folderPath.ToLower, System.IO.Path.GetTempPath.ToLower) > 0 OrElse InStr(folderPath.ToLower, (System.IO.Directory.GetParent(System.Environment.SystemDirectory).ToString & "\temp").ToLower) > 0 Then
+                    IsExcludedFolder = True
+                Else
+                    Return IsExcludedFolder
+                End If
+            Catch ex As CancelledException
+                Throw
+            Catch ex As Exception
+                ErrorLogger.c(ex)
+            End Try
+        End If
+    End Function
+
+    Private Function MatchesTempPattern(ByVal folderPath As String) As Boolean
+        MatchesTempPattern = False
+        Try
+            ' Only the last path segment is matched. "~*" matches names starting with "~", and
+            ' "FOUND.00?" matches "FOUND.00" followed by any one character.
+            For Each s As String In MyTempFileExt
+                Try
+                    If System.IO.Path.GetFileName(folderPath).ToLower Like s.ToLower Then
+                        Return True
+                    End If
+                Catch ex As CancelledException
+                    Throw
+                Catch ex As Exception
+                    ErrorLogger.c(ex)
+                End Try
+            Next
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+    End Function
+
+
+    Private Sub ScanFiles(ByVal folderPath As String)
+        Dim S As String
+        Try
+            Dim FilesArray As String() = System.IO.Directory.GetFiles(folderPath, "*.*")
+            For n As Int32 = 0 To FilesArray.Length - 1
+                S = FilesArray(n)
+                Try
+                    SetStatus(S)
+                    ThrowIfStopped()
+                    If (IsFileAllowed(S)) Then
+                        ' These checks are exclusive and run in order. A custom-pattern match
+                        ' wins, and when g is set the zero-byte check never runs.
+                        If (MatchesCustomPattern(S)) Then
+                            ' Remove(0,1) strips the dot from the extension, so "a.tmp" gives "TMP
+                            ' File". With no extension, Remove throws and the file is logged and
+                            ' skipped.
+                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.Remove(0, 1) & Localizator.SG.Get(2202, " File", New Object() {}))
+                        ElseIf (ScanSettings.Options.g) Then
+                            If (IsBrokenLink(S)) Then
+                                AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
+                            End If
+                        ElseIf (ScanSettings.Options.n) Then
+                            If CDbl(FileSystemHelper.GetFileSize(S)) = 0 Then
+                                ' A zero-byte file is skipped if "sendto" appears anywhere in its
+                                ' path.
+                                If InStr(S.ToLower, "sendto") = 0 Then
+                                    AddResult(True, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2206, "0 Byte file", New Object() {}))
+                                End If
+                            End If
+                        End If
+
+                        ThrowIfStopped()
+                    End If
+                Catch ex As CancelledException
+                    Throw
+                Catch ex As Exception
+                    ErrorLogger.c(ex)
+                End Try
+            Next
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+    End Sub
+
+    Private Sub ScanFolderTree(ByVal folderPath As String)
+        With Me
+            ScanFiles(folderPath)
+            .ScanSubfolders(folderPath)
+        End With
+    End Sub
+    Private Sub ScanSubfolders(ByVal folderPath As String)
+        Dim S As String
+        Try
+            Dim DirArray As String() = System.IO.Directory.GetDirectories(folderPath)
+            For n As Int32 = 0 To DirArray.Length - 1
+                S = DirArray(n)
+                Try
+                    ' Skip and exclusion checks come first, so an excluded folder is never
+                    ' reported or descended into.
+                    If FileSystemHelper.ShouldSkipFolder(S) Then
+                        GoTo NextFolder
+                    End If
+                    If IsExcludedFolder(S) Then
+                        GoTo NextFolder
+                    End If
+                    Try
+                        If ScanSettings.Options.m Then
+                            ' A folder matching a temp pattern is reported whole and is not
+                            ' descended into.
+                            If MatchesTempPattern(S) Then
+                                AddResult(False, S, FileSystemHelper.GetFolderSize(S), "Invalid folder")
+                                GoTo NextFolder
+                            End If
+                        End If
+                    Catch ex As CancelledException
+                        Throw
+                    Catch ex As Exception
+                        ErrorLogger.c(ex)
+                    End Try
+                    If ScanSettings.Options.i Then
+                        If IsSafeFolder(S) Then
+                            Try
+                                ' A folder counts as empty only when it has no files and no
+                                ' subfolders.
+                                If System.IO.Directory.GetFileSystemEntries(S).Length = 0 Then
+                                    AddResult(False, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2207, "Empty folder", New Object() {}))
+                                    GoTo NextFolder
+                                End If
+                            Catch ex As CancelledException
+                                Throw
+                            Catch ex As Exception
+                                ErrorLogger.c(ex)
+                            End Try
+                        End If
+                    End If
+
+                    ThrowIfStopped()
+                    ScanFiles(S)
+                    Me.ScanSubfolders(S)
+
+                Catch ex As CancelledException
+                    Throw
+                Catch ex As Exception
+                    ErrorLogger.c(ex)
+
+                End Try
+' Skipped folders also reach this point, so cancellation is checked once per folder on every path.
+NextFolder:
+                ThrowIfStopped()
+
+            Next
+
+        Catch ex As CancelledException
+            Throw
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+
+        End Try
+    End Sub
+
+    Public Sub CleanAll(ByVal rootFolder As String)
+        ' When e is empty, a tree walk needs g, i, m or n to be set, and h, j or l alone do not
+        ' start one. When e is Nothing, any of h, g, i, j, l, m or n starts the walk.
+        If (ScanSettings.Options.e IsNot Nothing AndAlso ScanSettings.Options.e.Count <> 0) OrElse ScanSettings.Options.h OrElse ScanSettings.Options.g OrElse ScanSettings.Options.i OrElse ScanSettings.Options.j OrElse ScanSettings.Options.l OrElse ScanSettings.Options.m OrElse ScanSettings.Options.n Then
+            If ScanSettings.Options.e Is Nothing OrElse ScanSettings.Options.e.Count > 0 OrElse ScanSettings.Options.g OrElse ScanSettings.Options.i OrElse ScanSettings.Options.m OrElse ScanSettings.Options.n Then
+                ScanFolderTree(rootFolder)
+            End If
+        End If
+
+    End Sub
+
+End Class

@@ -1,0 +1,182 @@
+Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
+    Implements IEventSource(Of T0), x
+
+    Protected UseThreadPool As Boolean
+    Private pKeepWorking As Boolean
+    ''' <summary>
+    ''' Thread, которым управляет Worker
+    ''' </summary>
+    Private WorkThread As Threading.Thread
+    Protected pStatus As String
+
+
+#Region "Events"
+
+    Private Event Finished As EventHandler
+    Private Event Received As EventHandler(Of T0)
+    Private Event StatusChanged As EventHandler
+
+    Public Sub AddStarted(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).AddChanged
+        AddHandler Finished, A_0
+    End Sub
+
+    Public Sub RemoveStarted(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).RemoveChanged
+        RemoveHandler Finished, A_0
+    End Sub
+
+    Public Sub AddReceived(ByVal A_0 As EventHandler(Of T0)) Implements IEventSource(Of T0).a
+        AddHandler Received, A_0
+    End Sub
+
+    Public Sub RemoveReceived(ByVal A_0 As EventHandler(Of T0)) Implements IEventSource(Of T0).b
+        RemoveHandler Received, A_0
+    End Sub
+
+    Public Sub AddChanged(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).AddStarted
+        AddHandler StatusChanged, A_0
+    End Sub
+
+    Public Sub RemoveChanged(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).RemoveStarted
+        RemoveHandler StatusChanged, A_0
+    End Sub
+
+#End Region
+
+
+#Region "Variables"
+
+    Public ReadOnly Property Status() As String
+        Get
+            Return pStatus
+        End Get
+    End Property
+
+    Private Function GetTitle() As String Implements IEventSource(Of T0).Title
+        Return Status
+    End Function
+
+    Protected Sub SetStatus(ByVal A_0 As String)
+        Try
+            ' Only the write is locked; StatusChanged is raised outside the lock, on the caller's
+            ' thread, and handler exceptions are logged, not rethrown.
+            SyncLock Me
+                pStatus = A_0
+            End SyncLock
+            RaiseEvent StatusChanged(Me, EventArgs.Empty)
+        Catch ex As Exception
+            ErrorLogger.c(ex)
+        End Try
+    End Sub
+
+#End Region
+
+
+#Region "Property"
+
+    ''' <summary>
+    ''' False runs the job on this thread and returns after Finished; True starts a background
+    ''' thread, or the pool when UseThreadPool is set. The flag is set first so an early
+    ''' ThrowIfStopped does not cancel.
+    ''' </summary>
+    Public Sub AddChanged(ByVal A_0 As Boolean) Implements IEventSource(Of T0).AddChanged
+        pKeepWorking = True
+        If Not A_0 Then
+            RunWorker(Nothing)
+        Else
+            If Not UseThreadPool Then
+                Dim workerThread As New Threading.Thread(AddressOf RunWorker)
+                ' A background thread does not keep the process alive on exit.
+                workerThread.IsBackground = True
+                workerThread.Priority = Threading.ThreadPriority.Normal
+                workerThread.Start()
+            Else
+                Threading.ThreadPool.QueueUserWorkItem(AddressOf RunWorker)
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Only clears the flag; the job stops at its next ThrowIfStopped call.
+    ''' </summary>
+    Public Sub RequestStop() Implements IEventSource(Of T0).Refresh
+        pKeepWorking = False
+    End Sub
+
+    Public ReadOnly Property IsRunning() As Boolean
+        Get
+            Return pKeepWorking
+        End Get
+    End Property
+
+    Private Function GetIsEnabled() As Boolean Implements IEventSource(Of T0).IsEnabled
+        Return IsRunning
+    End Function
+
+#End Region
+
+
+#Region "База"
+
+    Protected Sub RunWorker(ByVal A_0 As Object)
+
+        Try
+
+            ' A CancelledException gives "Done" when GetCancelled is true, else "Interrupted";
+            ' other exceptions leave the status unchanged.
+            WorkThread = System.Threading.Thread.CurrentThread
+
+            ft.b(Me)
+
+            Title()
+
+            SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+
+        Catch ex As CancelledException
+            If ex.GetCancelled() Then
+                SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+                Return
+            Else
+                SetStatus(Localizator.SG.Get(2182, "Interrupted"))
+                Return
+            End If
+
+        Finally
+
+            ' Runs on every exit, including the Returns above.
+            ft.a(Me)
+
+            WorkThread = Nothing
+            pKeepWorking = False
+
+            ' Raised last so handlers see IsRunning False and the final status; in async mode it
+            ' fires on the worker thread.
+            RaiseEvent Finished(Me, EventArgs.Empty)
+
+        End Try
+
+    End Sub
+
+    Protected MustOverride Sub Title()
+
+    ''' <summary>
+    ''' Jobs call this between steps; Sleep(0) yields the rest of the time slice.
+    ''' </summary>
+    Protected Sub ThrowIfStopped()
+        If Not pKeepWorking Then Throw New CancelledException
+
+        Threading.Thread.Sleep(0)
+    End Sub
+
+#End Region
+
+
+#Region "Receive"
+
+    Public Sub AddChanged(ByVal A_0 As T0)
+        RaiseEvent Received(Me, A_0)
+    End Sub
+
+#End Region
+
+
+End Class

@@ -1,0 +1,180 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Reflection;
+
+using System.Windows.Forms;
+using Localizator;
+
+/// <summary>
+/// Loads icons and images from one assembly's manifest resources and caches them by full resource
+/// name. Initialize must run first.
+/// </summary>
+public static class EmbeddedResources
+{
+    private static Assembly resourceAssembly;
+    private static string iconNamespace;
+    private static string imageNamespace;
+	    
+	    private static readonly Dictionary<string, Image> images = new Dictionary<string, Image>();
+	    private static readonly Dictionary<string, Icon> icons = new Dictionary<string, Icon>();
+
+	    /// <summary>
+	    /// A null imagePrefix makes LoadImage return null instead of throwing.
+	    /// </summary>
+	    public static void Initialize(Assembly assembly, string iconPrefix, string imagePrefix)
+	    {
+		    resourceAssembly = assembly;
+		    iconNamespace = iconPrefix;
+		    imageNamespace = imagePrefix;
+	    }
+
+	    public static Icon LoadIcon(string name)
+	    {
+		    try
+		    {
+			    // Resource names are prefix, a dot, then the name, so "Res" and "app.ico" look up
+			    // "Res.app.ico".
+			    string key = $"{iconNamespace}.{name}";
+			    Icon icon;
+                                // Cached icons are shared: every call with the same name returns
+                                // the same instance.
+                                if (!icons.TryGetValue(key, out icon))
+			    {
+				   var manifestResourceStream = resourceAssembly.GetManifestResourceStream(key);
+				    if (manifestResourceStream == null)
+				    {
+					    throw new Exception(SG.Get(2545, SG.Get(2545, "Icon ")) + name + SG.Get(2546, " not found."));
+				    }
+				    icon = new Icon(manifestResourceStream);
+				    manifestResourceStream.Close();
+				    icons[key] = icon;
+	
+			    }
+			    return icon;
+		    }
+		    catch (Exception innerException)
+		    {
+			    // Any failure, including an uninitialized assembly, comes back as the same
+			    // localized "not found" message with the cause attached.
+			    throw new Exception(SG.Get(2545, SG.Get(2545, "Icon ")) + name + SG.Get(2546, " not found."), innerException);
+		    }
+	    }
+
+	    public static Image LoadImage(string name)
+	    {
+		    try
+		    {
+			    Image image;
+			    // Without an image prefix, nothing is looked up or cached.
+			    if (imageNamespace == null)
+			    {
+				    image = null;
+
+			    }
+			    else
+			    {
+				    string key = $"{imageNamespace}.{name}";
+				    Image image2;
+				    if (!images.TryGetValue(key, out image2))
+				    {
+					    var manifestResourceStream = resourceAssembly.GetManifestResourceStream(key);
+					    if (manifestResourceStream == null)
+					    {
+						    throw new Exception(SG.Get(2547, SG.Get(2547, "Image ")) + name + SG.Get(2546, " not found."));
+					    }
+					    image2 = new Bitmap(manifestResourceStream);
+					    manifestResourceStream.Close();
+					    images[key] = image2;
+	
+				    }
+				    image = image2;
+	
+			    }
+			    return image;
+		    }
+		    catch (Exception innerException)
+		    {
+			    throw new Exception(SG.Get(2547, SG.Get(2547, "Image ")) + name + SG.Get(2546, " not found."), innerException);
+		    }
+
+
+	    }
+
+	    /// <summary>
+	    /// Components are truncated to int, so value must stay within 0..255 or FromArgb throws.
+	    /// Example: hue 90, saturation 1, value 255 gives sector 1 and fraction 0.5, so the colour
+	    /// is (127, 255, 0).
+	    /// </summary>
+	    public static Color HsvToColor(double hue, double saturation, double value)
+	    {
+		    double num = 0.0;
+		    double num2 = 0.0;
+		    double num3 = 0.0;
+		    double num4;
+		    double num5;
+		    double num6;
+		    if (saturation == 0.0)
+		    {
+			    num = value;
+			    num2 = value;
+			    num3 = value;
+
+		    }
+		    else
+		    {
+			    // Hue 360 wraps to 0 so the sector index stays 0 to 5.
+			    if (hue == 360.0)
+			    {
+				    hue = 0.0;
+
+			    }
+			    hue /= 60.0;
+			    int num7 = (int)hue;
+			    double num8 = hue - (double)num7;
+			    num4 = value * (1.0 - saturation);
+			    num5 = value * (1.0 - saturation * num8);
+			    num6 = value * (1.0 - saturation * (1.0 - num8));
+			    switch (num7)
+			    {
+			    case 0:
+				    num = value;
+				    num2 = num6;
+				    num3 = num4;
+
+				    break;
+			    case 1:
+				    num = num5;
+				    num2 = value;
+				    num3 = num4;
+
+				    break;
+			    case 2:
+				    num = num4;
+				    num2 = value;
+				    num3 = num6;
+
+				    break;
+			    case 3:
+				    num = num4;
+				    num2 = num5;
+				    num3 = value;
+
+				    break;
+			    case 4:
+				    num = num6;
+				    num2 = num4;
+				    num3 = value;
+
+				    break;
+			    case 5:
+				    num = value;
+				    num2 = num4;
+				    num3 = num5;
+
+				    break;
+			    }
+		    }
+		    return Color.FromArgb((int)num, (int)num2, (int)num3);
+	    }
+}
