@@ -9,7 +9,7 @@ public static class RemoteClient {
 		channel = new IpcClientChannel();
 		ChannelServices.RegisterChannel(channel, false);
 		var proxy = (RemoteExecuter)Activator.GetObject(typeof(RemoteExecuter), "ipc://HDDObserverRemListener/RemExecuter");
-		proxy.CreateRemoteTemperatureService();
+		proxy.OnChanged();
 	}
 
 }

@@ -21,7 +21,7 @@ public static class ServiceProxy {
 					return ServiceProxy._Service;
 				} catch (Exception ex) {
 					ServiceProxy._Disposed = true;
-					Logger.LogError("Lost connection to service. Application will now exit", ex);
+					ErrorLogger.LogError("Lost connection to service. Application will now exit", ex);
 					System.Windows.Forms.Application.Exit();
 					throw;
 				}

@@ -1,0 +1,69 @@
+#!/usr/bin/env bash
+# HDD Observer's one build script.
+#   ./build.sh test               installs what is missing, builds every project, runs every test
+#   ./build.sh run [switches...]  builds, then starts the program (under Xvfb when there is no display)
+set -euo pipefail
+cd "$(dirname "$0")"
+root=$(pwd)
+
+install_missing() {
+    local missing=()
+    command -v mono >/dev/null || missing+=(mono-devel)
+    [ -e /usr/lib/mono/4.5/System.Windows.Forms.dll ] || missing+=(libmono-system-windows-forms4.0-cil)
+    command -v xvfb-run >/dev/null || missing+=(xvfb)
+    command -v xauth >/dev/null || missing+=(xauth)
+    command -v gcc >/dev/null || missing+=(gcc)
+    if [ ${#missing[@]} -gt 0 ]; then
+        apt-get update -qq
+        DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null
+    fi
+}
+
+build() {
+    dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
+}
+
+run_tests() {
+    local runner total=0 failed=0 out line
+    runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -1)
+    export MONO_IOMAP=all MONO_REGISTRY_PATH
+    MONO_REGISTRY_PATH=$(mktemp -d)
+    for dll in tests/*/bin/Debug/*.Tests.dll; do
+        out=$(xvfb-run -a mono "$runner" "$dll" 2>&1) || true
+        echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
+        line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)
+        if [ -z "$line" ]; then
+            echo "$out" | tail -20
+            failed=$((failed + 1))
+            continue
+        fi
+        read -r t e f < <(echo "$line" | sed -E 's/Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+)/\1 \2 \3/')
+        total=$((total + t))
+        failed=$((failed + e + f))
+    done
+    rm -rf "$MONO_REGISTRY_PATH"
+    echo "$((total - failed)) passed, $failed failed"
+    [ "$failed" -eq 0 ]
+}
+
+case "${1:-test}" in
+    test)
+        install_missing
+        build
+        run_tests
+        ;;
+    run)
+        shift
+        install_missing
+        build
+        export MONO_IOMAP=all
+        if [ -z "${DISPLAY:-}" ]; then
+            exec xvfb-run -a mono bin/HDDObserver.exe "$@"
+        fi
+        exec mono bin/HDDObserver.exe "$@"
+        ;;
+    *)
+        echo "usage: $0 test | run [switches...]" >&2
+        exit 2
+        ;;
+esac
