@@ -6,7 +6,7 @@ public static class RemoteClient {
 	private static IpcClientChannel channel;
 
 	public static void InvokeRemoteExecuter() {
-		channel = new IpcClientChannel();
+		channel = new IpcClientChannel("HDDObserverRemClient", new BinaryClientFormatterSinkProvider());
 		ChannelServices.RegisterChannel(channel, false);
 		var proxy = (RemoteExecuter)Activator.GetObject(typeof(RemoteExecuter), "ipc://HDDObserverRemListener/RemExecuter");
 		proxy.OnChanged();

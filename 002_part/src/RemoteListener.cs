@@ -6,7 +6,7 @@ public static class RemoteListener {
 	private static IpcServerChannel channel;
 
 	public static void Start() {
-		channel = new IpcServerChannel("HDDObserverRemListener");
+		channel = new IpcServerChannel("HDDObserverRemListener", "HDDObserverRemListener");
 		ChannelServices.RegisterChannel(channel, false);
 		RemotingConfiguration.RegisterWellKnownServiceType(typeof(RemoteExecuter), "RemExecuter", WellKnownObjectMode.Singleton);
 	}
