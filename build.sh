@@ -20,6 +20,9 @@ install_missing() {
 }
 
 build() {
+    # stubs/win32: the stand-in Windows DLLs; Core copies it and its disk images beside the assemblies.
+    mkdir -p stubs/win32/bin
+    gcc -shared -fPIC -O2 -Wall -o stubs/win32/bin/libwin32.so stubs/win32/win32.c -ldl
     dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
 }
 
@@ -29,7 +32,8 @@ run_tests() {
     export MONO_IOMAP=all MONO_REGISTRY_PATH
     MONO_REGISTRY_PATH=$(mktemp -d)
     for dll in tests/*/bin/Debug/*.Tests.dll; do
-        out=$(xvfb-run -a mono "$runner" "$dll" 2>&1) || true
+        # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
+        out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
         line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)
         if [ -z "$line" ]; then

@@ -1,8 +1,9 @@
 using System;
+using HDDObserver.Implementation;
 
 /// <summary>
 /// The object the service publishes over IPC (ServiceHost) and the program reaches through
-/// ServiceProxy.
+/// ServiceProxy. It reads the drives with the service's SmartReader (ServiceHost.Reader).
 /// </summary>
 public class IRemoteService : MarshalByRefObject
 {
@@ -11,5 +12,15 @@ public class IRemoteService : MarshalByRefObject
     public void UpdateLastAccess()
     {
         LastAccess = DateTime.Now;
+    }
+
+    public int GetDriveCount()
+    {
+        return ServiceHost.Reader.DriveCount();
+    }
+
+    public SmartReader GetReader(int drive)
+    {
+        return ServiceHost.Reader.Read(drive);
     }
 }
