@@ -26,8 +26,11 @@ build() {
 run_tests() {
     local runner total=0 failed=0 out line
     runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -1)
-    export MONO_IOMAP=all MONO_REGISTRY_PATH
+    export MONO_IOMAP=all MONO_REGISTRY_PATH HOME XDG_CONFIG_HOME
     MONO_REGISTRY_PATH=$(mktemp -d)
+    # Mono keeps HKEY_CURRENT_USER under $HOME/.mono/registry and the app-data folder under
+    # $XDG_CONFIG_HOME: the tests get both in the temporary folder as well.
+    HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config
     for dll in tests/*/bin/Debug/*.Tests.dll; do
         out=$(xvfb-run -a mono "$runner" "$dll" 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true

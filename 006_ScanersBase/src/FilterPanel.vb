@@ -41,7 +41,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         _statusLabel = statusLabel
         _source = source
         _items = New List(Of T)()
-        AddHandler source.ItemAdded, AddressOf OnItemAdded
+        AddHandler source.onProgress, AddressOf OnItemAdded
         AddHandler source.Changed, AddressOf OnSourceChanged
         AddHandler source.Started, AddressOf OnSourceStarted
         _countLabel = New Label() With {.TextAlign = ContentAlignment.MiddleCenter}
@@ -92,8 +92,8 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         OnRefreshStarted()
         ' The drainer walks its own copy, so OnItemRemoved can shrink _items during the drain.
         Dim snapshot As New List(Of T)(_items.ToArray())
-        Dim drainer As New EventQueueDrainer(Of T)(snapshot)
-        AddHandler drainer.ItemProcessed, AddressOf OnItemRemoved
+        Dim drainer As IEventSource(Of T) = New EventQueueDrainer(Of T)(snapshot)
+        AddHandler drainer.onProgress, AddressOf OnItemRemoved
         ' The drainer's Started event marks completion and ends the refresh.
         AddHandler drainer.Started, AddressOf OnDrainFinished
         drainer.AddChanged(True)
@@ -105,7 +105,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
 
     Private Sub OnDrainFinished(ByVal sender As Object, ByVal e As EventArgs)
         _isRefreshing = False
-        RefreshFinishedEvent.Invoke(Me, Nothing)
+        RaiseEvent RefreshFinished(Me, Nothing)
     End Sub
 
     Private Sub OnItemRemoved(ByVal sender As Object, ByVal item As T)
@@ -143,7 +143,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
     End Sub
 
     Private Sub OnSourceChanged(ByVal sender As Object, ByVal e As EventArgs)
-        RefreshFinishedEvent.Invoke(Me, e)
+        RaiseEvent RefreshFinished(Me, e)
     End Sub
 
     Private Sub OnItemAdded(ByVal sender As Object, ByVal item As T)

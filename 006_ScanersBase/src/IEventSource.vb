@@ -3,8 +3,8 @@
 ''' </summary>
 Public Interface IEventSource(Of T As EventArgs)
 
-    ReadOnly Property Title() As String
-    ReadOnly Property IsEnabled() As Boolean
+    Function Title() As String
+    Function IsEnabled() As Boolean
 
     'events
     Event Changed As EventHandler

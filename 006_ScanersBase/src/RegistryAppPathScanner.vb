@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Public Class RegistryAppPathScanner
     Inherits RegistryConfigBase
 
-    Private pathsValid As Boolean
+    Private pathsValid As Boolean = True
 
     ''' <summary>
     ''' Returns an empty string if decoding fails, which callers treat like any other decoded name.

@@ -58,7 +58,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
 
     Public Sub Open() Implements IScanListItem.Validate
 
-        KeyValidator.a(pLocation, pProject)
+        KeyValidator.a(pLocation, pProject, pPath, pType)
 
         ' Each call adds a 50 ms pause, so validating 20 items takes at least one second.
         Threading.Thread.Sleep(50)

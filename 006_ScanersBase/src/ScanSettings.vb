@@ -4,9 +4,9 @@ Imports System.IO
 ''' Scan options live in one shared structure that the shared constructor loads on first use of the
 ''' class.
 ''' </summary>
-Public NotInheritable Class ScanSettings
+Partial Public NotInheritable Class ScanSettings
 
-    Structure ScanOptions
+    Partial Structure ScanOptions
         Dim ScanRegistryEntries As Boolean
         Dim ScanStartupEntries As Boolean
         Dim ScanUnusedFiles As Boolean

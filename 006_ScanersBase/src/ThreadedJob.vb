@@ -12,31 +12,31 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
 #Region "Events"
 
-    Private Event Finished As EventHandler
-    Private Event Received As EventHandler(Of T0)
-    Private Event StatusChanged As EventHandler
+    Private Event Finished As EventHandler Implements IEventSource(Of T0).Changed
+    Private Event Received As EventHandler(Of T0) Implements IEventSource(Of T0).onProgress
+    Private Event StatusChanged As EventHandler Implements IEventSource(Of T0).Started
 
-    Public Sub AddStarted(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).AddChanged
+    Public Sub AddStarted(ByVal A_0 As EventHandler)
         AddHandler Finished, A_0
     End Sub
 
-    Public Sub RemoveStarted(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).RemoveChanged
+    Public Sub RemoveStarted(ByVal A_0 As EventHandler)
         RemoveHandler Finished, A_0
     End Sub
 
-    Public Sub AddReceived(ByVal A_0 As EventHandler(Of T0)) Implements IEventSource(Of T0).a
+    Public Sub AddReceived(ByVal A_0 As EventHandler(Of T0))
         AddHandler Received, A_0
     End Sub
 
-    Public Sub RemoveReceived(ByVal A_0 As EventHandler(Of T0)) Implements IEventSource(Of T0).b
+    Public Sub RemoveReceived(ByVal A_0 As EventHandler(Of T0))
         RemoveHandler Received, A_0
     End Sub
 
-    Public Sub AddChanged(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).AddStarted
+    Public Sub AddChanged(ByVal A_0 As EventHandler)
         AddHandler StatusChanged, A_0
     End Sub
 
-    Public Sub RemoveChanged(ByVal A_0 As EventHandler) Implements IEventSource(Of T0).RemoveStarted
+    Public Sub RemoveChanged(ByVal A_0 As EventHandler)
         RemoveHandler StatusChanged, A_0
     End Sub
 

@@ -100,4 +100,13 @@ Public Class UnselectedItems
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Saves the shared instance, when one was made; the program calls this as it shuts down.
+    ''' </summary>
+    Public Shared Sub a()
+        If instance IsNot Nothing Then
+            instance.Save()
+        End If
+    End Sub
+
 End Class

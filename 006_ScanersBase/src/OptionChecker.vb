@@ -1,0 +1,15 @@
+''' <summary>
+''' The scan options, read from the program's settings (AppSettings). Every option is on until
+''' the user turns it off, except ScanQuick, which would skip the walk of the drive.
+''' </summary>
+Public NotInheritable Class OptionChecker
+
+    Public Shared Function a(ByVal key As String) As Boolean
+        Return AppSettings.a(key, key <> "ScanQuick")
+    End Function
+
+    Public Shared Function getBooleanSetting(ByVal key As String) As Boolean
+        Return a(key)
+    End Function
+
+End Class

@@ -1,0 +1,8 @@
+''' <summary>
+''' A registry finding as a checked entry with its key.
+''' </summary>
+Public Interface df
+    ReadOnly Property Name() As String
+    Property Checked() As Boolean
+    Function GetKey() As String
+End Interface
