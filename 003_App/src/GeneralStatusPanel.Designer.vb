@@ -32,9 +32,9 @@ Partial Public Class GeneralStatusPanel
         Me.generalStatusControl = New StatusMeter
         Me.panel1.SuspendLayout()
         MyBase.SuspendLayout()
-        Me.ab.Location = New Point(0, 0)
-        Me.ab.Size = New Size(528, 18)
-        Me.ab.Text = "General Status"
+        Me.header.Location = New Point(0, 0)
+        Me.header.Size = New Size(528, 18)
+        Me.header.Text = "General Status"
         Me.label10.AutoSize = True
         Me.label10.Font = New Drawing.Font("Microsoft Sans Serif", 8.25!, FontStyle.Bold, GraphicsUnit.Point, CByte(204))
         Me.label10.Location = New Point(9, 375)
@@ -153,21 +153,21 @@ Partial Public Class GeneralStatusPanel
         Me.activityTracker.Size = New Size(500, 50)
         Me.activityTracker.TabIndex = 45
         Me.activityTracker.SetSampleValue(0)
-        Me.generalStatusControl.b(False)
+        Me.generalStatusControl.ColorizeBackground = False
         Me.generalStatusControl.BackgroundImageLayout = ImageLayout.Stretch
         Me.generalStatusControl.ForeColor = Color.Black
         Me.generalStatusControl.Location = New Point(319, 368)
-        Me.generalStatusControl.c(False)
-        Me.generalStatusControl.a(100)
+        Me.generalStatusControl.ShowBorder = False
+        Me.generalStatusControl.MaxValue = 100
         Me.generalStatusControl.Name = "generalStatusControl"
         Me.generalStatusControl.Size = New Size(193, 22)
         Me.generalStatusControl.TabIndex = 35
         Me.generalStatusControl.TextAlign = ContentAlignment.MiddleCenter
-        Me.generalStatusControl.a("%")
-        Me.generalStatusControl.b(0)
-        Me.generalStatusControl.b(New EventHandler(AddressOf Me.OnStatusValueChanged))
+        Me.generalStatusControl.TextSuffix = "%"
+        Me.generalStatusControl.Value = 0
+        AddHandler Me.generalStatusControl.ValueChanged, AddressOf Me.OnStatusValueChanged
         MyBase.AutoScaleDimensions = New SizeF(6.0F, 13.0F)
-        MyBase.f("General Status")
+        MyBase.Caption = "General Status"
         MyBase.Controls.Add(Me.activityLabel)
         MyBase.Controls.Add(Me.activityTracker)
         MyBase.Controls.Add(Me.perfWarning)
@@ -202,7 +202,7 @@ Partial Public Class GeneralStatusPanel
         MyBase.Controls.SetChildIndex(Me.perfWarning, 0)
         MyBase.Controls.SetChildIndex(Me.activityTracker, 0)
         MyBase.Controls.SetChildIndex(Me.activityLabel, 0)
-        MyBase.Controls.SetChildIndex(Me.ab, 0)
+        MyBase.Controls.SetChildIndex(Me.header, 0)
         Me.panel1.ResumeLayout(False)
         MyBase.ResumeLayout(False)
         MyBase.PerformLayout()

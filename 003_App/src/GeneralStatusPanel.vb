@@ -8,19 +8,19 @@ Public Class GeneralStatusPanel
     Public Sub New()
         Me.InitializeComponent()
         Me.panel1.BackgroundImageLayout = ImageLayout.None
-        Me.panel1.BackgroundImage = GraphicsHelper.a("HDDO.general.png")
-        MyBase.a(GraphicsHelper.b("big_icos.general.ico"))
-        Me.v = False
-        DriveStatistics.b(New EventHandler(AddressOf Me.OnActivityChanged))
+        Me.panel1.BackgroundImage = EmbeddedResources.LoadImage("HDDO.general.png")
+        MyBase.Icon = EmbeddedResources.LoadIcon("big_icos.general.ico")
+        Me.HasBorder = False
+        AddHandler MeasurementTracker.ValueChanged, AddressOf Me.OnActivityChanged
         ' Temperature scale and alert rule changes are included because both alter text that
         ' UpdateDriveInfo renders.
-        EventBus.a().a(New EventCallback(AddressOf Me.RefreshFromData), New EventKind() {EventKind.DataUpdated, EventKind.DrivesChanged, EventKind.TempScaleChanged, EventKind.AlertRulesChanged})
+        EventBus.Instance().Subscribe(New EventCallback(AddressOf Me.RefreshFromData), New EventKind() {EventKind.SmartUpdated, EventKind.DrivesChanged, EventKind.TempScaleChanged, EventKind.AlertRulesChanged})
         AddHandler MyBase.HandleCreated, New EventHandler(AddressOf Me.GeneralStatusPanel_HandleCreated)
         Me.ApplyLocalization()
     End Sub
 
     Private Sub ApplyLocalization()
-        Me.ab.Text = Localizer.a(207, "General Status", New Object(-1) {})
+        Me.header.Text = Localizer.a(207, "General Status", New Object(-1) {})
         Me.label10.Text = String.Format("{0}:", Localizer.a(413, "Overall system status", New Object(-1) {}))
         Me.totalDrives.a(Localizer.a(401, "Total drives detected", New Object(-1) {}))
         Me.totalSmartDrives.a(Localizer.a(405, "Total SMART capable drives", New Object(-1) {}))
@@ -31,7 +31,7 @@ Public Class GeneralStatusPanel
         Me.healthWarning.a(Localizer.a(410, "HDD Health warning", New Object(-1) {}))
         Me.perfWarning.a(Localizer.a(411, "HDD Performance warning", New Object(-1) {}))
         Me.activityLabel.Text = Localizer.a(412, "Drives activity", New Object(-1) {})
-        MyBase.f(Localizer.a(207, "General Status", New Object(-1) {}))
+        MyBase.Caption = Localizer.a(207, "General Status", New Object(-1) {})
     End Sub
 
     Private Sub GeneralStatusPanel_HandleCreated(sender As Object, e As EventArgs)
@@ -40,13 +40,13 @@ Public Class GeneralStatusPanel
 
     Private Sub OnActivityChanged(sender As Object, e As EventArgs)
         ' A negative reading hides the graph and its label, and nothing here shows them again.
-        If DriveStatistics.a() < 0F Then
+        If MeasurementTracker.Value < 0F Then
             Me.activityTracker.Visible = False
             Me.activityLabel.Visible = False
             Return
         End If
         ' Fix truncates toward zero, so 37.9 is plotted as 37.
-        Me.activityTracker.SetSampleValue(CInt(Fix(DriveStatistics.a())))
+        Me.activityTracker.SetSampleValue(CInt(Fix(MeasurementTracker.Value)))
     End Sub
 
     Private Sub OnStatusValueChanged(sender As Object, e As EventArgs)
@@ -56,19 +56,19 @@ Public Class GeneralStatusPanel
     Private Sub UpdateStatusText()
         ' Checks go from the lowest bound up, so each band is half-open: below 20 Critical, 20 to
         ' under 30 Bad, under 50 Moderate, under 80 Good, otherwise Excellent.
-        If Me.generalStatusControl.d() < 20 Then
+        If Me.generalStatusControl.Value < 20 Then
             Me.generalStatusControl.Text = Localizer.a(505, "Critical", New Object(-1) {})
             Return
         End If
-        If Me.generalStatusControl.d() < 30 Then
+        If Me.generalStatusControl.Value < 30 Then
             Me.generalStatusControl.Text = Localizer.a(504, "Bad", New Object(-1) {})
             Return
         End If
-        If Me.generalStatusControl.d() < 50 Then
+        If Me.generalStatusControl.Value < 50 Then
             Me.generalStatusControl.Text = Localizer.a(503, "Moderate", New Object(-1) {})
             Return
         End If
-        If Me.generalStatusControl.d() < 80 Then
+        If Me.generalStatusControl.Value < 80 Then
             Me.generalStatusControl.Text = Localizer.a(502, "Good", New Object(-1) {})
             Return
         End If
@@ -77,45 +77,45 @@ Public Class GeneralStatusPanel
 
     Public Sub UpdateDriveInfo()
         ' A count of one takes the singular word, and zero or less shows "no drives".
-        If DriveStatistics.a > 0 Then
-            If DriveStatistics.a > 1 Then
-                Me.totalDrives.b(String.Format("{0} {1}", DriveStatistics.a, Localizer.a(403, "drives", New Object(-1) {})))
+        If MeasurementTracker.FirstCounter > 0 Then
+            If MeasurementTracker.FirstCounter > 1 Then
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalDrives.b(String.Format("{0} {1}", DriveStatistics.a, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
             Me.totalDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
-        If DriveStatistics.b > 0 Then
-            If DriveStatistics.b > 1 Then
-                Me.totalSmartDrives.b(String.Format("{0} {1}", DriveStatistics.b, Localizer.a(403, "drives", New Object(-1) {})))
+        If MeasurementTracker.SecondCounter > 0 Then
+            If MeasurementTracker.SecondCounter > 1 Then
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalSmartDrives.b(String.Format("{0} {1}", DriveStatistics.b, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
             Me.totalSmartDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
-        If DriveStatistics.b > 0 Then
-            Dim scale As TempScale = CType(AppSettings.a("CurrentTempScale", 1), TempScale)
-            Me.maxTemp.b(TempConverter.b(scale, DriveStatistics.c) & " " & TempConverter.a(scale))
-            Me.minPerf.b(DriveStatistics.e & " %")
-            Me.minHealth.b(DriveStatistics.d & " %")
-            Me.generalStatusControl.b(DriveStatistics.b())
+        If MeasurementTracker.SecondCounter > 0 Then
+            Dim scale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+            Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) & " " & TemperatureConverter.GetUnitSymbol(scale))
+            Me.minPerf.b(MeasurementTracker.FifthCounter & " %")
+            Me.minHealth.b(MeasurementTracker.FourthCounter & " %")
+            Me.generalStatusControl.Value = MeasurementTracker.ComputeAverage()
         Else
             Me.maxTemp.b("...")
             Me.minPerf.b("...")
             Me.minHealth.b("...")
-            Me.generalStatusControl.b(100)
+            Me.generalStatusControl.Value = 100
         End If
         ' Alert limits show even with no drives, in the same current scale as the temperature
         ' reading.
-        Dim alertScale As TempScale = CType(AppSettings.a("CurrentTempScale", 1), TempScale)
-        Dim tempLimit As String = TempConverter.b(alertScale, AlertMonitorRule.a("HddMOnTempAlert")) & " " & TempConverter.a(alertScale)
+        Dim alertScale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+        Dim tempLimit As String = TemperatureConverter.ConvertFromCelsius(alertScale, AlertSettings.GetThreshold("HddMOnTempAlert")) & " " & TemperatureConverter.GetUnitSymbol(alertScale)
         Me.tempWarning.b("> " & tempLimit)
-        Me.healthWarning.b("< " & AlertMonitorRule.a("HddMOnHealthAlert") & " %")
-        Me.perfWarning.b("< " & AlertMonitorRule.a("HddMOnPerfAlert") & " %")
+        Me.healthWarning.b("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")
+        Me.perfWarning.b("< " & AlertSettings.GetThreshold("HddMOnPerfAlert") & " %")
     End Sub
 
     Public Sub RefreshFromData(snapshot As DriveDataSnapshot) Implements IDriveDataListener.RefreshFromData

@@ -10,6 +10,6 @@ Public Class HealthPanel
     ''' Supplies the health image to the base indicator.
     ''' </summary>
     Protected Overrides Function LoadBackgroundImage() As Image
-        Return GraphicsHelper.a("HDDO.health.png")
+        Return EmbeddedResources.LoadImage("HDDO.health.png")
     End Function
 End Class

@@ -8,7 +8,7 @@ Public Class PerformanceIndicator
     ''' This runs from the base constructor, before this class's constructor body.
     ''' </summary>
     Protected Overrides Function LoadBackgroundImage() As Image
-        Return GraphicsHelper.LoadImage("HDDO.performance.png")
+        Return EmbeddedResources.LoadImage("HDDO.performance.png")
     End Function
 
 End Class

@@ -3,6 +3,7 @@
 ''' file was found.
 ''' </summary>
 Friend Class SystemTool
+  Inherits NamedItem
   Implements ITool
 
   Public Sub New(ByVal name As String, ByVal description As String, ByVal path As String, ByVal arguments As String, ByVal runInShell As Boolean)
@@ -42,6 +43,18 @@ Friend Class SystemTool
   Private Function ITool_d() As Icon Implements ITool.d
     Return Me.GetIcon()
   End Function
+
+  Public Overrides Function a() As String
+    Return Me.GetName()
+  End Function
+
+  Public Overrides Function b() As String
+    Return Me.GetDescription()
+  End Function
+
+  Public Overrides Sub c()
+    Me.RunTool()
+  End Sub
 
   ''' <summary>
   ''' Returns between 0 and 20 tools, only those whose file exists, sorted by name.

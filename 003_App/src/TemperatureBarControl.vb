@@ -4,7 +4,7 @@ Public Class TemperatureBarControl
         Me.InitializeComponent()
         Me._alarmEnabled = False
         ' Loaded once here and reused on every paint.
-        Me._barImage = GraphicsHelper.a("HDDO.tempbar.png")
+        Me._barImage = EmbeddedResources.LoadImage("HDDO.tempbar.png")
     End Sub
 
     Protected Overrides Sub PaintIndicator(ByVal sender As Object, ByVal e As PaintEventArgs)
@@ -21,14 +21,14 @@ Public Class TemperatureBarControl
         If Me._pressed Then
             ' The scale setting is read on each paint, default 1, so a changed scale shows on the
             ' next repaint.
-            Dim u As TempScale = CType(AppSettings.a("CurrentTempScale", 1), TempScale)
-            Dim s As String = TempConverter.b(u, CDbl(Me._criticalValue)) & " " & TempConverter.a(u)
+            Dim u As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+            Dim s As String = TemperatureConverter.ConvertFromCelsius(u, CDbl(Me._criticalValue)) & " " & TemperatureConverter.GetUnitSymbol(u)
             g.DrawString(Localizer.a(604, "Critical value", New Object() {}) & ": " & s, Me.Font, p.Brush, 0.0!, 0.0!)
         End If
     End Sub
 
     Protected Overrides Function LoadBackgroundImage() As Image
-        Return GraphicsHelper.a("HDDO.temperature.png")
+        Return EmbeddedResources.LoadImage("HDDO.temperature.png")
     End Function
 
     Public Shadows Sub ValueToPixel(ByVal value As Integer)
@@ -39,7 +39,7 @@ Public Class TemperatureBarControl
     Protected Overrides Sub PushValue()
         ' Without a controller the value is only stored.
         If Not Me._controller Is Nothing Then
-            Me._controller.a(Me._pendingValue)
+            Me._controller.SetPercent(Me._pendingValue)
             Me.UpdateAlarm()
         End If
     End Sub

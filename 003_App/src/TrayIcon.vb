@@ -21,7 +21,7 @@ Public Class TrayIcon
     Private amountOfDirtySectorsIsVisible As Boolean = True
 
     Public Sub New()
-        EventBus.Instance.Subscribe(New EventCallback(AddressOf OnSettingsChanged), New EventKind() {EventKind.SettingsChanged})
+        EventBus.Instance.Subscribe(New EventCallback(AddressOf OnMonitoringToggled), New EventKind() {EventKind.MonitoringToggled})
     End Sub
 
     Public Sub Show(ByVal menu As ContextMenuStrip)
@@ -49,7 +49,7 @@ Public Class TrayIcon
                 Dim handle As IntPtr
                 Dim generatedIcon As Icon
 
-                Using background As Bitmap = GraphicsHelper.LoadIcon("tray_background.png")
+                Using background As New Bitmap(EmbeddedResources.LoadImage("tray_background.png"))
 
                     Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background)
 
@@ -181,8 +181,8 @@ Public Class TrayIcon
         End If
     End Sub
 
-    Public Sub OnSettingsChanged(ByVal data As DriveDataSnapshot)
-        If data.Kind = EventKind.SettingsChanged Then
+    Public Sub OnMonitoringToggled(ByVal data As DriveDataSnapshot)
+        If data.Kind = EventKind.MonitoringToggled Then
             Me.hasDirtySectors = CBool(data.Value)
             Me.UpdateIcon()
         End If

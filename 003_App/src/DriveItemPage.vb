@@ -1,0 +1,66 @@
+''' <summary>
+''' The page of one physical drive: its performance, health and temperature indicators (each can
+''' show its own tray icon) and a box for each of its logical drives. The indicators' critical
+''' values are kept per drive (SaveState).
+''' </summary>
+Public Class DriveItemPage
+    Inherits PanelBase
+
+    Public ReadOnly Drive As DriveSnapshot
+    Private ReadOnly performance As New PerformanceIndicator()
+    Private ReadOnly health As New HealthPanel()
+    Private ReadOnly temperature As New TemperatureBarControl()
+    Private ReadOnly logicalDrives As New List(Of DiskDriveControl)
+
+    Public Sub New(ByVal drive As DriveSnapshot)
+        Me.Drive = drive
+        Caption = drive.GetName()
+        CaptionText = Caption
+        Icon = EmbeddedResources.LoadIcon("big_icos.hdd.ico")
+
+        Dim y As Integer = header.Bottom + 8
+        For Each indicator As IndicatorControl In New IndicatorControl() {performance, health, temperature}
+            indicator.Location = New Point(8, y)
+            Controls.Add(indicator)
+            y += indicator.Height + 8
+        Next
+        performance.Initialize(Key("Performance"), Color.GreenYellow)
+        health.Initialize(Key("Health"), Color.GreenYellow)
+        temperature.Initialize(Key("Temperature"), Color.GreenYellow)
+        performance.CriticalValue = AppSettings.a(Key("Performance") & "Critical", AlertSettings.GetThreshold("HddMOnPerfAlert"))
+        health.CriticalValue = AppSettings.a(Key("Health") & "Critical", AlertSettings.GetThreshold("HddMOnHealthAlert"))
+        temperature.CriticalValue = AppSettings.a(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
+        performance.Value = CInt(drive.h)
+        health.Value = CInt(drive.g)
+        temperature.ValueToPixel(drive.e)
+        temperature.Value = drive.e
+
+        y = header.Bottom + 8
+        For Each logicalDrive As HDDObserver.Implementation.CS.DiskDrive In drive.GetDrives()
+            Dim box As New DiskDriveControl(logicalDrive)
+            box.Location = New Point(Width - box.Width - 8, y)
+            box.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+            box.UpdateDisplay()
+            Controls.Add(box)
+            logicalDrives.Add(box)
+            y += box.Height + 8
+        Next
+    End Sub
+
+    Private Function Key(ByVal indicator As String) As String
+        Return Drive.GetName() & " " & indicator
+    End Function
+
+    ''' <summary>
+    ''' Whether any of the drive's indicators shows its tray icon.
+    ''' </summary>
+    Public Function ShowsTrayIcon() As Boolean
+        Return performance.Available OrElse health.Available OrElse temperature.Available
+    End Function
+
+    Public Sub SaveState()
+        AppSettings.a(Key("Performance") & "Critical", performance.CriticalValue.ToString())
+        AppSettings.a(Key("Health") & "Critical", health.CriticalValue.ToString())
+        AppSettings.a(Key("Temperature") & "Critical", temperature.CriticalValue.ToString())
+    End Sub
+End Class
