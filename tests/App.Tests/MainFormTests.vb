@@ -77,6 +77,38 @@ Public Class MainFormTests
         Assert.False(AppState.IsExiting())
     End Sub
 
+    Private Function Entries(ByVal parent As Control) As List(Of Label)
+        Dim found As New List(Of Label)
+        For Each child As Control In parent.Controls
+            If TypeOf child Is Label Then found.Add(CType(child, Label))
+            found.AddRange(Entries(child))
+        Next
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub MessagePanelShowsNoticesWithTheirLinksAndKeepsThem()
+        Dim panel As MessagePanel = Field(Of MessagePanel)("systemMessagePanel")
+        Dim ran As Boolean = False
+        NoticeBoard.Add(New ActionNotice("TestAlert", NoticeSeverity.Critical, "Test Alert", "text", "Go there", Sub() ran = True))
+        form.ShowWindow()
+        Application.DoEvents()
+        Dim link As LinkLabel = Entries(panel).OfType(Of LinkLabel)().Single(Function(l) l.Text = "Go there")
+        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(link, New Object() {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+        Assert.True(ran)
+
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "hddo-" & Guid.NewGuid().ToString("N"), "Messages.xml")
+        panel.SaveMessages(file)
+        NoticeBoard.Remove("TestAlert")
+        Using later As New MessagePanel()
+            later.LoadMessages(file)
+            later.WriteMessage()
+            Assert.Contains("Test Alert", Entries(later).Select(Function(l) l.Text))
+        End Using
+        IO.Directory.Delete(IO.Path.GetDirectoryName(file), True)
+    End Sub
+
     <Fact>
     Public Sub ToggleMonitoringPublishesTheNewState()
         Dim published As New List(Of Object)
