@@ -48,11 +48,11 @@ Friend Class SystemTool
     Return Me.GetName()
   End Function
 
-  Public Overrides Function b() As String
+  Public Overrides Function Describe() As String
     Return Me.GetDescription()
   End Function
 
-  Public Overrides Sub c()
+  Public Overrides Sub Run()
     Me.RunTool()
   End Sub
 

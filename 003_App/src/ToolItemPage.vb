@@ -37,11 +37,11 @@ Public Class ToolItemPage
 
     Private Sub ToolSelected(ByVal sender As Object, ByVal e As EventArgs)
         If toolList.SelectedItems.Count = 0 Then Return
-        descriptionLabel.Text = DirectCast(toolList.SelectedItems(0).Tag, NamedItem).b()
+        descriptionLabel.Text = DirectCast(toolList.SelectedItems(0).Tag, NamedItem).Describe()
     End Sub
 
     Private Sub ToolActivated(ByVal sender As Object, ByVal e As EventArgs)
         If toolList.SelectedItems.Count = 0 Then Return
-        DirectCast(toolList.SelectedItems(0).Tag, NamedItem).c()
+        DirectCast(toolList.SelectedItems(0).Tag, NamedItem).Run()
     End Sub
 End Class
