@@ -21,6 +21,17 @@ install_missing() {
 
 build() {
     dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
+    build_stubs
+}
+
+# Native stand-ins, built beside the program and beside each test assembly that loads Core.
+build_stubs() {
+    local dir
+    mkdir -p bin
+    gcc -shared -fPIC -O2 -Wall -o bin/libdefragengine.so stubs/defrag/defragengine.c
+    for dir in tests/*/bin/Debug; do
+        if [ -e "$dir/HDDObserver.Core.dll" ]; then cp bin/libdefragengine.so "$dir/"; fi
+    done
 }
 
 run_tests() {
@@ -29,7 +40,7 @@ run_tests() {
     export MONO_IOMAP=all MONO_REGISTRY_PATH
     MONO_REGISTRY_PATH=$(mktemp -d)
     for dll in tests/*/bin/Debug/*.Tests.dll; do
-        out=$(xvfb-run -a mono "$runner" "$dll" 2>&1) || true
+        out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
         line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)
         if [ -z "$line" ]; then

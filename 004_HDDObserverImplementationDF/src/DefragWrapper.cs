@@ -74,6 +74,46 @@ namespace HDDObserver.Implementation.DF
 				return *(int*) nativeStruct;
 			}
 		}
+
+		public ulong StepDone
+		{
+			get
+			{
+				return *(uint*) ((byte*) nativeStruct + DefragWrapper.StepDoneOffset);
+			}
+		}
+
+		public ulong StepTodo
+		{
+			get
+			{
+				return *(uint*) ((byte*) nativeStruct + DefragWrapper.StepTodoOffset);
+			}
+		}
+
+		public ulong CountFragmentedClusters
+		{
+			get
+			{
+				return *(uint*) ((byte*) nativeStruct + DefragWrapper.FragmentedOffset);
+			}
+		}
+
+		public ulong CountAllClusters
+		{
+			get
+			{
+				return *(uint*) ((byte*) nativeStruct + DefragWrapper.ClustersOffset);
+			}
+		}
+
+		public string MountPoint
+		{
+			get
+			{
+				return Marshal.PtrToStringUni((System.IntPtr) ((byte*) nativeStruct + DefragWrapper.DriveOffset));
+			}
+		}
 	}
 
 

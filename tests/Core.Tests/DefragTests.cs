@@ -1,0 +1,55 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using HDDObserver.Implementation.DF;
+using Xunit;
+
+public class DefragWrapperTests : IDisposable
+{
+    private readonly string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+
+    public DefragWrapperTests()
+    {
+        Directory.CreateDirectory(Path.Combine(folder, "sub"));
+        File.WriteAllText(Path.Combine(folder, "a.txt"), "a");
+        File.WriteAllText(Path.Combine(folder, "sub", "b.txt"), new string('b', 100));
+        File.WriteAllBytes(Path.Combine(folder, "empty"), new byte[0]);
+        // A byte, a hole of 1 MiB, a byte: two extents, so a fragmented file.
+        using (FileStream sparse = File.Create(Path.Combine(folder, "sparse.bin")))
+        {
+            sparse.WriteByte(1);
+            sparse.Seek(1 << 20, SeekOrigin.Begin);
+            sparse.WriteByte(1);
+        }
+    }
+
+    public void Dispose()
+    {
+        Directory.Delete(folder, true);
+    }
+
+    private class RecordingWrapper : DefragWrapper
+    {
+        public DefragData Status;
+        public int Analyzed;
+
+        protected override void OnShowStatus(DefragData data) { Status = data; }
+        protected override void OnShowAnalyze(DefragData data, DefragItem item) { Analyzed++; }
+    }
+
+    [Fact]
+    public void AnalysisOfAFolderReportsItsClusters()
+    {
+        RecordingWrapper wrapper = new RecordingWrapper();
+        Assert.Equal(0, wrapper.Run(folder, DefragWrapper.AnalyzeMode, 100, 0));
+        Assert.Equal(folder, wrapper.currentDrive);
+        Assert.Equal(folder, wrapper.Status.MountPoint);
+        // a.txt and b.txt take a cluster each; the sparse file's clusters are the fragmented ones.
+        Assert.True(wrapper.fragmentedClusters > 0);
+        Assert.Equal(2u, wrapper.ClustersCount - (uint) wrapper.fragmentedClusters);
+        Assert.Equal(wrapper.ClustersCount, wrapper.Status.CountAllClusters);
+        Assert.Equal((ulong) wrapper.fragmentedClusters, wrapper.Status.CountFragmentedClusters);
+        Assert.Equal(wrapper.Status.StepTodo, wrapper.Status.StepDone);
+        Assert.Equal(1, wrapper.Analyzed);
+    }
+}
