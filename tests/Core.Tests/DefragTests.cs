@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Threading;
 using HDDObserver.Implementation.DF;
 using Xunit;
 
@@ -51,5 +52,63 @@ public class DefragWrapperTests : IDisposable
         Assert.Equal((ulong) wrapper.fragmentedClusters, wrapper.Status.CountFragmentedClusters);
         Assert.Equal(wrapper.Status.StepTodo, wrapper.Status.StepDone);
         Assert.Equal(1, wrapper.Analyzed);
+    }
+}
+
+public class DefragManagerTests : IDisposable
+{
+    private const string TimeKey = "Disk/DefragTime";
+    private readonly string first = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+    private readonly string second = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+    private readonly List<string> order = new List<string>();
+    private readonly ManualResetEvent done = new ManualResetEvent(false);
+
+    public DefragManagerTests()
+    {
+        foreach (string folder in new[] { first, second })
+        {
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, "a.txt"), "a");
+        }
+        AppSettings.a(TimeKey, "");
+    }
+
+    public void Dispose()
+    {
+        Directory.Delete(first, true);
+        Directory.Delete(second, true);
+    }
+
+    private void RunBoth(EventHandler<DiskEventArgs> started)
+    {
+        EventHandler<DiskEventArgs> finished = (s, e) => order.Add("end " + e.a.a);
+        EventHandler allDone = (s, e) => done.Set();
+        DefragManager manager = DefragManager.a();
+        manager.c(started);
+        manager.d(finished);
+        manager.a(allDone);
+        manager.a(new[] { new DefragJob(first, JobPriority.Normal, 0.1, 50), new DefragJob(second, JobPriority.Normal, 0.1, 50) });
+        Assert.True(done.WaitOne(30000));
+        manager.a(started);
+        manager.b(finished);
+        manager.b(allDone);
+        Assert.False(manager.b());
+    }
+
+    [Fact]
+    public void RunsQueuedJobsOneAfterAnother()
+    {
+        RunBoth((s, e) => order.Add("start " + e.a.a));
+        Assert.Equal(new[] { "start " + first, "end " + first, "start " + second, "end " + second }, order);
+        Assert.NotEqual(DateTime.MinValue, AppSettings.a(TimeKey, DateTime.MinValue));
+    }
+
+    [Fact]
+    public void StopDropsTheQueueAndStopsTheRunningAnalysis()
+    {
+        RunBoth((s, e) => { order.Add("start " + e.a.a); DefragManager.a().a(false); });
+        Assert.Equal(new[] { "start " + first, "end " + first }, order);
+        // A stopped analysis is not recorded as done.
+        Assert.Equal(DateTime.MinValue, AppSettings.a(TimeKey, DateTime.MinValue));
     }
 }
