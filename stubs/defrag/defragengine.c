@@ -88,7 +88,6 @@ static uint64_t fragments_of(int fd, struct run *r, int draw)
         memset(&u.map, 0, sizeof u.map);
         u.map.fm_start = start;
         u.map.fm_length = FIEMAP_MAX_OFFSET - start;
-        u.map.fm_flags = FIEMAP_FLAG_SYNC;
         u.map.fm_extent_count = 32;
         if (ioctl(fd, FS_IOC_FIEMAP, &u.map) < 0)
             return 1;
