@@ -20,26 +20,25 @@ install_missing() {
 }
 
 build() {
+    # stubs/win32: the stand-in Windows DLLs; Core copies it and its disk images beside the assemblies.
+    mkdir -p stubs/win32/bin
+    gcc -shared -fPIC -O2 -Wall -o stubs/win32/bin/libwin32.so stubs/win32/win32.c -ldl
+    # stubs/defrag: the stand-in defragmentation engine; Core copies it beside the assemblies.
+    mkdir -p stubs/defrag/bin
+    gcc -shared -fPIC -O2 -Wall -o stubs/defrag/bin/libdefragengine.so stubs/defrag/defragengine.c
     dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
-    build_stubs
-}
-
-# Native stand-ins, built beside the program and beside each test assembly that loads Core.
-build_stubs() {
-    local dir
-    mkdir -p bin
-    gcc -shared -fPIC -O2 -Wall -o bin/libdefragengine.so stubs/defrag/defragengine.c
-    for dir in tests/*/bin/Debug; do
-        if [ -e "$dir/HDDObserver.Core.dll" ]; then cp bin/libdefragengine.so "$dir/"; fi
-    done
 }
 
 run_tests() {
     local runner total=0 failed=0 out line
     runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -1)
-    export MONO_IOMAP=all MONO_REGISTRY_PATH
+    export MONO_IOMAP=all MONO_REGISTRY_PATH HOME XDG_CONFIG_HOME
     MONO_REGISTRY_PATH=$(mktemp -d)
+    # Mono keeps HKEY_CURRENT_USER under $HOME/.mono/registry and the app-data folder under
+    # $XDG_CONFIG_HOME: the tests get both in the temporary folder as well.
+    HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config
     for dll in tests/*/bin/Debug/*.Tests.dll; do
+        # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
         out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
         line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)

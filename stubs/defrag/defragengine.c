@@ -1,6 +1,6 @@
 /*
  * Stand-in for the native defragmentation engine behind DefragWrapper (004), which is not in the
- * repo. build.sh compiles it into libdefragengine.so beside the assemblies that call it.
+ * repo. build.sh compiles it into stubs/defrag/bin/libdefragengine.so; Core copies it beside the assemblies.
  *
  * It walks the files of one volume below the folder it is given (a drive such as "C:\" is taken as
  * "/", as MONO_IOMAP takes it), counts each file's clusters (file size / cluster size from statvfs)
