@@ -13,6 +13,8 @@ install_missing() {
     command -v xvfb-run >/dev/null || missing+=(xvfb)
     command -v xauth >/dev/null || missing+=(xauth)
     command -v gcc >/dev/null || missing+=(gcc)
+    # libXss.so.1: stubs/win32 opens it at run time for the user's idle time.
+    dpkg -s libxss1 >/dev/null 2>&1 || missing+=(libxss1)
     if [ ${#missing[@]} -gt 0 ]; then
         apt-get update -qq
         DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null

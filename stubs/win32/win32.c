@@ -10,15 +10,21 @@
  * each, and answers SMART_GET_VERSION and SMART_RCV_DRIVE_DATA. Any other \\.\ name is a volume
  * that sits on the first drive (IOCTL_STORAGE_GET_DEVICE_NUMBER gives device 0).
  * Failures set errno to the Win32 error code, which Mono hands to Marshal.GetLastWin32Error.
+ *
+ * kernel32 SetProcessWorkingSetSize, user32 GetLastInputInfo and DestroyIcon, shell32 SHGetFileInfo:
+ * each says below what it does on Linux.
  */
 #define _GNU_SOURCE
 #include <dlfcn.h>
 #include <errno.h>
 #include <libgen.h>
 #include <limits.h>
+#include <pthread.h>
+#include <malloc.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <string.h>
+#include <time.h>
 #include <unistd.h>
 
 typedef int BOOL;
@@ -30,7 +36,10 @@ typedef const uint16_t *LPCWSTR;
 #define ERROR_INVALID_FUNCTION 1
 #define ERROR_FILE_NOT_FOUND 2
 #define ERROR_INVALID_HANDLE 6
+#define ERROR_NOT_SUPPORTED 50
 #define ERROR_INSUFFICIENT_BUFFER 122
+#define ERROR_MOD_NOT_FOUND 126
+#define ERROR_INVALID_CURSOR_HANDLE 1402
 
 /* ---------------------------------------------------------------- kernel32: drive devices */
 
@@ -148,4 +157,118 @@ BOOL DeviceIoControl(HANDLE device, DWORD code, void *input, DWORD input_size, v
 BOOL CloseHandle(HANDLE handle)
 {
     return 1;
+}
+
+/* ---------------------------------------------------------------- kernel32: memory */
+
+/* ReleaseResourcesTask asks with -1, -1 to trim the working set as far as it goes (dm.cs declares
+ * the sizes as int, so they come as int). Linux sets no working-set limits; what it can trim is
+ * the C heap: malloc_trim hands its free pages back to the system. The trim is of this process,
+ * the only one the program names. */
+BOOL SetProcessWorkingSetSize(HANDLE process, int minimum, int maximum)
+{
+    if (minimum != -1 || maximum != -1) {
+        errno = ERROR_NOT_SUPPORTED;
+        return 0;
+    }
+    malloc_trim(0);
+    return 1;
+}
+
+/* ---------------------------------------------------------------- user32: idle time, icons */
+
+typedef struct {
+    DWORD cbSize;
+    DWORD dwTime;
+} LASTINPUTINFO;
+
+/* XScreenSaverInfo of the XScreenSaver extension; idle is milliseconds since the last input. */
+typedef struct {
+    unsigned long window;
+    int state, kind;
+    unsigned long til_or_since, idle, event_mask;
+} XScreenSaverInfo;
+
+/* A library opened here stays loaded (RTLD_NODELETE), so its symbols outlive dlclose. */
+static void *x_symbol(const char *library, const char *name)
+{
+    void *handle = dlopen(library, RTLD_LAZY | RTLD_NODELETE), *symbol;
+    if (handle == NULL)
+        return NULL;
+    symbol = dlsym(handle, name);
+    dlclose(handle);
+    return symbol;
+}
+
+/* dwTime is the tick count of the last input: now minus X's idle time, on the clock of Mono's
+ * Environment.TickCount (CLOCK_MONOTONIC_COARSE in milliseconds), so that TickCount - dwTime is
+ * the idle time. libX11 and libXss are opened at run time; without a display or the extension
+ * the call fails, as on Windows. The display stays open: an X server that loses its last client
+ * resets, and its idle time with it. */
+BOOL GetLastInputInfo(LASTINPUTINFO *info)
+{
+    static pthread_mutex_t lock = PTHREAD_MUTEX_INITIALIZER;
+    static void *display;
+    void *(*open_display)(const char *) = x_symbol("libX11.so.6", "XOpenDisplay");
+    unsigned long (*root_window)(void *) = x_symbol("libX11.so.6", "XDefaultRootWindow");
+    int (*x_free)(void *) = x_symbol("libX11.so.6", "XFree");
+    int (*query_extension)(void *, int *, int *) = x_symbol("libXss.so.1", "XScreenSaverQueryExtension");
+    XScreenSaverInfo *(*alloc_info)(void) = x_symbol("libXss.so.1", "XScreenSaverAllocInfo");
+    int (*query_info)(void *, unsigned long, XScreenSaverInfo *) = x_symbol("libXss.so.1", "XScreenSaverQueryInfo");
+    XScreenSaverInfo *saver = NULL;
+    struct timespec now;
+    int event_base, error_base, queried = 0;
+    if (open_display == NULL || query_info == NULL) {
+        errno = ERROR_MOD_NOT_FOUND;
+        return 0;
+    }
+    pthread_mutex_lock(&lock);
+    if (display == NULL)
+        display = open_display(NULL);
+    if (display != NULL && query_extension(display, &event_base, &error_base))
+        saver = alloc_info();
+    if (saver != NULL && query_info(display, root_window(display), saver)) {
+        clock_gettime(CLOCK_MONOTONIC_COARSE, &now);
+        info->dwTime = (DWORD)(now.tv_sec * 1000 + now.tv_nsec / 1000000 - (long)saver->idle);
+        queried = 1;
+    }
+    pthread_mutex_unlock(&lock);
+    if (saver != NULL)
+        x_free(saver);
+    if (!queried)
+        errno = ERROR_NOT_SUPPORTED;
+    return queried;
+}
+
+/* Under Mono an HICON is what Bitmap.GetHicon gives: libgdiplus's GdipCreateHICONFromBitmap, a
+ * copy of the bitmap that libgdiplus allocated. Mono never frees it off Windows (Icon.Dispose
+ * destroys the handle only on Windows; Icon.FromHandle keeps its own copy from Bitmap.FromHicon,
+ * and the X11 tray never reads the handle), so destroying the icon disposes that copy through
+ * the libgdiplus Mono has loaded. Without libgdiplus loaded there is no icon to destroy. */
+BOOL DestroyIcon(HANDLE icon)
+{
+    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY | RTLD_NOLOAD);
+    int (*dispose_image)(void *) = gdiplus != NULL ? dlsym(gdiplus, "GdipDisposeImage") : NULL;
+    int status = dispose_image != NULL && icon != NULL ? dispose_image(icon) : -1;
+    if (gdiplus != NULL)
+        dlclose(gdiplus);
+    if (status != 0) {
+        errno = ERROR_INVALID_CURSOR_HANDLE;
+        return 0;
+    }
+    return 1;
+}
+
+/* ---------------------------------------------------------------- shell32: file icons */
+
+/* ShellIcons asks for nothing but a file's icon (SHGFI_ICON with SHGFI_USEFILEATTRIBUTES). Linux
+ * keeps no shell icon for a Windows file, so the call gives no information, as Windows does when
+ * it has none: hIcon, the first field of SHFILEINFO, stays zero and the result is 0; ShellIcons
+ * then returns Nothing (Icon.FromHandle throws on a zero handle, which it catches). */
+uintptr_t SHGetFileInfo(const char *path, DWORD attributes, HANDLE *file_info, unsigned size,
+                        unsigned flags)
+{
+    if (file_info != NULL && size >= sizeof *file_info)
+        *file_info = NULL;
+    return 0;
 }
