@@ -7,8 +7,6 @@ using System.Windows.Forms;
 /// </summary>
 public static class ErrorLogger
 {
-    private static readonly object Lock = new object();
-
     public static void d(string message)
     {
         Write("INFO", message);
@@ -57,7 +55,7 @@ public static class ErrorLogger
     {
         try
         {
-            lock (Lock)
+            lock (typeof(ErrorLogger))
             {
                 Directory.CreateDirectory(LogPaths.s);
                 File.AppendAllText(LogPaths.GetLogFilePath(), string.Format("{0:yyyy-MM-dd HH:mm:ss} {1} {2}{3}", DateTime.Now, level, message, Environment.NewLine));

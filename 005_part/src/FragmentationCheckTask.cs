@@ -54,7 +54,7 @@ public class FragmentationCheckTask : IRunnableTask
         {
             return;
         }
-        Logger.d("Starting fragmentation check...");
+        ErrorLogger.d("Starting fragmentation check...");
         // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
         // below spins until one of them does.
         this.isRunning = true;
@@ -91,7 +91,7 @@ public class FragmentationCheckTask : IRunnableTask
                 this.ReportProgress(DefragManager.a().c());
                 Thread.Sleep(1000);
             }
-            Logger.d("Finished fragmentation check.");
+            ErrorLogger.d("Finished fragmentation check.");
         }
         // Handlers are detached on every path past the guards, so repeated runs do not stack
         // duplicate subscriptions.
@@ -170,7 +170,7 @@ public class FragmentationCheckTask : IRunnableTask
         DiskDrive drive = DiskDriveRegistry.b().a(mountPoint[0]);
         drive.a(fragmentation);
         drive.b(percentDone);
-        Logger.a(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation), true);
+        ErrorLogger.d(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation));
     }
 
     private void OnDefragFinished(object sender, EventArgs e)
@@ -188,12 +188,12 @@ public class FragmentationCheckTask : IRunnableTask
         return this.IsEnabledByDefault();
     }
 
-    public bool IsSingleInstance()
+    public bool IsStarted()
     {
         return true;
     }
 
-    public bool IsBackground()
+    public bool RunsInBackground()
     {
         return true;
     }

@@ -6,7 +6,7 @@ using System.Runtime.CompilerServices;
 /// Samples the physical-disk idle-time counter as a task, turning it into a 0–100 load figure that
 /// it stores, reports to DiskStatus and publishes on the event bus.
 /// </summary>
-public class HddActivityMonitor : MonitorBase
+public class HddActivityMonitor : MonitorBase, ITask
 {
 	[MethodImpl(MethodImplOptions.Synchronized)]
 	public void AddActivityUpdated(EventHandler handler)

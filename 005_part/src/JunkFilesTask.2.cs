@@ -50,7 +50,8 @@ public class JunkFilesTask : ScheduledTaskBase
                 long folderSize = JunkFilesTask.GetDirectorySize(new DirectoryInfo(folders[i]));
                 total += folderSize;
                 DiskDrive diskDrive = DiskDriveRegistry.GetInstance().GetDrive(folders[i][0]);
-                diskDrive.SetJunkSize(diskDrive.GetJunkSize() + folderSize);
+                if (diskDrive != null)
+                    diskDrive.SetJunkSize(diskDrive.GetJunkSize() + folderSize);
             }
             string[] files = FolderPaths.GetJunkFiles();
             for (int j = 0; j < files.Length; j += 2)
@@ -60,7 +61,8 @@ public class JunkFilesTask : ScheduledTaskBase
                     FileInfo fileInfo = new FileInfo(files[j]);
                     total += fileInfo.Length;
                     DiskDrive fileDrive = DiskDriveRegistry.GetInstance().GetDrive(files[j][0]);
-                    fileDrive.SetJunkSize(fileDrive.GetJunkSize() + fileInfo.Length);
+                    if (fileDrive != null)
+                        fileDrive.SetJunkSize(fileDrive.GetJunkSize() + fileInfo.Length);
                     // Sleep(0) yields the time slice between files so a long scan does not
                     // monopolise the CPU.
                     Thread.Sleep(0);
@@ -72,7 +74,7 @@ public class JunkFilesTask : ScheduledTaskBase
             // removed, so the board reflects the latest scan.
             if (total >= AlertSettings.GetThreshold("HddMOnJunkFilesAlert"))
             {
-                NoticeBoard.Add(new ActionNotice("LastDiskCleaningClutter", NoticeSeverity.Warning, Localizer.Get(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.Get(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.Get(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
+                NoticeBoard.Add(new ActionNotice("LastDiskCleaningClutter", NoticeSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
             }
             else
             {
@@ -82,7 +84,7 @@ public class JunkFilesTask : ScheduledTaskBase
         }
         catch (Exception exception)
         {
-            Logger.LogException(exception);
+            ErrorLogger.c(exception);
         }
     }
 
@@ -114,7 +116,7 @@ public class JunkFilesTask : ScheduledTaskBase
         }
         catch (Exception exception)
         {
-            Logger.LogException(exception);
+            ErrorLogger.c(exception);
             return 0L;
         }
     }

@@ -28,7 +28,7 @@ class Launcher
     {
         ActivityLog.a("Program Start");
 
-        Logger.d("Starting program...");
+        ErrorLogger.d("Starting program...");
 
         ActivityLog.a("Log message written");
 
@@ -87,8 +87,8 @@ class Launcher
                     catch (Exception ex)
                     {
                         startupCheck = false;
-                        Logger.a(ex, false);
-                        Logger.d("RemAsker.Ask() failed. Begin to listen RemListener.Listen().");
+                        ErrorLogger.c(ex);
+                        ErrorLogger.d("RemAsker.Ask() failed. Begin to listen RemListener.Listen().");
                     }
 
                     if (startupCheck)
@@ -114,7 +114,7 @@ class Launcher
                 ActivityLog.a("App data dir created");
 
                 if (AppSettings.a("IsFirstTimeStarted", true))
-                    d5.a(true);
+                    OptionsPanel.SetAutorunEnabled(true);
                 ActivityLog.a("First time start checked");
 
                 d4.b();
@@ -184,15 +184,15 @@ class Launcher
                 d4.a();
                 UnselectedItems.a();
                 Application.DoEvents();
-                Logger.d("Stoped.");
+                ErrorLogger.d("Stoped.");
             }
             catch (ApplicationException ex)
             {
-                Logger.c(ex.Message);
+                ErrorLogger.c(ex.Message);
             }
             catch (Exception ex)
             {
-                Logger.c(ex);
+                ErrorLogger.c(ex);
             }
         }
     }
@@ -221,7 +221,7 @@ class Launcher
         }
         catch (Exception ex)
         {
-            Logger.c(ex);
+            ErrorLogger.c(ex);
         }
 
         {
@@ -254,7 +254,7 @@ class Launcher
             }
             );
         }
-        catch (Exception ex) { Logger.c(ex); }
+        catch (Exception ex) { ErrorLogger.c(ex); }
     }
 
     /// <summary>
@@ -273,7 +273,7 @@ class Launcher
 
     private static void taskManager_ExceptionCatched(object sender, ExceptionEventArgs e)
     {
-        Logger.d(e.Error());
+        ErrorLogger.d(e.Error());
     }
 
     private static void umsg_OnMessage(object sender, EventArgs e)

@@ -16,7 +16,7 @@ class LogDeleterTask : ITask
     /// </summary>
     public void Execute()
     {
-        lock (typeof(Logger))
+        lock (typeof(ErrorLogger))
         {
             if (!System.IO.File.Exists(LogPaths.GetLogFilePath()))
             {

@@ -10,7 +10,7 @@ public class ReleaseResourcesTask : ITask
     /// <summary>
     /// Runs every 30 units of the task manager's interval.
     /// </summary>
-    public double Interval()
+    public double GetInterval()
     {
         return 30;
     }
@@ -26,7 +26,7 @@ public class ReleaseResourcesTask : ITask
         return true;
     }
 
-    public bool RunOnStart()
+    public bool RunsInBackground()
     {
         return false;
     }

@@ -65,7 +65,7 @@ internal class ServiceManager
             }
             catch (Exception exception)
             {
-                Logger.c(string.Format("Service error: {0} Try to reinstall application.", exception.Message));
+                ErrorLogger.c(string.Format("Service error: {0} Try to reinstall application.", exception.Message));
             }
         }
         finally
@@ -126,7 +126,7 @@ public class HealthCheckTask : ITask
     /// </summary>
     public double Interval()
     {
-        if (TaskSettings.a("SMARTCheckAutomatic", true))
+        if (AppSettings.a("SMARTCheckAutomatic", true))
         {
             return AppSettings.a(this.HealthTaskName() + "Interval", 30);
         }
@@ -388,7 +388,7 @@ public class HealthCheckTask : ITask
         return true;
     }
 
-    bool ITask.IsSingleInstance()
+    bool ITask.RunsInBackground()
     {
         return this.IsRunnable();
     }

@@ -20,7 +20,7 @@ public class TaskManager
     public TaskManager()
     {
         this.tasks = new List<ITask>();
-        Logger.Write("ThreadId in TaskManager.TaskManager(): " + Thread.CurrentThread.ManagedThreadId, false);
+        ErrorLogger.d("ThreadId in TaskManager.TaskManager(): " + Thread.CurrentThread.ManagedThreadId);
         EventBus2.AddSettingsChanged(new EventHandler<SettingsChangedEventArgs>(this.OnSettingsChanged));
     }
 
@@ -160,7 +160,7 @@ public class TaskManager
             }
             this.cycle += 1UL;
         }
-        Logger.Write("Current cycle: " + this.cycle, false);
+        ErrorLogger.d("Current cycle: " + this.cycle);
     }
 
     private void RunTask(IRunnableTask task)
@@ -190,7 +190,7 @@ public class TaskManager
                 else
                 {
                     task.Execute();
-                    ActivityLog.Write(string.Format("Task {0} executed", task.GetName()), new object[0]);
+                    ActivityLog.a(string.Format("Task {0} executed", task.GetName()), new object[0]);
                 }
             }
             catch (Exception exc)
@@ -209,7 +209,7 @@ public class TaskManager
             try
             {
                 ((ITask)state).Execute();
-                ActivityLog.Write(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
+                ActivityLog.a(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
             }
             catch (Exception exc)
             {

@@ -111,7 +111,7 @@ public class TrayIconManager
             }
             catch (Exception ex)
             {
-                Logger.a(ex, true);
+                ErrorLogger.c(ex);
             }
         }
 

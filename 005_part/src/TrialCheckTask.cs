@@ -25,7 +25,7 @@ class TrialCheckTask : ITask
             return "TrialCheckTask";
         }
 
-        public double Interval()
+        public double GetInterval()
         {
             return 3600;
         }
@@ -43,7 +43,7 @@ class TrialCheckTask : ITask
             if (AppInfo.e())
             {
                 EventBus2.f();
-                r = Logger.a("Your trial time has elapsed, would you like to register?",
+                r = ErrorLogger.AskQuestion("Your trial time has elapsed, would you like to register?",
                     EventBus2.d());
                 // Declining either the question or the registration dialog calls EventBus2.c and
                 // stops here.
@@ -90,7 +90,7 @@ class TrialCheckTask : ITask
             return true;
         }
 
-        public bool IsSingleInstance()
+        public bool RunsInBackground()
         {
             return true;
         }

@@ -1,0 +1,8 @@
+using System;
+using System.Runtime.InteropServices;
+
+internal static class dm
+{
+    [DllImport("kernel32.dll")]
+    public static extern bool SetProcessWorkingSetSize(IntPtr process, int minimumWorkingSetSize, int maximumWorkingSetSize);
+}
