@@ -57,10 +57,15 @@ case "${1:-test}" in
         install_missing
         build
         export MONO_IOMAP=all
+        # The stand-in of the news, version, statistics and licence servers (stubs/Servers) first.
+        mono bin/HDDObserver.Servers.exe &
+        server=$!
+        trap 'kill "$server" 2>/dev/null' EXIT
         if [ -z "${DISPLAY:-}" ]; then
-            exec xvfb-run -a mono bin/HDDObserver.exe "$@"
+            xvfb-run -a mono bin/HDDObserver.exe "$@"
+        else
+            mono bin/HDDObserver.exe "$@"
         fi
-        exec mono bin/HDDObserver.exe "$@"
         ;;
     *)
         echo "usage: $0 test | run [switches...]" >&2

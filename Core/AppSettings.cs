@@ -28,6 +28,11 @@ public static class AppSettings
         return DateTime.TryParse(Read(key), CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, out value) ? value : defaultValue;
     }
 
+    public static string GetString(string key, string defaultValue)
+    {
+        return Read(key) ?? defaultValue;
+    }
+
     public static void a(string key, string value)
     {
         using (RegistryKey settings = Registry.CurrentUser.CreateSubKey(KeyPath))

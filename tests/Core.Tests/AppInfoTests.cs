@@ -1,0 +1,88 @@
+using System;
+using System.Globalization;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using Xunit;
+
+public class AppInfoTests
+{
+    [Theory]
+    [InlineData(0, 30, false)]
+    [InlineData(12, 18, false)]
+    [InlineData(30, 0, true)]
+    [InlineData(45, 0, true)]
+    public void CountsTrialDaysFromTheFirstRunDate(int daysAgo, int daysLeft, bool expired)
+    {
+        AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-daysAgo).ToString("o", CultureInfo.InvariantCulture));
+        AppInfo.g();
+        Assert.Equal(daysLeft, AppInfo.d());
+        Assert.Equal(expired, AppInfo.e());
+    }
+
+    [Fact]
+    public void RefusedRegistrationLeavesTheProgramUnregistered()
+    {
+        using (LocalServer server = new LocalServer())
+        {
+            AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
+            string answer;
+            Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
+            Assert.Contains("refused", answer);
+            AppInfo.g();
+            Assert.False(AppInfo.f());
+            Assert.True(AppInfo.e());
+            Assert.Null(AppSettings.GetString("RegistrationKey", null));
+        }
+    }
+
+    [Fact]
+    public void StoredKeyStillGoesThroughTheLicenceServer()
+    {
+        using (LocalServer server = new LocalServer())
+        {
+            AppSettings.a("RegistrationName", "Some User");
+            AppSettings.a("RegistrationKey", "ABCD-EFGH-IJKL");
+            try
+            {
+                AppInfo.g();
+                Assert.False(AppInfo.f());
+            }
+            finally
+            {
+                using (Microsoft.Win32.RegistryKey settings = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.KeyPath))
+                {
+                    settings.DeleteValue("RegistrationName", false);
+                    settings.DeleteValue("RegistrationKey", false);
+                }
+            }
+        }
+    }
+
+    /// <summary>
+    /// The stand-in server on a free local port, with the "ServerAddress" setting pointing at it.
+    /// </summary>
+    private sealed class LocalServer : IDisposable
+    {
+        private readonly StandInServer server;
+
+        public LocalServer()
+        {
+            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            string address = string.Format("http://localhost:{0}/", port);
+            AppSettings.a("ServerAddress", address);
+            string data = Path.GetTempFileName();
+            File.WriteAllText(data, "version 1.0.0.0\n");
+            server = new StandInServer(address, data, Path.GetTempFileName());
+            server.Start();
+        }
+
+        public void Dispose()
+        {
+            server.Stop();
+        }
+    }
+}
