@@ -17,7 +17,7 @@ class TrialCheckTask : ITask
         private static void AppInfo_StateChanged(object sender, EventArgs e)
         {
             if (AppInfo.f())
-                f.a("TrialDaysRemained");
+                NoticeBoard.Remove("TrialDaysRemained");
         }
 
         public string GetName()
@@ -65,12 +65,12 @@ class TrialCheckTask : ITask
             {
                 // Otherwise a notice keyed "TrialDaysRemained" shows the remaining days, with a
                 // Register action; the state handler removes it by the same key.
-                f.a(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
+                NoticeBoard.Add(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
                     Localizer.a(1725, "Trial", new object[0]),
                     string.Format(
                         Localizer.a(1726, "You have {0} days until your trial expires. Please, register.", new object[0]),
                     AppInfo.d()),
-                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm, false));
+                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm));
 
             }
         }
