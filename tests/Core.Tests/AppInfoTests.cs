@@ -65,6 +65,8 @@ public class AppInfoTests
     private sealed class LocalServer : IDisposable
     {
         private readonly StandInServer server;
+        private readonly string data = Path.GetTempFileName();
+        private readonly string posts = Path.GetTempFileName();
 
         public LocalServer()
         {
@@ -74,15 +76,15 @@ public class AppInfoTests
             probe.Stop();
             string address = string.Format("http://localhost:{0}/", port);
             AppSettings.a("ServerAddress", address);
-            string data = Path.GetTempFileName();
-            File.WriteAllText(data, "version 1.0.0.0\n");
-            server = new StandInServer(address, data, Path.GetTempFileName());
+            server = new StandInServer(address, data, posts);
             server.Start();
         }
 
         public void Dispose()
         {
             server.Stop();
+            File.Delete(data);
+            File.Delete(posts);
         }
     }
 }

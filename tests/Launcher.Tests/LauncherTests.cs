@@ -12,6 +12,7 @@ using Xunit;
 public class ServerChecksTests : IDisposable
 {
     private readonly string data = Path.GetTempFileName();
+    private readonly string posts = Path.GetTempFileName();
     private readonly StandInServer server;
     private readonly NoticeRecorder recorder = new NoticeRecorder();
 
@@ -23,7 +24,7 @@ public class ServerChecksTests : IDisposable
         probe.Stop();
         string address = string.Format("http://localhost:{0}/", port);
         AppSettings.a("ServerAddress", address);
-        server = new StandInServer(address, data, Path.GetTempFileName());
+        server = new StandInServer(address, data, posts);
         server.Start();
         NoticeBoard.AddDispatcher(recorder);
     }
@@ -32,6 +33,7 @@ public class ServerChecksTests : IDisposable
     {
         server.Stop();
         File.Delete(data);
+        File.Delete(posts);
     }
 
     [Theory]
