@@ -17,7 +17,7 @@ class TrialCheckTask : ITask
         private static void AppInfo_StateChanged(object sender, EventArgs e)
         {
             if (AppInfo.f())
-                f.a("TrialDaysRemained");
+                NoticeBoard.Remove("TrialDaysRemained");
         }
 
         public string GetName()
@@ -25,7 +25,7 @@ class TrialCheckTask : ITask
             return "TrialCheckTask";
         }
 
-        public double Interval()
+        public double GetInterval()
         {
             return 3600;
         }
@@ -43,7 +43,7 @@ class TrialCheckTask : ITask
             if (AppInfo.e())
             {
                 EventBus2.f();
-                r = Logger.a("Your trial time has elapsed, would you like to register?",
+                r = ErrorLogger.AskQuestion("Your trial time has elapsed, would you like to register?",
                     EventBus2.d());
                 // Declining either the question or the registration dialog calls EventBus2.c and
                 // stops here.
@@ -65,12 +65,12 @@ class TrialCheckTask : ITask
             {
                 // Otherwise a notice keyed "TrialDaysRemained" shows the remaining days, with a
                 // Register action; the state handler removes it by the same key.
-                f.a(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
+                NoticeBoard.Add(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
                     Localizer.a(1725, "Trial", new object[0]),
                     string.Format(
                         Localizer.a(1726, "You have {0} days until your trial expires. Please, register.", new object[0]),
                     AppInfo.d()),
-                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm, false));
+                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm));
 
             }
         }
@@ -90,7 +90,7 @@ class TrialCheckTask : ITask
             return true;
         }
 
-        public bool IsSingleInstance()
+        public bool RunsInBackground()
         {
             return true;
         }
