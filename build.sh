@@ -13,6 +13,8 @@ install_missing() {
     command -v xvfb-run >/dev/null || missing+=(xvfb)
     command -v xauth >/dev/null || missing+=(xauth)
     command -v gcc >/dev/null || missing+=(gcc)
+    # libXss.so.1: stubs/win32 opens it at run time for the user's idle time.
+    dpkg -s libxss1 >/dev/null 2>&1 || missing+=(libxss1)
     if [ ${#missing[@]} -gt 0 ]; then
         apt-get update -qq
         DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null
@@ -23,6 +25,9 @@ build() {
     # stubs/win32: the stand-in Windows DLLs; Core copies it and its disk images beside the assemblies.
     mkdir -p stubs/win32/bin
     gcc -shared -fPIC -O2 -Wall -o stubs/win32/bin/libwin32.so stubs/win32/win32.c -ldl
+    # stubs/defrag: the stand-in defragmentation engine; Core copies it beside the assemblies.
+    mkdir -p stubs/defrag/bin
+    gcc -shared -fPIC -O2 -Wall -o stubs/defrag/bin/libdefragengine.so stubs/defrag/defragengine.c
     dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
 }
 
@@ -64,10 +69,15 @@ case "${1:-test}" in
         install_missing
         build
         export MONO_IOMAP=all
+        # The stand-in of the news, version, statistics and licence servers (stubs/Servers) first.
+        mono bin/HDDObserver.Servers.exe &
+        server=$!
+        trap 'kill "$server" 2>/dev/null' EXIT
         if [ -z "${DISPLAY:-}" ]; then
-            exec xvfb-run -a mono bin/HDDObserver.exe "$@"
+            xvfb-run -a mono bin/HDDObserver.exe "$@"
+        else
+            mono bin/HDDObserver.exe "$@"
         fi
-        exec mono bin/HDDObserver.exe "$@"
         ;;
     *)
         echo "usage: $0 test | run [switches...]" >&2
