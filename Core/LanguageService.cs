@@ -5,7 +5,7 @@ using System.IO;
 /// <summary>
 /// The languages the program can show: English (the texts in the code) and one file per language,
 /// Languages\&lt;name&gt;.lng beside the program, of "id=text" lines. The chosen one is kept in the
-/// Language setting and loaded into Localizer's table at start.
+/// Language setting and loaded into Localizer's table before its first lookup.
 /// </summary>
 public static class LanguageService
 {

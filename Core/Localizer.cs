@@ -8,6 +8,14 @@ public static class Localizer
 {
     public static readonly Dictionary<int, string> Texts = new Dictionary<int, string>();
 
+    /// <summary>
+    /// The chosen language's texts are there from the first lookup on.
+    /// </summary>
+    static Localizer()
+    {
+        LanguageService.Load();
+    }
+
     public static string a(int id, string text, params object[] args)
     {
         string found;

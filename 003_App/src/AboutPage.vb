@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' The About page: the product's name and version.
 ''' </summary>
@@ -13,7 +11,7 @@ Public Class AboutPage
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.about.ico")
         productLabel.Font = New Font(Font.FontFamily, 12, FontStyle.Bold)
-        productLabel.Text = String.Format("{0} {1}", Project.ProductName, Assembly.GetExecutingAssembly().GetName().Version)
+        productLabel.Text = String.Format("{0} {1}", Project.ProductName, AppInfo.Version)
         productLabel.Location = New Point(12, header.Bottom + 16)
         Controls.Add(productLabel)
     End Sub

@@ -122,7 +122,12 @@ Public NotInheritable Class MainForm
             ' ExitApplication runs before the new process starts, so this instance saves its state
             ' first.
             ExitApplication()
-            Process.Start(Application.ExecutablePath, "nocheck nohide")
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                ' Under Mono the program is an assembly the runtime starts.
+                Process.Start("mono", String.Format("""{0}"" nocheck nohide", Application.ExecutablePath))
+            Else
+                Process.Start(Application.ExecutablePath, "nocheck nohide")
+            End If
         End If
     End Sub
 

@@ -4,6 +4,7 @@ Public Class OptionsPanel
     Inherits PanelBase
 
     Private dualItems() As AlertMonitorRule
+    Private applyingSettings As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -21,6 +22,7 @@ Public Class OptionsPanel
          New AlertMonitorRule(newsCheckBox, newsCheckUpDown, "NewsAndNewVersionCheck", 1, 10000, 3)}
 
         hddActivity.Binding = New SettingBinding("ShowHddsActivity", True)
+        AddHandler hddActivity.CheckedChanged, AddressOf hddActivity_CheckedChanged
 
         Icon = EmbeddedResources.LoadIcon("big_icos.options.ico")
 
@@ -125,7 +127,19 @@ Public Class OptionsPanel
     End Sub
 
     Public Sub ApplySettings()
+        applyingSettings = True
         hddActivity.Reload()
+        applyingSettings = False
+    End Sub
+
+    ''' <summary>
+    ''' The box has saved ShowHddsActivity; the tray is told as its own Hide Icon item tells it.
+    ''' A reload from the settings tells nothing, as whoever changed them has told it already.
+    ''' </summary>
+    Private Sub hddActivity_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+        If applyingSettings Then Return
+        EventBus.Instance().Publish(New DriveDataSnapshot(EventKind.HddActivityVisibilityChanged, hddActivity.Checked))
+        EventBus.Instance().Publish(EventKind.SettingsChanged)
     End Sub
 
     Private Sub checkFrequencyBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
