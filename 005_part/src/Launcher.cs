@@ -10,7 +10,7 @@ using System.Threading;
 using System.Collections;
 using DevExpress.Skins;
 using Microsoft.Win32;
-using DTweak.UIComponents.TweakComponents.DailyTools.Base;
+using Scaners.Base;
 
 class Launcher
 {
@@ -82,7 +82,7 @@ class Launcher
                     {
                         // If this call succeeds the process returns at once; only a thrown
                         // exception lets startup go on, logged as the fallback to listening.
-                        cy.a();
+                        RemoteClient.InvokeRemoteExecuter();
                     }
                     catch (Exception ex)
                     {
@@ -96,11 +96,11 @@ class Launcher
 
                     // Registered only on the path where the check above failed, so messages reach
                     // the main form through umsg_OnMessage.
-                    ce.b(new EventHandler(umsg_OnMessage));
+                    RemoteExecuter.Changed += new EventHandler(umsg_OnMessage);
 
                     try
                     {
-                        eo.a();
+                        RemoteListener.Start();
                     }
                     catch (Exception) { }
                 }
