@@ -13,6 +13,8 @@ install_missing() {
     command -v xvfb-run >/dev/null || missing+=(xvfb)
     command -v xauth >/dev/null || missing+=(xauth)
     command -v gcc >/dev/null || missing+=(gcc)
+    # libXss.so.1: stubs/win32 opens it at run time for the user's idle time.
+    dpkg -s libxss1 >/dev/null 2>&1 || missing+=(libxss1)
     if [ ${#missing[@]} -gt 0 ]; then
         apt-get update -qq
         DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${missing[@]}" >/dev/null
@@ -23,6 +25,9 @@ build() {
     # stubs/win32: the stand-in Windows DLLs; Core copies it and its disk images beside the assemblies.
     mkdir -p stubs/win32/bin
     gcc -shared -fPIC -O2 -Wall -o stubs/win32/bin/libwin32.so stubs/win32/win32.c -ldl
+    # stubs/defrag: the stand-in defragmentation engine; Core copies it beside the assemblies.
+    mkdir -p stubs/defrag/bin
+    gcc -shared -fPIC -O2 -Wall -o stubs/defrag/bin/libdefragengine.so stubs/defrag/defragengine.c
     dotnet build HDDObserver.slnx -nologo -v quiet -clp:ErrorsOnly
 }
 
