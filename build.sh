@@ -73,6 +73,9 @@ case "${1:-test}" in
         mono bin/HDDObserver.Servers.exe &
         server=$!
         trap 'kill "$server" 2>/dev/null' EXIT
+        # As the setup does on Windows: the service is installed before the program's first start.
+        reg=${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine/system/currentcontrolset/services/hdd\ observer\ service
+        [ -d "$reg" ] || mono bin/HDDObserver.exe instserv
         if [ -z "${DISPLAY:-}" ]; then
             xvfb-run -a mono bin/HDDObserver.exe "$@"
         else

@@ -15,7 +15,8 @@ public static class Monitor2
     {
         if (timer != null)
             return;
-        timer = new Timer(Tick, null, 0, Timeout.Infinite);
+        timer = new Timer(Tick, null, Timeout.Infinite, Timeout.Infinite);
+        timer.Change(0, Timeout.Infinite);
     }
 
     private static void Tick(object state)

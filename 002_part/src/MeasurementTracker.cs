@@ -7,6 +7,7 @@ public static class MeasurementTracker {
 	public static int ThirdCounter;
 	public static int FourthCounter;
 	public static int FifthCounter;
+	public static float ActivityFactor = 1f;
 
 	private static float _Value;
 	public static float Value {

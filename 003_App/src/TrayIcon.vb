@@ -20,8 +20,20 @@ Public Class TrayIcon
 
     Private amountOfDirtySectorsIsVisible As Boolean = True
 
+    Private iconBackground As Image
+
+    Public Event MouseMove As MouseEventHandler
+
     Public Sub New()
         EventBus.Instance.Subscribe(New EventCallback(AddressOf OnMonitoringToggled), New EventKind() {EventKind.MonitoringToggled})
+    End Sub
+
+    ''' <summary>
+    ''' An icon drawn on the given image instead of the tray background.
+    ''' </summary>
+    Public Sub New(ByVal background As Image)
+        Me.New()
+        Me.iconBackground = background
     End Sub
 
     Public Sub Show(ByVal menu As ContextMenuStrip)
@@ -31,6 +43,7 @@ Public Class TrayIcon
             newIcon.ContextMenuStrip = menu
             Me.trayNotifyIcon = newIcon
             AddHandler trayNotifyIcon.MouseClick, AddressOf TrayIconMouseClick
+            AddHandler trayNotifyIcon.MouseMove, Sub(sender, e) RaiseEvent MouseMove(sender, e)
             UpdateIcon()
         End SyncLock
     End Sub
@@ -49,7 +62,7 @@ Public Class TrayIcon
                 Dim handle As IntPtr
                 Dim generatedIcon As Icon
 
-                Using background As New Bitmap(EmbeddedResources.LoadImage("tray_background.png"))
+                Using background As New Bitmap(If(Me.iconBackground, EmbeddedResources.LoadImage("tray_background.png")))
 
                     Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background)
 

@@ -42,7 +42,7 @@ public class FragmentationCheckTask : IRunnableTask
     /// </summary>
     public void Run2()
     {
-        if (!AlertSettings.b("HddMOnFragmentationAlert"))
+        if (!AlertSettings.IsEnabled("HddMOnFragmentationAlert"))
         {
             return;
         }
@@ -113,17 +113,17 @@ public class FragmentationCheckTask : IRunnableTask
         drive.IsAnalyzed = true;
         // Raising the alert returns early; otherwise any earlier alert for the same drive is
         // cleared by its key.
-        if (AlertSettings.b("HddMOnFragmentationAlert") && drive.d() > AlertSettings.a("HddMOnFragmentationAlert"))
+        if (AlertSettings.IsEnabled("HddMOnFragmentationAlert") && drive.d() > AlertSettings.GetThreshold("HddMOnFragmentationAlert"))
         {
-            f.a(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.a(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.a(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.a(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
+            NoticeBoard.Add(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.a(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.a(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.a(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
             return;
         }
-        f.a(drive.m() + "FragmentationAlert");
+        NoticeBoard.Remove(drive.m() + "FragmentationAlert");
     }
 
     private void ShowDefragmenter()
     {
-        EventBus2.a(typeof(DefragmenterForm), false, new string[0]);
+        MainForm.NotifyNodesOfType(typeof(DefragPage), false, new string[0]);
     }
 
     private void OnAnalysisStarted(object sender, DiskEventArgs e)

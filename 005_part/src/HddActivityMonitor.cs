@@ -68,11 +68,11 @@ public class HddActivityMonitor : MonitorBase, ITask
 			{
 				// -1 marks the activity as unavailable when the counter cannot be created, so it
 				// stays distinct from a real 0% load.
-				DiskStatus.SetActivity(-1f);
+				MeasurementTracker.Value = -1f;
 				return;
 			}
 		}
-		bool showActivity = AppSettings.GetBool("ShowHddsActivity", true);
+		bool showActivity = AppSettings.a("ShowHddsActivity", true);
 		if (!showActivity)
 		{
 			// When display is turned off, only subscribers are notified. No sample is taken, so
@@ -90,7 +90,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 		// The counter reports idle time, so load is its complement. The scaling factor can push
 		// the value out of range, hence the clamp to 0–100 below.
 		float load = 100f - this.counter.NextValue();
-		load *= DiskStatus.ActivityFactor;
+		load *= MeasurementTracker.ActivityFactor;
 		if (load < 0f)
 		{
 			load = 0f;
@@ -100,8 +100,8 @@ public class HddActivityMonitor : MonitorBase, ITask
 			load = 100f;
 		}
 		this.SetLoad(load);
-		DiskStatus.SetActivity(load);
-		EventBus.GetInstance().Publish(MessageKind.DiskActivity);
+		MeasurementTracker.Value = load;
+		EventBus.Instance().Publish(EventKind.ActivityUpdated);
 	}
 
 	void ITask.Execute()

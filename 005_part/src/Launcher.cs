@@ -117,8 +117,11 @@ class Launcher
                     OptionsPanel.SetAutorunEnabled(true);
                 ActivityLog.a("First time start checked");
 
-                d4.b();
+                UnselectedItems.GetInstance(LogPaths.s);
                 ActivityLog.a("Registry faker list loaded");
+
+                EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
+                LanguageService.Load();
 
                 // Must run before the tray icon is built, because the constructor reads hlChecker
                 // and hddActivityThread, which CreateTasks assigns.
@@ -170,18 +173,17 @@ class Launcher
                 }
 
                 if (Contains(args, "defrag"))
-                    EventBus2.a(typeof(DefragmenterForm), true, new string[] { "defrag" });
+                    MainForm.NotifyNodesOfType(typeof(DefragPage), true, new string[] { "defrag" });
                 else if (Contains(args, "analyze"))
-                    EventBus2.a(typeof(DefragmenterForm), true, new string[] { "analyze" });
+                    MainForm.NotifyNodesOfType(typeof(DefragPage), true, new string[] { "analyze" });
                 else if (Contains(args, "regdefrag"))
-                    EventBus2.a(typeof(p), true, new string[] { "regdefrag" });
+                    MainForm.NotifyNodesOfType(typeof(RegistryDefragPage), true, new string[] { "regdefrag" });
 
                 // Runs the message loop with no main form; it ends only when Application.Exit is
                 // called, after which tasks are stopped and resources released.
                 Application.Run();
 
                 pf.Stop();
-                d4.a();
                 UnselectedItems.a();
                 Application.DoEvents();
                 ErrorLogger.d("Stoped.");
@@ -273,12 +275,12 @@ class Launcher
 
     private static void taskManager_ExceptionCatched(object sender, ExceptionEventArgs e)
     {
-        ErrorLogger.d(e.Error());
+        ErrorLogger.c(e.Error());
     }
 
     private static void umsg_OnMessage(object sender, EventArgs e)
     {
-        EventBus2.f();
+        MainForm.RestoreWindow();
     }
 
     private static void CreateTasks()

@@ -82,11 +82,11 @@ internal class ServiceManager
 public class HealthCheckTask : ITask
 {
     public const string IntervalSettingKey = "HLTaskInterval";
-    private readonly List<DiskHealthRecord> records;
+    private readonly List<DriveSnapshot> records;
     private int lastSmartDriveCount;
     private EventHandler updated;
     private readonly Random random;
-    private DiskHealthRecord currentRecord;
+    private DriveSnapshot currentRecord;
 
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
     public void AddUpdatedHandler(EventHandler handler)
@@ -106,8 +106,8 @@ public class HealthCheckTask : ITask
         // Seeded from the current second, so instances created within the same second produce the
         // same sequence.
         this.random = new Random(now.Second);
-        this.records = new List<DiskHealthRecord>();
-        EventBus.a().a(new SubscriptionCallback(this.ProcessSmartEvent), new MessageKind[] { MessageKind.HealthUpdated, MessageKind.AlertSettingsChanged, MessageKind.TemperatureUnitChanged });
+        this.records = new List<DriveSnapshot>();
+        EventBus.Instance().Subscribe(new EventCallback(this.ProcessSmartEvent), new EventKind[] { EventKind.SmartUpdated, EventKind.AlertRulesChanged, EventKind.TempScaleChanged });
     }
 
     public string HealthTaskName()
@@ -138,7 +138,7 @@ public class HealthCheckTask : ITask
         return this.Interval();
     }
 
-    public DiskHealthRecord[] Records()
+    public DriveSnapshot[] Records()
     {
         if (this.records == null)
         {
@@ -153,9 +153,9 @@ public class HealthCheckTask : ITask
         {
             // The minimum fields start at 101, above any percentage, so the first drive always
             // replaces them; temperature starts at 0 as a maximum.
-            DiskStatus.c = 0;
-            DiskStatus.d = 101;
-            DiskStatus.e = 101;
+            MeasurementTracker.ThirdCounter = 0;
+            MeasurementTracker.FourthCounter = 101;
+            MeasurementTracker.FifthCounter = 101;
             int smartDriveCount = 0;
             bool recordAdded = false;
             int driveCount = DiskDriveRegistry.b().a();
@@ -216,22 +216,22 @@ public class HealthCheckTask : ITask
                 else
                 {
                     recordAdded = true;
-                    this.currentRecord = new DiskHealthRecord(hddName, capacity, true, workTime, temperature, reader.DetailedInfo, reliability, performance, reader.Attributes, letters, DateTime.Now, serialNumber);
+                    this.currentRecord = new DriveSnapshot(hddName, capacity, true, workTime, temperature, reader.DetailedInfo, reliability, performance, reader.Attributes, letters, DateTime.Now, serialNumber);
                     UpdateFreeSpaceAlerts(this.currentRecord);
                     this.records.Add(this.currentRecord);
                 }
-                EventBus.a().a(MessageKind.HealthUpdated, this.currentRecord);
-                if (DiskStatus.d > reliability)
+                EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.SmartUpdated, this.currentRecord));
+                if (MeasurementTracker.FourthCounter > reliability)
                 {
-                    DiskStatus.d = (int)reliability;
+                    MeasurementTracker.FourthCounter = (int)reliability;
                 }
-                if (DiskStatus.e > performance)
+                if (MeasurementTracker.FifthCounter > performance)
                 {
-                    DiskStatus.e = (int)performance;
+                    MeasurementTracker.FifthCounter = (int)performance;
                 }
-                if (DiskStatus.c < temperature)
+                if (MeasurementTracker.ThirdCounter < temperature)
                 {
-                    DiskStatus.c = temperature;
+                    MeasurementTracker.ThirdCounter = temperature;
                 }
             }
             // Subscribers are notified only when a drive is new or the number of readable drives
@@ -240,18 +240,18 @@ public class HealthCheckTask : ITask
             {
                 this.RaiseUpdated();
                 this.lastSmartDriveCount = smartDriveCount;
-                EventBus.a().a(MessageKind.HealthUpdated);
+                EventBus.Instance().Publish(EventKind.SmartUpdated);
             }
-            DiskStatus.b = smartDriveCount;
-            DiskStatus.a = DiskDriveRegistry.b().a();
-            EventBus.a().a(MessageKind.DriveCountChanged);
+            MeasurementTracker.SecondCounter = smartDriveCount;
+            MeasurementTracker.FirstCounter = DiskDriveRegistry.b().a();
+            EventBus.Instance().Publish(EventKind.DrivesChanged);
             UpdateDriveCountNotice(smartDriveCount);
             // Still 101 means no drive was read, so both minimums are reported as 0 instead of
             // 101.
-            if (DiskStatus.d == 101)
+            if (MeasurementTracker.FourthCounter == 101)
             {
-                DiskStatus.d = 0;
-                DiskStatus.e = 0;
+                MeasurementTracker.FourthCounter = 0;
+                MeasurementTracker.FifthCounter = 0;
             }
         }
     }
@@ -265,61 +265,61 @@ public class HealthCheckTask : ITask
     {
         if (smartDriveCount == 0)
         {
-            f.a(new ActionNotice("SmartHddCountMessage", NoticeSeverity.Warning, Localizer.a(1713, "S.M.A.R.T. HDD Count", new object[0]), string.Format(Localizer.a(1714, "No S.M.A.R.T. capable hard drives found.", new object[0]), new object[0])));
+            NoticeBoard.Add(new ActionNotice("SmartHddCountMessage", NoticeSeverity.Warning, Localizer.a(1713, "S.M.A.R.T. HDD Count", new object[0]), string.Format(Localizer.a(1714, "No S.M.A.R.T. capable hard drives found.", new object[0]), new object[0])));
             return;
         }
-        f.a("SmartHddCountMessage");
+        NoticeBoard.Remove("SmartHddCountMessage");
     }
 
     /// <summary>
     /// Each alert is either raised or cleared on each call, so a value back within limits removes
     /// its notice.
     /// </summary>
-    private static void CheckAlerts(DiskHealthRecord record)
+    private static void CheckAlerts(DriveSnapshot record)
     {
-        if (AlertSettings.b("HddMOnPerfAlert") && record.h < AlertSettings.a("HddMOnPerfAlert"))
+        if (AlertSettings.IsEnabled("HddMOnPerfAlert") && record.h < AlertSettings.GetThreshold("HddMOnPerfAlert"))
         {
             string message = string.Format(Localizer.a(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.a, (int)record.h);
-            f.a(new ActionNotice(record.b() + "PerfAlert", NoticeSeverity.Critical, Localizer.a(1715, "Performance Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "PerfAlert", NoticeSeverity.Critical, Localizer.a(1715, "Performance Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
-            f.a(record.m + "PerfAlert");
+            NoticeBoard.Remove(record.GetName() + "PerfAlert");
         }
-        if (AlertSettings.b("HddMOnTempAlert") && record.e > AlertSettings.a("HddMOnTempAlert"))
+        if (AlertSettings.IsEnabled("HddMOnTempAlert") && record.e > AlertSettings.GetThreshold("HddMOnTempAlert"))
         {
-            TemperatureUnit unit = (TemperatureUnit)AppSettings.a("CurrentTempScale", 1);
-            string temperature = UnitConverter.b(unit, record.e) + " " + UnitConverter.a(unit);
+            TemperatureScale unit = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
+            string temperature = TemperatureConverter.ConvertFromCelsius(unit, record.e) + " " + TemperatureConverter.GetUnitSymbol(unit);
             string message = string.Format(Localizer.a(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.a, temperature);
-            f.a(new ActionNotice(record.b() + "TempAlert", NoticeSeverity.Critical, Localizer.a(1718, "Temperature Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "TempAlert", NoticeSeverity.Critical, Localizer.a(1718, "Temperature Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
-            f.a(record.m + "TempAlert");
+            NoticeBoard.Remove(record.GetName() + "TempAlert");
         }
-        if (AlertSettings.b("HddMOnHealthAlert") && record.g < AlertSettings.a("HddMOnHealthAlert"))
+        if (AlertSettings.IsEnabled("HddMOnHealthAlert") && record.g < AlertSettings.GetThreshold("HddMOnHealthAlert"))
         {
             string message = string.Format(Localizer.a(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.a, (int)record.g);
-            f.a(new ActionNotice(record.b() + "HealthAlert", NoticeSeverity.Critical, Localizer.a(1720, "Health Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.b() }));
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "HealthAlert", NoticeSeverity.Critical, Localizer.a(1720, "Health Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
             return;
         }
-        f.a(record.m + "HealthAlert");
+        NoticeBoard.Remove(record.GetName() + "HealthAlert");
     }
 
     private static void ShowDrive(object[] args)
     {
         string driveId = (string)args[0];
-        EventBus2.a(driveId);
+        MainForm.SelectNodeByName(driveId);
     }
 
     /// <summary>
     /// Rebuilds the record's drive list from its letters, matching each letter against the first
     /// character of a drive's m().
     /// </summary>
-    private static void UpdateFreeSpaceAlerts(DiskHealthRecord record)
+    private static void UpdateFreeSpaceAlerts(DriveSnapshot record)
     {
         DiskDrive[] allDrives = DiskDriveRegistry.b().c();
-        record.a().Clear();
+        record.GetDrives().Clear();
         char[] letters = record.j;
         for (int i = 0; i < letters.Length; i++)
         {
@@ -329,7 +329,7 @@ public class HealthCheckTask : ITask
                 DiskDrive drive = allDrives[j];
                 if (drive.m()[0] == letter)
                 {
-                    record.a().Add(drive);
+                    record.GetDrives().Add(drive);
                 }
             }
         }
@@ -337,20 +337,20 @@ public class HealthCheckTask : ITask
         {
             DiskDrive drive = allDrives[i];
             // The threshold defaults to 5 when not set.
-            if (AlertSettings.a("HddMOnFreeSpaceAlert", false) && drive.g() < AlertSettings.b("HddMOnFreeSpaceAlert", 5))
+            if (AlertSettings.IsEnabled("HddMOnFreeSpaceAlert", false) && drive.g() < AlertSettings.GetThreshold("HddMOnFreeSpaceAlert", 5))
             {
-                f.a(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.a(1722, "Free Space Alert", new object[0]), string.Format(Localizer.a(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.a(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
+                NoticeBoard.Add(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.a(1722, "Free Space Alert", new object[0]), string.Format(Localizer.a(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.a(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
             }
             else
             {
-                f.a(drive.m() + "FreeSpaceAlert");
+                NoticeBoard.Remove(drive.m() + "FreeSpaceAlert");
             }
         }
     }
 
     private static void ShowDiskCleaner()
     {
-        EventBus2.a(typeof(DiskCleanerForm), true, new string[0]);
+        MainForm.NotifyNodesOfType(typeof(DiskCleanerPage), true, new string[0]);
     }
 
     private void RaiseUpdated()
@@ -361,9 +361,9 @@ public class HealthCheckTask : ITask
         }
     }
 
-    private DiskHealthRecord FindRecord(string serialNumber)
+    private DriveSnapshot FindRecord(string serialNumber)
     {
-        foreach (DiskHealthRecord record in this.records)
+        foreach (DriveSnapshot record in this.records)
         {
             if (serialNumber == record.m)
             {
@@ -397,17 +397,17 @@ public class HealthCheckTask : ITask
     /// Does nothing until a first record exists; a change of temperature unit clears the current
     /// temperature alert so it is raised again with the new unit.
     /// </summary>
-    public void ProcessSmartEvent(HealthEventArgs e)
+    public void ProcessSmartEvent(DriveDataSnapshot e)
     {
         if (this.currentRecord == null)
         {
             return;
         }
-        if (e.a == MessageKind.TemperatureUnitChanged)
+        if (e.Kind == EventKind.TempScaleChanged)
         {
-            f.a(this.currentRecord.m + "TempAlert");
+            NoticeBoard.Remove(this.currentRecord.GetName() + "TempAlert");
         }
-        foreach (DiskHealthRecord record in this.records)
+        foreach (DriveSnapshot record in this.records)
         {
             CheckAlerts(record);
         }

@@ -21,10 +21,10 @@ public class TaskManager
     {
         this.tasks = new List<ITask>();
         ErrorLogger.d("ThreadId in TaskManager.TaskManager(): " + Thread.CurrentThread.ManagedThreadId);
-        EventBus2.AddSettingsChanged(new EventHandler<SettingsChangedEventArgs>(this.OnSettingsChanged));
+        MainForm.StateChanged += new EventHandler<ToggleEventArgs>(this.OnSettingsChanged);
     }
 
-    private void OnSettingsChanged(object sender, SettingsChangedEventArgs e)
+    private void OnSettingsChanged(object sender, ToggleEventArgs e)
     {
         this.tasksEnabled = e.Enabled;
     }

@@ -8,8 +8,8 @@ using Microsoft.VisualBasic;
 
 public class TrayIconManager
     {
-        public ab notifier;
-        public EventBus2 mainForm;
+        public TrayIcon notifier;
+        public MainForm mainForm;
         private readonly HealthCheckTask healthChecker;
         private readonly HddActivityMonitor activityMonitor;
         private readonly bool noHide;
@@ -19,11 +19,10 @@ public class TrayIconManager
         {
             // The notifier, its mouse handlers and the activity subscriptions must be set up
             // before the main form is built, since handlers can fire once the form exists.
-            Image img = dt.a("disk.png");
+            Image img = EmbeddedResources.LoadImage("disk.png");
 
-            this.notifier = new ab(null, img);
-            this.notifier.c(new MouseEventHandler(trayIcon_MouseDown));
-            this.notifier.d(new MouseEventHandler(trayIcon_MouseMove));
+            this.notifier = new TrayIcon(img);
+            this.notifier.MouseMove += new MouseEventHandler(trayIcon_MouseMove);
 
             this.healthChecker = hddLHChecker;
             if (this.healthChecker != null)
@@ -45,34 +44,34 @@ public class TrayIconManager
 
         private void trayIcon_exit(object s, EventArgs e)
         {
-            this.notifier.d();
+            this.notifier.HideIcon();
         }
 
-        private static void mainForm_SettingsChanged(object sender, SettingsChangedEventArgs e)
+        private static void mainForm_SettingsChanged(object sender, ToggleEventArgs e)
         {
         }
 
         private static void trayIcon_MouseDown(object sender, MouseEventArgs e)
         {
             if (e.Button == MouseButtons.Left)
-                EventBus2.e();
+                MainForm.ToggleVisibility();
         }
 
         private void trayIcon_DataUpdated2(object sender, EventArgs e)
         {
             // Activity updates reset the displayed load to zero.
-            this.notifier.a(0f);
-            this.notifier.d();
+            this.notifier.SetPercent(0);
+            this.notifier.HideIcon();
         }
 
         private void trayIcon_DataUpdated(object sender, EventArgs e)
         {
-            this.notifier.a(this.activityMonitor.GetLoad());
+            this.notifier.SetPercent((int)this.activityMonitor.GetLoad());
 
             // The context menu is created lazily, only the first time a threshold update finds
             // none attached.
-            if (!this.notifier.e())
-                this.notifier.a(CreateContextMenu());
+            if (!this.notifier.IsVisible())
+                this.notifier.Show(CreateContextMenu());
         }
 
         private void trayIcon_MouseMove(object sender, MouseEventArgs e)
@@ -83,16 +82,16 @@ public class TrayIconManager
             {
                 // The full tooltip is used only when status data exist; otherwise a short activity
                 // line or a plain title is shown.
-                if (DiskStatus.b > 0 || DiskStatus.c > 0)
+                if (MeasurementTracker.SecondCounter > 0 || MeasurementTracker.ThirdCounter > 0)
                 {
-                    TemperatureUnit scale = (TemperatureUnit)AppSettings.a("CurrentTempScale", 1);
-                    string temperature = UnitConverter.b(scale, (double)DiskStatus.c) + " " + UnitConverter.a(scale);
+                    TemperatureScale scale = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
+                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.ThirdCounter) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
-                    this.notifier.a(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
+                    this.notifier.SetTrayText(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
                                             Localizer.a(629, "Perf", new object[0]) + ": {2}%\r\n" +
                                             Localizer.a(630, "Health", new object[0]) + ": {1}%\r\n" +
                                             Localizer.a(631, "Temp", new object[0]) + ": {0}",
-                        temperature, DiskStatus.d, DiskStatus.e,
+                        temperature, MeasurementTracker.FourthCounter, MeasurementTracker.FifthCounter,
                         Strings.Format(this.activityMonitor.GetLoad(), "0.0")));
                 }
                 else if (AppSettings.a("ShowHddsActivity", true))
@@ -102,11 +101,11 @@ public class TrayIconManager
 
                     // Tooltips longer than 63 characters fall back to the product name, as Windows
                     // tray tooltips are limited in length.
-                    this.notifier.a(tip.Length < 64 ? tip : "HDD Observer");
+                    this.notifier.SetTrayText(tip.Length < 64 ? tip : "HDD Observer");
                 }
                 else
                 {
-                    this.notifier.a(LogPaths.p);
+                    this.notifier.SetTrayText(LogPaths.p);
                 }
             }
             catch (Exception ex)
@@ -117,7 +116,7 @@ public class TrayIconManager
 
         public void CreateMainForm()
         {
-            DiskHealthRecord[] drives;      
+            DriveSnapshot[] drives;      
             
             if (this.healthChecker != null)
             {
@@ -125,17 +124,17 @@ public class TrayIconManager
             }
             else
             {
-                drives = new DiskHealthRecord[0];
+                drives = new DriveSnapshot[0];
             }
              
-            this.mainForm = new EventBus2(drives);
+            this.mainForm = new MainForm(drives);
 
             // The form is placed off-screen and hidden from the taskbar while its handle and
             // controls are created, so it never flashes at a default position.
             this.mainForm.Location = new Point(10000, 10000);
             this.mainForm.ShowInTaskbar = false;
             this.mainForm.CreateControl();
-            this.mainForm.l();
+            this.mainForm.EnsureHandle();
 
             // Centers on the primary screen's working area, e.g. a 1920-wide area and 800-wide
             // form gives x = 560.
@@ -144,17 +143,17 @@ public class TrayIconManager
             mainForm.Location = new Point(x, y);
 
             this.mainForm.ShowInTaskbar = true;
-            EventBus2.b(new EventHandler<SettingsChangedEventArgs>(mainForm_SettingsChanged));
+            MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_SettingsChanged);
             // The notifier is cleaned up when the application exits.
             Application.ApplicationExit += this.trayIcon_exit;
 
-            EventBus.a().a(new SubscriptionCallback(this.OnIconVisibilityChanged), new MessageKind[] { MessageKind.IconVisibilityChanged }
+            EventBus.Instance().Subscribe(new EventCallback(this.OnIconVisibilityChanged), new EventKind[] { EventKind.IconVisibilityChanged }
                 );
         }
 
         public void ShowMainForm()
         {
-            this.mainForm.m();
+            this.mainForm.ShowWindow();
         }
 
         public void CheckFirstTimeStart()
@@ -163,15 +162,15 @@ public class TrayIconManager
             // toggled on its state; otherwise the flag is cleared and the form shown.
             if (!AppSettings.a("IsFirstTimeStarted", true) && !this.noHide)
             {
-                if (this.mainForm.n())
-                    this.mainForm.o();
+                if (this.mainForm.Visible)
+                    this.mainForm.HideWindow();
                 else
-                    this.mainForm.m();
+                    this.mainForm.ShowWindow();
             }
             else
             {
                 AppSettings.a("IsFirstTimeStarted", false.ToString());
-                this.mainForm.m();
+                this.mainForm.ShowWindow();
             }
         }
 
@@ -182,7 +181,7 @@ public class TrayIconManager
 
             menu.Items.Add(new ToolStripMenuItem(Localizer.a(1803, "Hide Icon", new object[0]), null, HideIconClicked));
 
-            menu.Items.AddRange(EventBus2.b());
+            menu.Items.AddRange(MainForm.BuildTrayMenuItems());
 
             return menu;
         }     
@@ -193,8 +192,8 @@ public class TrayIconManager
             // general settings change.
             AppSettings.a("ShowHddsActivity", false.ToString());
 
-            EventBus.a().a(new HealthEventArgs(MessageKind.HddActivityVisibilityChanged));
-            EventBus.a().a(new HealthEventArgs(MessageKind.SettingsChanged));
+            EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.HddActivityVisibilityChanged));
+            EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.SettingsChanged));
         }
 
 
@@ -204,18 +203,18 @@ public class TrayIconManager
             {
                 // Records are replaced from the health checker's thread; the redraw is marshalled
                 // with Invoke and skipped until the form has a handle.
-                this.mainForm.ai = this.healthChecker.Records();
+                this.mainForm.Drives = this.healthChecker.Records();
 
                 if (this.mainForm.IsHandleCreated == true)
-                    this.mainForm.Invoke(new MethodInvoker(this.mainForm.p));
+                    this.mainForm.Invoke(new MethodInvoker(this.mainForm.BuildNodeTree));
             }
         }
 
-        public void OnIconVisibilityChanged(HealthEventArgs sender)
+        public void OnIconVisibilityChanged(DriveDataSnapshot sender)
         {
             // The message payload must be a bool, or the cast throws.
-            bool animationEnabled = (bool)sender.b;
+            bool animationEnabled = (bool)sender.Value;
 
-            this.notifier.a(animationEnabled);
+            this.notifier.SetBlinking(animationEnabled);
         }    
     }

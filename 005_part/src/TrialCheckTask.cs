@@ -42,22 +42,22 @@ class TrialCheckTask : ITask
 
             if (AppInfo.e())
             {
-                EventBus2.f();
+                MainForm.RestoreWindow();
                 r = ErrorLogger.AskQuestion("Your trial time has elapsed, would you like to register?",
-                    EventBus2.d());
-                // Declining either the question or the registration dialog calls EventBus2.c and
+                    MainForm.Instance);
+                // Declining either the question or the registration dialog calls MainForm.c and
                 // stops here.
                 if (r != DialogResult.Yes)
                 {
-                    EventBus2.c();
+                    MainForm.ExitApplication();
                     return;
                 }
 
-                r = ((Form)new cs()).ShowDialog(EventBus2.d());
+                r = ((Form)new cs()).ShowDialog(MainForm.Instance);
 
                 if (r != DialogResult.OK)
                 {
-                    EventBus2.c();
+                    MainForm.ExitApplication();
                     return;
                 }
             }
