@@ -1,0 +1,84 @@
+using System;
+using System.Configuration.Install;
+using System.Diagnostics;
+using System.IO;
+using System.Reflection;
+using System.Threading;
+using Microsoft.Win32;
+using Xunit;
+
+/// <summary>
+/// The program's start: its switches, the service it waits for, and the task loop.
+/// </summary>
+public class StartTests
+{
+    private class CountingTask : ITask
+    {
+        public int Runs;
+        public string GetName() { return "Counting"; }
+        public void Execute() { Runs++; }
+        public bool IsEnabled() { return false; }
+        public double GetInterval() { return 0.5; }
+        public bool RunsInBackground() { return false; }
+    }
+
+    private static Type LauncherType(string name)
+    {
+        return typeof(TaskManager).Assembly.GetType(name);
+    }
+
+    [Theory]
+    [InlineData(new[] { "NoHide", "analyze" }, "nohide", true)]
+    [InlineData(new[] { "nohidden" }, "nohide", false)]
+    [InlineData(new string[0], "nocheck", false)]
+    public void SwitchesMatchWholeArgumentsInAnyCase(string[] args, string name, bool expected)
+    {
+        MethodInfo contains = LauncherType("Launcher").GetMethod("Contains", BindingFlags.NonPublic | BindingFlags.Static);
+        Assert.Equal(expected, contains.Invoke(null, new object[] { args, name }));
+    }
+
+    [Fact]
+    public void LoopRunsADueTaskAndNoneWhileMonitoringIsOff()
+    {
+        EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
+        using (MainForm form = new MainForm(new DriveSnapshot[0]))
+        {
+            form.EnsureHandle();
+            CountingTask task = new CountingTask();
+            TaskManager manager = new TaskManager();
+            manager.AddTasks(new ITask[] { task });
+            manager.Start2();
+            Thread.Sleep(1500);
+            Assert.True(task.Runs > 0);
+
+            MainForm.BuildTrayMenuItems()[1].PerformClick();
+            Thread.Sleep(600);
+            int runs = task.Runs;
+            Thread.Sleep(1500);
+            manager.Stop();
+            MainForm.BuildTrayMenuItems()[1].PerformClick();
+            Assert.Equal(runs, task.Runs);
+        }
+    }
+
+    [Fact]
+    public void ServiceIsReadyOnceItRuns()
+    {
+        string exe = Path.Combine(Path.GetDirectoryName(typeof(TaskManager).Assembly.Location), "HDDObserver.Service.exe");
+        ManagedInstallerClass.InstallHelper(new[] { exe });
+        try
+        {
+            FieldInfo ready = LauncherType("ServiceManager").GetField("ServiceReady");
+            Assert.False((bool)ready.GetValue(null));
+            LauncherType("ServiceManager").GetMethod("Manage").Invoke(null, new object[] { new object() });
+            Assert.True((bool)ready.GetValue(null));
+        }
+        finally
+        {
+            object pid = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Services\HDD Observer Service").GetValue("ProcessId");
+            if (pid != null)
+                Process.GetProcessById(Convert.ToInt32(pid)).Kill();
+            ManagedInstallerClass.InstallHelper(new[] { "/u", exe });
+        }
+    }
+}
