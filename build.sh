@@ -69,6 +69,8 @@ case "${1:-test}" in
         install_missing
         build
         export MONO_IOMAP=all
+        # The Disk Cleaner reads the user's temporary folder from TEMP, which Linux leaves unset.
+        export TEMP="${TEMP:-${TMPDIR:-/tmp}}"
         # The stand-in of the news, version, statistics and licence servers (stubs/Servers) first.
         mono bin/HDDObserver.Servers.exe &
         server=$!

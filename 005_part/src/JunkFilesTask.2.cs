@@ -80,7 +80,7 @@ public class JunkFilesTask : ScheduledTaskBase
             {
                 NoticeBoard.Remove("LastDiskCleaningClutter");
             }
-            EventBus.GetInstance().Publish(new HealthEventArgs(MessageKind.JunkFiles));
+            EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.JunkFiles));
         }
         catch (Exception exception)
         {
@@ -123,7 +123,7 @@ public class JunkFilesTask : ScheduledTaskBase
 
     private static void OpenDiskCleaner()
     {
-        EventBus2.ShowForm(typeof(DiskCleanerForm), true, new string[0]);
+        MainForm.NotifyNodesOfType(typeof(DiskCleanerPage), true, new string[0]);
     }
 
     public override bool IsEnabled()
