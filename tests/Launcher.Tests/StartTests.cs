@@ -7,6 +7,8 @@ using System.Threading;
 using Microsoft.Win32;
 using Xunit;
 
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 /// <summary>
 /// The program's start: its switches, the service it waits for, and the task loop.
 /// </summary>
