@@ -69,10 +69,15 @@ case "${1:-test}" in
         install_missing
         build
         export MONO_IOMAP=all
+        # The Disk Cleaner reads the user's temporary folder from TEMP, which Linux leaves unset.
+        export TEMP="${TEMP:-${TMPDIR:-/tmp}}"
         # The stand-in of the news, version, statistics and licence servers (stubs/Servers) first.
         mono bin/HDDObserver.Servers.exe &
         server=$!
         trap 'kill "$server" 2>/dev/null' EXIT
+        # As the setup does on Windows: the service is installed before the program's first start.
+        reg=${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine/system/currentcontrolset/services/hdd\ observer\ service
+        [ -d "$reg" ] || mono bin/HDDObserver.exe instserv
         if [ -z "${DISPLAY:-}" ]; then
             xvfb-run -a mono bin/HDDObserver.exe "$@"
         else

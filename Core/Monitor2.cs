@@ -15,7 +15,6 @@ public static class Monitor2
     {
         if (timer != null)
             return;
-        // Set before the first tick runs, which changes it.
         timer = new Timer(Tick, null, Timeout.Infinite, Timeout.Infinite);
         timer.Change(0, Timeout.Infinite);
     }
