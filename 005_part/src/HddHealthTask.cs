@@ -8,7 +8,7 @@ class HddHealthTask : ITask
         return @"HDD Health";
     }
 
-    public double Interval()
+    public double GetInterval()
     {
         return 0.15;
     }
@@ -23,7 +23,7 @@ class HddHealthTask : ITask
         return false;
     }
 
-    public bool RunOnStart()
+    public bool RunsInBackground()
     {
         return false;
     }
