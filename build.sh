@@ -43,7 +43,7 @@ run_tests() {
         # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
         out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
-        line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)
+        line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1) || true
         if [ -z "$line" ]; then
             echo "$out" | tail -20
             failed=$((failed + 1))

@@ -16,8 +16,8 @@ public static class AppInfo
     public const int TrialDays = 30;
 
     /// <summary>
-    /// Where the program's servers (news, latest version, statistics, licence) answer while the
-    /// "ServerAddress" setting names no other.
+    /// Where the program's servers (news, latest version, statistics) answer while the
+    /// "ServerAddress" setting names no other; the licence server answers here whatever it says.
     /// </summary>
     public const string DefaultServerAddress = "http://localhost:47811/";
 
@@ -141,7 +141,7 @@ public static class AppInfo
         try
         {
             using (WebClient client = new WebClient())
-                answer = Encoding.UTF8.GetString(client.UploadValues(ServerUrl("license"), form));
+                answer = Encoding.UTF8.GetString(client.UploadValues(new Uri(new Uri(DefaultServerAddress), "license"), form));
         }
         catch (WebException ex)
         {

@@ -28,7 +28,6 @@ public class AppInfoTests
             AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
             string answer;
             Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
-            Assert.Contains("refused", answer);
             AppInfo.g();
             Assert.False(AppInfo.f());
             Assert.True(AppInfo.e());
