@@ -107,6 +107,8 @@ Public Class RegistryCleanerPage
         If entry.IsExpanded Then
             If resultList.Columns.Count = 0 Then resultList.Columns.AddRange(entry.Columns())
             resultList.Items.Add(New ListViewItem(entry.GetTags()) With {.Tag = item, .Checked = entry.IsSelected})
+            ' Findings are fixed once the scan is over, as on the Disk Cleaner page.
+            If scanIndex >= 0 Then fixButton.Enabled = False
             Return
         End If
         For Each row As ListViewItem In resultList.Items
