@@ -18,7 +18,8 @@ namespace HDDObserver.Implementation.DF
     }
 
     /// <summary>
-    /// A drive to analyse (a), the priority of its thread, the free space the engine keeps and its speed, in percent.
+    /// A drive to analyse (a), the priority of its thread, the free space the engine keeps and its speed, in percent,
+    /// and the engine's mode (DefragWrapper.AnalyzeMode unless given).
     /// </summary>
     public class DefragJob
     {
@@ -26,13 +27,20 @@ namespace HDDObserver.Implementation.DF
         public readonly JobPriority Priority;
         public readonly double FreeSpace;
         public readonly int Speed;
+        public readonly int Mode;
 
         public DefragJob(string drive, JobPriority priority, double freeSpace, int speed)
+            : this(drive, priority, freeSpace, speed, DefragWrapper.AnalyzeMode)
+        {
+        }
+
+        public DefragJob(string drive, JobPriority priority, double freeSpace, int speed, int mode)
         {
             this.a = drive;
             this.Priority = priority;
             this.FreeSpace = freeSpace;
             this.Speed = speed;
+            this.Mode = mode;
         }
     }
 
@@ -57,9 +65,9 @@ namespace HDDObserver.Implementation.DF
     }
 
     /// <summary>
-    /// Runs queued jobs one at a time on a worker thread, analysing each drive through DefragWrapper,
+    /// Runs queued jobs one at a time on a worker thread, analysing (or defragmenting) each drive through DefragWrapper,
     /// and tells its subscribers as each drive starts, progresses and ends, and when the queue is done.
-    /// A drive analysed to the end gets its Disk{letter}DefragTime setting.
+    /// A drive analysed or defragmented to the end gets its Disk{letter}DefragTime setting.
     /// </summary>
     public unsafe class DefragManager
     {
@@ -162,7 +170,7 @@ namespace HDDObserver.Implementation.DF
                 {
                     Thread.CurrentThread.Priority = (ThreadPriority) job.Priority;
                     Raise(this.analysisStarted, new DiskEventArgs(job));
-                    if (this.wrapper.Run(job.a, DefragWrapper.AnalyzeMode, job.Speed, job.FreeSpace) == 0)
+                    if (this.wrapper.Run(job.a, job.Mode, job.Speed, job.FreeSpace) == 0)
                         AppSettings.a("Disk" + job.a[0].ToString().ToUpper() + "DefragTime", DateTime.Now.ToString("o", CultureInfo.InvariantCulture));
                 }
                 catch (Exception ex)

@@ -1,0 +1,61 @@
+Imports HDDObserver.Implementation.CS
+Imports HDDObserver.Implementation.DF
+
+''' <summary>
+''' The Disk Defragmenter page on this machine's first fixed drive (DiskDriveRegistry), whose
+''' analysis by the stand-in engine walks the whole drive.
+''' </summary>
+Public Class DefragPageTests
+    Public Sub New()
+        EmbeddedResources.Initialize(GetType(MainForm).Assembly, "HDDObserver", "HDDObserver")
+    End Sub
+
+    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
+        Dim deadline As Date = Date.Now.AddSeconds(120)
+        While Not condition() AndAlso Date.Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.True(condition())
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal text As String) As T
+        Return parent.Controls.OfType(Of T)().First(Function(c) c.Text.StartsWith(text))
+    End Function
+
+    Private Shared Function Pages(ByVal parent As Control) As IEnumerable(Of DefragPage)
+        Return parent.Controls.OfType(Of DefragPage)().Concat(parent.Controls.Cast(Of Control)().SelectMany(AddressOf Pages))
+    End Function
+
+    <Fact>
+    Public Sub AnalyzeShowsTheDrivesFragmentation()
+        Dim drive As DiskDrive = DiskDriveRegistry.b().c()(0)
+        Using form As New Form(), page As New DefragPage()
+            form.Controls.Add(page)
+            form.Show()
+            Find(Of Button)(page, "Analyze").PerformClick()
+            PumpUntil(Function() Not DefragManager.a().b())
+            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("Fragmentation: ")))
+            Assert.True(drive.IsAnalyzed)
+            Dim bar As Control = page.Controls.Find("fragmentationBar", True)(0)
+            Assert.Equal(drive.d() & " %", bar.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeSwitchStartsOnTheFirstDriveAndStopEndsIt()
+        Dim started As New Concurrent.ConcurrentQueue(Of String)
+        Dim handler As New EventHandler(Of DiskEventArgs)(Sub(s, e) started.Enqueue(e.a.a))
+        DefragManager.a().c(handler)
+        Using form As New MainForm(New DriveSnapshot() {})
+            form.EnsureHandle()
+            MainForm.NotifyNodesOfType(GetType(DefragPage), True, "analyze")
+            Dim page As Control = Pages(form).Single()
+            PumpUntil(Function() started.Count > 0)
+            Find(Of Button)(page, "Stop").PerformClick()
+            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")))
+            Assert.Equal(New String() {DiskDriveRegistry.b().c()(0).m()}, started.ToArray())
+        End Using
+        DefragManager.a().a(handler)
+    End Sub
+End Class
