@@ -354,8 +354,9 @@ Public NotInheritable Class MainForm
     End Sub
 
     Public Shared Sub RestoreWindow()
-        _instance.ShowWindow()
-        _instance.Activate()
+        ' Invoke: a second copy's call arrives on a remoting thread, and tasks call from theirs.
+        _instance.Invoke(New MethodInvoker(AddressOf _instance.ShowWindow))
+        _instance.Invoke(New MethodInvoker(AddressOf _instance.Activate))
     End Sub
 
     Public Shared Sub ToggleVisibility()
