@@ -74,7 +74,7 @@ case "${1:-test}" in
         # The stand-in of the news, version, statistics and licence servers (stubs/Servers) first.
         mono bin/HDDObserver.Servers.exe &
         server=$!
-        trap 'kill "$server" 2>/dev/null' EXIT
+        trap 'kill "$server" 2>/dev/null || true' EXIT
         # As the setup does on Windows: the service is installed before the program's first start.
         reg=${MONO_REGISTRY_PATH:-/etc/mono/registry}/LocalMachine/system/currentcontrolset/services/hdd\ observer\ service
         [ -d "$reg" ] || mono bin/HDDObserver.exe instserv
