@@ -354,9 +354,13 @@ Public NotInheritable Class MainForm
     End Sub
 
     Public Shared Sub RestoreWindow()
-        ' Invoke: a second copy's call arrives on a remoting thread, and tasks call from theirs.
-        _instance.Invoke(New MethodInvoker(AddressOf _instance.ShowWindow))
-        _instance.Invoke(New MethodInvoker(AddressOf _instance.Activate))
+        ' A second copy's call arrives on a remoting thread, and tasks call from theirs.
+        If _instance.InvokeRequired Then
+            _instance.Invoke(New MethodInvoker(AddressOf RestoreWindow))
+            Return
+        End If
+        _instance.ShowWindow()
+        _instance.Activate()
     End Sub
 
     Public Shared Sub ToggleVisibility()
