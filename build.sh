@@ -39,6 +39,8 @@ run_tests() {
     # Mono keeps HKEY_CURRENT_USER under $HOME/.mono/registry and the app-data folder under
     # $XDG_CONFIG_HOME: the tests get both in the temporary folder as well.
     HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config
+    # Mono's IPC channels are sockets in the temporary folder: a running copy's are not the tests'.
+    export TMPDIR=$MONO_REGISTRY_PATH
     for dll in tests/*/bin/Debug/*.Tests.dll; do
         # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
         out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
