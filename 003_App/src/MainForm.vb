@@ -359,6 +359,11 @@ Public NotInheritable Class MainForm
     End Sub
 
     Public Shared Sub RestoreWindow()
+        ' A second copy's call arrives on a remoting thread, and tasks call from theirs.
+        If _instance.InvokeRequired Then
+            _instance.Invoke(New MethodInvoker(AddressOf RestoreWindow))
+            Return
+        End If
         _instance.ShowWindow()
         _instance.Activate()
     End Sub
