@@ -109,6 +109,13 @@ Public Class DefragPage
         If Visible Then UpdateDrives()
     End Sub
 
+    ' The page gets its handle when first shown (its group is added to the window, which leaves
+    ' its Visible as it was): it shows then what the drives hold, and from then on their changes.
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        UpdateDrives()
+    End Sub
+
     ''' <summary>
     ''' Queues the chosen drive in the mode given; the manager runs it after any job already queued.
     ''' </summary>
