@@ -130,6 +130,7 @@ class Launcher
 
                 trayIcon = new TrayIconManager(hlChecker, hddActivityThread, Contains(args, "nohide"));
                 ActivityLog.a("Tray icon created");
+                LicensePage.RegisterClicked += (sender, e) => new cs().ShowDialog(MainForm.Instance);
 
                 TaskManager pf = new TaskManager();
                 ActivityLog.a("Task manager created");
