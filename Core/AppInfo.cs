@@ -5,6 +5,8 @@ using System.IO;
 using System.Net;
 using System.Text;
 
+[assembly: System.Reflection.AssemblyVersion("1.0.0.0")]
+
 /// <summary>
 /// The product's version and its trial and registration state. The trial runs TrialDays from the
 /// first-run date kept in the settings (HKCU\Software\HDD Observer\FirstRunDate); a registration
