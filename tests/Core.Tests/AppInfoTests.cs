@@ -1,8 +1,6 @@
 using System;
 using System.Globalization;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
 using Xunit;
 
 public class AppInfoTests
@@ -28,6 +26,7 @@ public class AppInfoTests
             AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
             string answer;
             Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
+            Assert.Contains("refused", answer);
             AppInfo.g();
             Assert.False(AppInfo.f());
             Assert.True(AppInfo.e());
@@ -59,7 +58,7 @@ public class AppInfoTests
     }
 
     /// <summary>
-    /// The stand-in server on a free local port, with the "ServerAddress" setting pointing at it.
+    /// The stand-in server where the licence check asks, AppInfo.DefaultServerAddress.
     /// </summary>
     private sealed class LocalServer : IDisposable
     {
@@ -69,13 +68,7 @@ public class AppInfoTests
 
         public LocalServer()
         {
-            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
-            string address = string.Format("http://localhost:{0}/", port);
-            AppSettings.a("ServerAddress", address);
-            server = new StandInServer(address, data, posts);
+            server = new StandInServer(AppInfo.DefaultServerAddress, data, posts);
             server.Start();
         }
 
