@@ -1,5 +1,6 @@
 using System;
 using System.Diagnostics;
+using System.IO;
 using System.Runtime.CompilerServices;
 
 /// <summary>
@@ -63,6 +64,13 @@ public class HddActivityMonitor : MonitorBase, ITask
 			try
 			{
 				this.counter = new PerformanceCounter("PhysicalDisk", "% Idle Time", "_Total", true);
+				// Mono makes a counter of a category it lacks, and that counter reads 0; there the
+				// busy time Linux keeps in /proc/diskstats gives the idle time.
+				if (!PerformanceCounterCategory.Exists("PhysicalDisk"))
+				{
+					this.ReadDiskStatsIdle();
+					this.diskStats = true;
+				}
 			}
 			catch
 			{
@@ -89,7 +97,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 		}
 		// The counter reports idle time, so load is its complement. The scaling factor can push
 		// the value out of range, hence the clamp to 0–100 below.
-		float load = 100f - this.counter.NextValue();
+		float load = 100f - (this.diskStats ? this.ReadDiskStatsIdle() : this.counter.NextValue());
 		load *= MeasurementTracker.ActivityFactor;
 		if (load < 0f)
 		{
@@ -107,6 +115,28 @@ public class HddActivityMonitor : MonitorBase, ITask
 	void ITask.Execute()
 	{
 		this.Poll();
+	}
+
+	/// <summary>
+	/// The idle percentage since the last call, from the milliseconds each whole disk was busy
+	/// (field 13 of /proc/diskstats; partitions, which repeat their disk, are left out).
+	/// </summary>
+	private float ReadDiskStatsIdle()
+	{
+		long busy = 0L;
+		foreach (string line in File.ReadAllLines("/proc/diskstats"))
+		{
+			string[] fields = line.Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
+			if (Directory.Exists("/sys/block/" + fields[2]))
+			{
+				busy += long.Parse(fields[12]);
+			}
+		}
+		int now = Environment.TickCount;
+		float idle = 100f - (float)(busy - this.busyTime) * 100f / (float)Math.Max(1, now - this.sampleTime);
+		this.busyTime = busy;
+		this.sampleTime = now;
+		return idle;
 	}
 
 	public float GetLoad()
@@ -158,4 +188,10 @@ public class HddActivityMonitor : MonitorBase, ITask
 	private EventHandler thresholdReached;
 
 	private float currentLoad;
+
+	private bool diskStats;
+
+	private long busyTime;
+
+	private int sampleTime;
 }
