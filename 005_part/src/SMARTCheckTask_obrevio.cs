@@ -221,6 +221,8 @@ public class HealthCheckTask : ITask
                     this.records.Add(this.currentRecord);
                 }
                 EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.SmartUpdated, this.currentRecord));
+                // Each drive's health under its name: General Status shows their average.
+                MeasurementTracker.StoreValue(this.currentRecord.GetName(), (int)reliability);
                 if (MeasurementTracker.FourthCounter > reliability)
                 {
                     MeasurementTracker.FourthCounter = (int)reliability;
