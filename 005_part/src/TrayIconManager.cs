@@ -70,8 +70,10 @@ public class TrayIconManager
 
             // The context menu is created lazily, only the first time a threshold update finds
             // none attached.
+            // Made on the main form's thread: Mono hands a tray icon's mouse and tooltip messages
+            // to the thread that made it, and this one runs no message loop.
             if (!this.notifier.IsVisible())
-                this.notifier.Show(CreateContextMenu());
+                this.mainForm.Invoke(new MethodInvoker(() => this.notifier.Show(CreateContextMenu())));
         }
 
         private void trayIcon_MouseMove(object sender, MouseEventArgs e)
