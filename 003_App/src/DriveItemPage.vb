@@ -32,14 +32,14 @@ Public Class DriveItemPage
         temperature.CriticalValue = AppSettings.a(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
         performance.Value = CInt(drive.h)
         health.Value = CInt(drive.g)
-        temperature.ValueToPixel(drive.e)
+        ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
+        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), drive.e)))
         temperature.Value = drive.e
 
-        y = header.Bottom + 8
+        ' Below the indicators: Mono's larger font widens both, so they do not fit side by side.
         For Each logicalDrive As HDDObserver.Implementation.CS.DiskDrive In drive.GetDrives()
             Dim box As New DiskDriveControl(logicalDrive)
-            box.Location = New Point(Width - box.Width - 8, y)
-            box.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+            box.Location = New Point(8, y)
             box.UpdateDisplay()
             Controls.Add(box)
             logicalDrives.Add(box)
