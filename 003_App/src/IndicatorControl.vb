@@ -59,6 +59,9 @@ Public Class IndicatorControl
         ' The controller must exist before PushValue so the first value and alarm state reach the
         ' tray icon.
         _controller = New TrayIcon()
+        ' Hidden at exit like the program's own tray icon: under Mono the finalizer of a tray icon
+        ' still shown never ends, and the process with it.
+        AddHandler Application.ApplicationExit, Sub(sender As Object, e As EventArgs) _controller.HideIcon()
         PushValue()
         ' The saved color is keyed by name plus "Color", and iconColor applies only when nothing
         ' is saved.
