@@ -34,11 +34,12 @@ build() {
 run_tests() {
     local runner total=0 failed=0 out line
     runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48" -name xunit.console.exe | head -1)
-    export MONO_IOMAP=all MONO_REGISTRY_PATH HOME XDG_CONFIG_HOME
+    export MONO_IOMAP=all MONO_REGISTRY_PATH HOME XDG_CONFIG_HOME TMPDIR
     MONO_REGISTRY_PATH=$(mktemp -d)
     # Mono keeps HKEY_CURRENT_USER under $HOME/.mono/registry and the app-data folder under
-    # $XDG_CONFIG_HOME: the tests get both in the temporary folder as well.
-    HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config
+    # $XDG_CONFIG_HOME: the tests get both in the temporary folder as well, and TMPDIR, where
+    # Mono's IPC channels make their sockets, so no other copy of the service answers them.
+    HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config TMPDIR=$MONO_REGISTRY_PATH
     for dll in tests/*/bin/Debug/*.Tests.dll; do
         # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
         out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
