@@ -68,6 +68,10 @@ public class StartTests
     {
         string exe = Path.Combine(Path.GetDirectoryName(typeof(TaskManager).Assembly.Location), "HDDObserver.Service.exe");
         ManagedInstallerClass.InstallHelper(new[] { exe });
+        // The service process makes its IPC socket in its own TMPDIR, apart from a service the
+        // other tests register in this process.
+        string tmp = Environment.GetEnvironmentVariable("TMPDIR");
+        Environment.SetEnvironmentVariable("TMPDIR", Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "service")).FullName);
         try
         {
             FieldInfo ready = LauncherType("ServiceManager").GetField("ServiceReady");
@@ -77,6 +81,7 @@ public class StartTests
         }
         finally
         {
+            Environment.SetEnvironmentVariable("TMPDIR", tmp);
             object pid = Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Services\HDD Observer Service").GetValue("ProcessId");
             if (pid != null)
                 Process.GetProcessById(Convert.ToInt32(pid)).Kill();
