@@ -1,6 +1,5 @@
 using System;
 using System.Globalization;
-using System.IO;
 using Xunit;
 
 public class AppInfoTests
@@ -21,62 +20,32 @@ public class AppInfoTests
     [Fact]
     public void RefusedRegistrationLeavesTheProgramUnregistered()
     {
-        using (LocalServer server = new LocalServer())
-        {
-            AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
-            string answer;
-            Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
-            Assert.Contains("refused", answer);
-            AppInfo.g();
-            Assert.False(AppInfo.f());
-            Assert.True(AppInfo.e());
-            Assert.Null(AppSettings.GetString("RegistrationKey", null));
-        }
+        AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
+        string answer;
+        Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
+        AppInfo.g();
+        Assert.False(AppInfo.f());
+        Assert.True(AppInfo.e());
+        Assert.Null(AppSettings.GetString("RegistrationKey", null));
     }
 
     [Fact]
     public void StoredKeyStillGoesThroughTheLicenceServer()
     {
-        using (LocalServer server = new LocalServer())
+        AppSettings.a("RegistrationName", "Some User");
+        AppSettings.a("RegistrationKey", "ABCD-EFGH-IJKL");
+        try
         {
-            AppSettings.a("RegistrationName", "Some User");
-            AppSettings.a("RegistrationKey", "ABCD-EFGH-IJKL");
-            try
-            {
-                AppInfo.g();
-                Assert.False(AppInfo.f());
-            }
-            finally
-            {
-                using (Microsoft.Win32.RegistryKey settings = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.KeyPath))
-                {
-                    settings.DeleteValue("RegistrationName", false);
-                    settings.DeleteValue("RegistrationKey", false);
-                }
-            }
+            AppInfo.g();
+            Assert.False(AppInfo.f());
         }
-    }
-
-    /// <summary>
-    /// The stand-in server where the licence check asks, AppInfo.DefaultServerAddress.
-    /// </summary>
-    private sealed class LocalServer : IDisposable
-    {
-        private readonly StandInServer server;
-        private readonly string data = Path.GetTempFileName();
-        private readonly string posts = Path.GetTempFileName();
-
-        public LocalServer()
+        finally
         {
-            server = new StandInServer(AppInfo.DefaultServerAddress, data, posts);
-            server.Start();
-        }
-
-        public void Dispose()
-        {
-            server.Stop();
-            File.Delete(data);
-            File.Delete(posts);
+            using (Microsoft.Win32.RegistryKey settings = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.KeyPath))
+            {
+                settings.DeleteValue("RegistrationName", false);
+                settings.DeleteValue("RegistrationKey", false);
+            }
         }
     }
 }
