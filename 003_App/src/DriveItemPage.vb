@@ -30,11 +30,8 @@ Public Class DriveItemPage
         performance.CriticalValue = AppSettings.a(Key("Performance") & "Critical", AlertSettings.GetThreshold("HddMOnPerfAlert"))
         health.CriticalValue = AppSettings.a(Key("Health") & "Critical", AlertSettings.GetThreshold("HddMOnHealthAlert"))
         temperature.CriticalValue = AppSettings.a(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
-        performance.Value = CInt(drive.h)
-        health.Value = CInt(drive.g)
-        ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
-        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), drive.e)))
-        temperature.Value = drive.e
+        ShowRecord()
+        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnSmartUpdated), New EventKind() {EventKind.SmartUpdated})
 
         ' Below the indicators: Mono's larger font widens both, so they do not fit side by side.
         For Each logicalDrive As HDDObserver.Implementation.CS.DiskDrive In drive.GetDrives()
@@ -45,6 +42,21 @@ Public Class DriveItemPage
             logicalDrives.Add(box)
             y += box.Height + 8
         Next
+    End Sub
+
+    Private Sub ShowRecord()
+        performance.Value = CInt(Drive.h)
+        health.Value = CInt(Drive.g)
+        ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
+        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), Drive.e)))
+        temperature.Value = Drive.e
+    End Sub
+
+    ''' <summary>
+    ''' A new reading of this drive (the health check keeps one record a drive and refills it).
+    ''' </summary>
+    Private Sub OnSmartUpdated(ByVal data As DriveDataSnapshot)
+        If data.Value Is Drive AndAlso IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf ShowRecord))
     End Sub
 
     Private Function Key(ByVal indicator As String) As String
