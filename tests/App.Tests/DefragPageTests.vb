@@ -10,15 +10,6 @@ Public Class DefragPageTests
         EmbeddedResources.Initialize(GetType(MainForm).Assembly, "HDDObserver", "HDDObserver")
     End Sub
 
-    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
-        Dim deadline As Date = Date.Now.AddSeconds(120)
-        While Not condition() AndAlso Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Assert.True(condition())
-    End Sub
-
     Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal text As String) As T
         Return parent.Controls.OfType(Of T)().First(Function(c) c.Text.StartsWith(text))
     End Function
@@ -34,8 +25,8 @@ Public Class DefragPageTests
             form.Controls.Add(page)
             form.Show()
             Find(Of Button)(page, "Analyze").PerformClick()
-            PumpUntil(Function() Not DefragManager.a().b())
-            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("Fragmentation: ")))
+            PumpUntil(Function() Not DefragManager.a().b(), 120)
+            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("Fragmentation: ")), 120)
             Assert.True(drive.IsAnalyzed)
             Dim bar As Control = page.Controls.Find("fragmentationBar", True)(0)
             Assert.Equal(drive.d() & " %", bar.Text)
@@ -51,9 +42,9 @@ Public Class DefragPageTests
             form.EnsureHandle()
             MainForm.NotifyNodesOfType(GetType(DefragPage), True, "analyze")
             Dim page As Control = Pages(form).Single()
-            PumpUntil(Function() started.Count > 0)
+            PumpUntil(Function() started.Count > 0, 120)
             Find(Of Button)(page, "Stop").PerformClick()
-            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")))
+            PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")), 120)
             Assert.Equal(New String() {DiskDriveRegistry.b().c()(0).m()}, started.ToArray())
         End Using
         DefragManager.a().a(handler)

@@ -37,13 +37,7 @@ Public Class DiskCleanerPageTests
     ''' <summary>Clicks the button and lets the UI run until the page's job has finished.</summary>
     Private Sub RunToEnd(ByVal button As Button)
         button.PerformClick()
-        Dim scanFinished = Function() Not Field(Of Boolean)("scanning") AndAlso Field(Of Panel)("optionsPanel").Enabled
-        Dim until As Date = Date.Now.AddSeconds(30)
-        Do
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop Until scanFinished() OrElse Date.Now > until
-        Assert.True(scanFinished())
+        PumpUntil(Function() Not Field(Of Boolean)("scanning") AndAlso Field(Of Panel)("optionsPanel").Enabled, 30)
     End Sub
 
     Private Function Rows() As ListViewItem()

@@ -42,12 +42,7 @@ Public Class RegistryCleanerPageTests
     ''' <summary>Clicks the button, then lets the window work until the condition holds.</summary>
     Private Sub Click(ByVal button As String, ByVal done As Func(Of Boolean))
         Field(Of Button)(button).PerformClick()
-        Dim deadline As Date = Date.Now.AddSeconds(60)
-        While Not done() AndAlso Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        End While
-        Assert.True(done())
+        PumpUntil(done, 60)
     End Sub
 
     Private Sub Scan()
