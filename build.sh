@@ -13,6 +13,8 @@ install_missing() {
     command -v xvfb-run >/dev/null || missing+=(xvfb)
     command -v xauth >/dev/null || missing+=(xauth)
     command -v gcc >/dev/null || missing+=(gcc)
+    # trayer: a tray host on the tests' display, where Mono docks the tray icons as on a desktop.
+    command -v trayer >/dev/null || missing+=(trayer)
     # libXss.so.1: stubs/win32 opens it at run time for the user's idle time.
     dpkg -s libxss1 >/dev/null 2>&1 || missing+=(libxss1)
     if [ ${#missing[@]} -gt 0 ]; then
@@ -42,7 +44,8 @@ run_tests() {
     HOME=$MONO_REGISTRY_PATH XDG_CONFIG_HOME=$MONO_REGISTRY_PATH/.config TMPDIR=$MONO_REGISTRY_PATH
     for dll in tests/*/bin/Debug/*.Tests.dll; do
         # -noshadow: the assemblies run from their folder, where Mono finds the native stand-ins.
-        out=$(xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1) || true
+        # A run that hangs is ended and, having printed no totals, counts as failed.
+        out=$(timeout 600 xvfb-run -a sh -c 'trayer >/dev/null 2>&1 & sleep 1; mono "$0" "$1" -noshadow' "$runner" "$dll" 2>&1) || true
         echo "$out" | grep -E "\[FAIL\]|Total:|Exception|Assert" | head -60 || true
         line=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1) || true
         if [ -z "$line" ]; then

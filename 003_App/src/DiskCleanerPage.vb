@@ -62,7 +62,7 @@ Public Class DiskCleanerPage
             deleteButton.Dispose()
         End If
         deleteButton = New Button With {.Text = Localizer.a(1106, "Delete"), .Enabled = False}
-        deleteButton.SetBounds(Width - 260, Height - 36, 140, 26)
+        deleteButton.SetBounds(Width - 148, Height - 36, 140, 26)
         deleteButton.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         filter = New FilterPanel(Of ScanResult)(optionsPanel, deleteButton, statusLabel, cleaner, LogPaths.s)
         filter._countLabel.SetBounds(deleteButton.Left - 56, deleteButton.Top + 3, 48, 20)

@@ -61,7 +61,10 @@ public class TrayIconManager
         {
             // Activity updates reset the displayed load to zero.
             this.notifier.SetPercent(0);
-            this.notifier.HideIcon();
+            // Hidden on the main form's thread, where it was made: hidden from this one, Mono waits
+            // for a message that only that thread reads, while that thread waits for Mono's lock.
+            if (this.notifier.IsVisible())
+                this.mainForm.Invoke(new MethodInvoker(this.notifier.HideIcon));
         }
 
         private void trayIcon_DataUpdated(object sender, EventArgs e)
@@ -131,10 +134,11 @@ public class TrayIconManager
              
             this.mainForm = new MainForm(drives);
 
-            // The form is placed off-screen and hidden from the taskbar while its handle and
-            // controls are created, so it never flashes at a default position.
+            // The form is placed off-screen while its handle and controls are created, so it never
+            // flashes at a default position. It joins the taskbar before it has a handle: Mono
+            // remakes the window of a form whose ShowInTaskbar changes, and maps it though hidden.
             this.mainForm.Location = new Point(10000, 10000);
-            this.mainForm.ShowInTaskbar = false;
+            this.mainForm.ShowInTaskbar = true;
             this.mainForm.CreateControl();
             this.mainForm.EnsureHandle();
 
@@ -144,7 +148,6 @@ public class TrayIconManager
             int y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - mainForm.Height) / 2;
             mainForm.Location = new Point(x, y);
 
-            this.mainForm.ShowInTaskbar = true;
             MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_SettingsChanged);
             // The notifier is cleaned up when the application exits.
             Application.ApplicationExit += this.trayIcon_exit;
