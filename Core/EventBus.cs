@@ -14,6 +14,7 @@ public enum EventKind
     SettingsChanged,
     SettingsLoaded,
     ApplicationClosing,
+    ExitRequested,
     MonitoringToggled,
     IconVisibilityChanged,
     HddActivityVisibilityChanged,

@@ -22,7 +22,8 @@ public static class ServiceProxy {
 				} catch (Exception ex) {
 					ServiceProxy._Disposed = true;
 					ErrorLogger.LogError("Lost connection to service. Application will now exit", ex);
-					System.Windows.Forms.Application.Exit();
+					// The main window ends the program on its own thread, saving its state.
+					EventBus.Instance().Publish(EventKind.ExitRequested);
 					throw;
 				}
 			}

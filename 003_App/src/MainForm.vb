@@ -62,6 +62,8 @@ Public NotInheritable Class MainForm
                                       New EventKind() {EventKind.DrivesChanged, EventKind.SmartUpdated, EventKind.ActivityUpdated})
         EventBus.Instance().Subscribe(New EventCallback(AddressOf ForceClose), _
                                       New EventKind() {EventKind.SettingsChanged})
+        EventBus.Instance().Subscribe(New EventCallback(Sub(data) If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf ExitApplication))), _
+                                      New EventKind() {EventKind.ExitRequested})
 
         ' RefreshFromData does nothing until a handle exists, so the status bar is filled once the
         ' handle is created.

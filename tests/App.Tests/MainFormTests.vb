@@ -77,6 +77,25 @@ Public Class MainFormTests
         Assert.False(AppState.IsExiting())
     End Sub
 
+    <Fact>
+    Public Sub LosingTheServiceEndsTheProgramWithItsMessagesSaved()
+        File.Delete(Project.GetMessagesFilePath())
+        ' No service answers in the test run's own TMPDIR; the task loop's thread finds it gone.
+        ServiceProxy.Connect()
+        Threading.ThreadPool.QueueUserWorkItem(Sub(state)
+                                                   Try
+                                                       ServiceProxy.Service.GetDriveCount()
+                                                   Catch
+                                                   End Try
+                                               End Sub)
+        Try
+            PumpUntil(Function() form.IsDisposed, 10)
+            Assert.True(File.Exists(Project.GetMessagesFilePath()))
+        Finally
+            AppState.SetExiting(False)
+        End Try
+    End Sub
+
     Private Function Entries(ByVal parent As Control) As List(Of Label)
         Dim found As New List(Of Label)
         For Each child As Control In parent.Controls
