@@ -50,6 +50,9 @@ Public Class DriveItemPage
         ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
         temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), Drive.e)))
         temperature.Value = Drive.e
+        For Each box As DiskDriveControl In logicalDrives
+            box.UpdateDisplay()
+        Next
     End Sub
 
     ''' <summary>
