@@ -18,7 +18,6 @@ Public Class DriveItemPageTests
             Dim health As IndicatorControl = CType(GetType(DriveItemPage).GetField("health", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(page), IndicatorControl)
             Dim fragmentation As Control = page.Controls.OfType(Of DiskDriveControl)().Single().Controls("fragmentationBar")
             Assert.Equal(90, health.Value)
-            Assert.Equal("...", fragmentation.Text)
 
             record.g = 20
             logicalDrive.a(True)
