@@ -73,12 +73,16 @@ public static class AppInfo
         EventHandler handler;
         lock (sync)
         {
+            // Only a missing date is a first run; one that cannot be read, or lies after today,
+            // leaves no days of trial.
             DateTime firstRun = AppSettings.a("FirstRunDate", DateTime.MinValue);
-            if (firstRun == DateTime.MinValue)
+            if (AppSettings.GetString("FirstRunDate", null) == null)
             {
                 firstRun = DateTime.Now;
                 AppSettings.a("FirstRunDate", firstRun.ToString("o", CultureInfo.InvariantCulture));
             }
+            else if (firstRun.Date > DateTime.Now.Date)
+                firstRun = DateTime.MinValue;
             int days = Math.Max(0, Math.Min(TrialDays, TrialDays - (DateTime.Now.Date - firstRun.Date).Days));
 
             string name = AppSettings.GetString("RegistrationName", null);

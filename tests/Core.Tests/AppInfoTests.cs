@@ -17,6 +17,25 @@ public class AppInfoTests
         Assert.Equal(expired, AppInfo.e());
     }
 
+    [Theory]
+    [InlineData(null, 30)]
+    [InlineData("not a date", 0)]
+    [InlineData("ten days ahead", 0)]
+    public void OnlyAMissingFirstRunDateStartsATrial(string stored, int daysLeft)
+    {
+        using (Microsoft.Win32.RegistryKey settings = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(AppSettings.KeyPath))
+        {
+            if (stored == null)
+                settings.DeleteValue("FirstRunDate", false);
+            else
+                settings.SetValue("FirstRunDate", stored == "ten days ahead" ? DateTime.Now.AddDays(10).ToString("o", CultureInfo.InvariantCulture) : stored);
+        }
+        AppInfo.g();
+        Assert.Equal(daysLeft, AppInfo.d());
+        Assert.Equal(daysLeft == 0, AppInfo.e());
+        Assert.NotNull(AppSettings.GetString("FirstRunDate", null));
+    }
+
     [Fact]
     public void RefusedRegistrationLeavesTheProgramUnregistered()
     {
