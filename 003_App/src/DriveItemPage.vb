@@ -30,18 +30,17 @@ Public Class DriveItemPage
         performance.CriticalValue = AppSettings.a(Key("Performance") & "Critical", AlertSettings.GetThreshold("HddMOnPerfAlert"))
         health.CriticalValue = AppSettings.a(Key("Health") & "Critical", AlertSettings.GetThreshold("HddMOnHealthAlert"))
         temperature.CriticalValue = AppSettings.a(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
-        ShowRecord()
         EventBus.Instance().Subscribe(New EventCallback(AddressOf OnSmartUpdated), New EventKind() {EventKind.SmartUpdated})
 
         ' Below the indicators: Mono's larger font widens both, so they do not fit side by side.
         For Each logicalDrive As HDDObserver.Implementation.CS.DiskDrive In drive.GetDrives()
             Dim box As New DiskDriveControl(logicalDrive)
             box.Location = New Point(8, y)
-            box.UpdateDisplay()
             Controls.Add(box)
             logicalDrives.Add(box)
             y += box.Height + 8
         Next
+        ShowRecord()
     End Sub
 
     Private Sub ShowRecord()
