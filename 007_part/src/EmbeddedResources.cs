@@ -65,7 +65,10 @@ public static class EmbeddedResources
                 {
                     throw new Exception("Image " + name + " not found.");
                 }
-                image = new Bitmap(manifestResourceStream);
+                // A bitmap reads its stream as long as it lives: it gets a copy of its own.
+                MemoryStream imageStream = new MemoryStream();
+                manifestResourceStream.CopyTo(imageStream);
+                image = new Bitmap(imageStream);
                 manifestResourceStream.Close();
                 imageCache[resourceName] = image;
             }

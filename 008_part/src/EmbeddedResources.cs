@@ -83,7 +83,10 @@ public static class EmbeddedResources
 					    {
 						    throw new Exception(SG.Get(2547, SG.Get(2547, "Image ")) + name + SG.Get(2546, " not found."));
 					    }
-					    image2 = new Bitmap(manifestResourceStream);
+					    // A bitmap reads its stream as long as it lives: it gets a copy of its own.
+					    var imageStream = new System.IO.MemoryStream();
+					    manifestResourceStream.CopyTo(imageStream);
+					    image2 = new Bitmap(imageStream);
 					    manifestResourceStream.Close();
 					    images[key] = image2;
 	
