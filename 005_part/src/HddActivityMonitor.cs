@@ -85,16 +85,10 @@ public class HddActivityMonitor : MonitorBase, ITask
 		{
 			// When display is turned off, only subscribers are notified. No sample is taken, so
 			// the stored load keeps its last value.
-			if (this.activityUpdated != null)
-			{
-				this.activityUpdated(this, EventArgs.Empty);
-			}
+			this.activityUpdated?.Invoke(this, EventArgs.Empty);
 			return;
 		}
-		if (this.thresholdReached != null)
-		{
-			this.thresholdReached(this, EventArgs.Empty);
-		}
+		this.thresholdReached?.Invoke(this, EventArgs.Empty);
 		// The counter reports idle time, so load is its complement. The scaling factor can push
 		// the value out of range, hence the clamp to 0–100 below.
 		float load = 100f - (this.diskStats ? this.ReadDiskStatsIdle() : this.counter.NextValue());
@@ -171,10 +165,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 
 	public void OnActivityUpdated()
 	{
-		if (this.activityUpdated != null)
-		{
-			this.activityUpdated(this, EventArgs.Empty);
-		}
+		this.activityUpdated?.Invoke(this, EventArgs.Empty);
 	}
 
 	public HddActivityMonitor()

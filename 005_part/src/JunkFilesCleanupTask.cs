@@ -65,8 +65,8 @@ public class JunkFilesCleanupTask : MaintenanceTask
 			// Bytes become whole megabytes by dividing and truncating, so 5,767,168 bytes gives 5
 			// MB before the threshold check.
 			num /= 1048576L;
-			// The same setting that switches the task on also supplies the megabyte threshold.
-			if (num >= ConfigStore.GetLong("HddMOnJunkFilesAlert"))
+			// The megabyte threshold is kept beside the setting that switches the task on.
+			if (num >= ConfigStore.GetLong("HddMOnJunkFilesAlertThreshold"))
 			{
 				AlertManager.Show(new Alert("LastDiskCleaningClutter", AlertLevel.Warning, Localizer.Translate(1704, "Drives Cleaning"), string.Format(Localizer.Translate(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner."), num), Localizer.Translate(1706, "Start 'Disk Cleaner'"), new MethodInvoker(JunkFilesCleanupTask.OpenDiskCleaner)));
 			}

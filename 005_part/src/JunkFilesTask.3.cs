@@ -79,9 +79,8 @@ public class JunkFilesTask : ScheduledTask
             // Integer division truncates, so 1.9 MB of junk counts as 1 MB against the threshold.
             totalTemp /= (1024 * 1024); //Convert to MB
 
-            // The same setting key that enables the task in Execute is read here as the MB
-            // threshold.
-            if (totalTemp >= AppSettings.GetLong("HddMOnJunkFilesAlert"))
+            // The MB threshold is kept beside the setting that enables the task in Execute.
+            if (totalTemp >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
             {
                 AlertManager.Add(new Alert("LastDiskCleaningClutter", AlertSeverity.Recommendation, Localization.GetText(1704, "Drives Cleaning", new object[0]), string.Format(Localization.GetText(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), totalTemp), Localization.GetText(1706, "Start 'Disk Cleaner'", new object[0]), lnkPatchUsageChecker_LinkClicked));
             }

@@ -59,7 +59,7 @@ public class JunkFilesTask : GenericTask
             // dropped: 5,767,168 bytes gives 5 MB. The threshold is compared in these same units.
             filesSize /= 1024 * 1024;
 
-            if (filesSize >= OptimizerRegistry.GetDword("HddMOnJunkFilesAlert"))
+            if (filesSize >= OptimizerRegistry.GetDword("HddMOnJunkFilesAlertThreshold"))
                 Func1App.AddAlert(new Alert(
                     "LastDiskCleaningClutter",
                     AlertLevel.Warning,

@@ -54,8 +54,8 @@ using HDDObserver.Implementation.CS;
 					{
 						driveInfoForLogicalDrive2.SetLastClutterSize(driveInfoForLogicalDrive2.GetLastClutterSize() + num2);
 					}
-					// Only even indices are visited, so every second entry of the recycle-bin
-					// folder array is skipped.
+					// The locator gives pairs of a path and its label: the paths stand at even
+					// indices.
 					num += 2;
 				}
 
@@ -75,17 +75,15 @@ using HDDObserver.Implementation.CS;
 						}
 						Thread.Sleep(0);
 					}
-					// Like the recycle-bin loop, this steps by two and reads only the entries at
-					// even indices.
+					// Like the recycle-bin loop, this steps over each path's label.
 					num += 2;
 				}
 
 				// Bytes are converted to whole megabytes and rounded down before comparison, so
 				// 1,572,864 bytes counts as 1 MB.
 				maxDiskClutter /= 1048576L;
-				// The same setting key serves as both the on/off flag in Execute and the megabyte
-				// threshold here.
-				if (maxDiskClutter >= AppSettings.GetLong("HddMOnJunkFilesAlert"))
+				// The megabyte threshold is kept beside the on/off flag that Execute reads.
+				if (maxDiskClutter >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
 				{
 					SetAlert(maxDiskClutter);
 				}

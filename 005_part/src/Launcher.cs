@@ -232,7 +232,7 @@ class Launcher
             {
                 // Removes the per-machine Run entry once the service is installed; any failure
                 // here is ignored.
-                Microsoft.Win32.RegistryKey startKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run");
+                using (Microsoft.Win32.RegistryKey startKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Run"))
                 if (startKey.GetValue("HDD Observer") != null)
                     startKey.DeleteValue("HDD Observer");
             }

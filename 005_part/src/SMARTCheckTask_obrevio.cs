@@ -178,7 +178,7 @@ public class HealthCheckTask : ITask
                 int temperature = reader.Temperature;
                 float reliability = reader.Reliability;
                 float performance = reader.Performance;
-                string serialNumber = reader.SerialNumber;
+                string serialNumber = reader.SerialNumber.Trim();
                 // A performance reading below 80 is replaced by spinDelay, and detail line 1 is
                 // rewritten to match it.
                 if (reader.Performance < 80f)
@@ -192,8 +192,7 @@ public class HealthCheckTask : ITask
                 {
                     letters[j] = (char)letterCodes[j];
                 }
-                // Records are matched by the untrimmed serial, while updates store the trimmed
-                // serial in m, so a padded serial matches only if trimming leaves it unchanged.
+                // Records are matched, made and updated by the trimmed serial.
                 this.currentRecord = this.FindRecord(serialNumber);
                 if (this.currentRecord != null)
                 {

@@ -39,9 +39,15 @@ public class TaskManager
             // A second Start2 while running is rejected rather than starting a second loop.
             throw new Exception("Task Manager is already running");
         }
+        // A loop that Stop ended has yet to see it and stop its monitors: it ends before another starts.
+        if (this.loopThread != null)
+        {
+            this.loopThread.Join();
+        }
         this.running = true;
         this.RunStartupTasks();
-        new Thread(new ThreadStart(this.RunLoop)).Start();
+        this.loopThread = new Thread(new ThreadStart(this.RunLoop));
+        this.loopThread.Start();
     }
 
     private void RunLoop()
@@ -61,6 +67,7 @@ public class TaskManager
 
     private void StopMonitors()
     {
+        lock (this.tasks)
         foreach (object obj in this.tasks)
         {
             MonitorBase monitor = obj as MonitorBase;
@@ -261,6 +268,7 @@ public class TaskManager
         this.errorOccurred -= handler;
     }
     private readonly List<ITask> tasks;
+    private Thread loopThread;
     private bool running;
     private bool tasksEnabled = true;
     private ulong cycle;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Configuration.Install;
 using System.Diagnostics;
 using System.IO;
@@ -22,6 +23,25 @@ public class StartTests
         public bool IsEnabled() { return false; }
         public double GetInterval() { return 0.5; }
         public bool RunsInBackground() { return false; }
+    }
+
+    /// <summary>A monitor that notes the threads it runs on, and adds a task from another thread while it stops.</summary>
+    private class ThreadsTask : MonitorBase, ITask
+    {
+        public readonly List<int> Threads = new List<int>();
+        public TaskManager Manager;
+        public string GetName() { return "Threads"; }
+        public void Execute() { lock (Threads) if (!Threads.Contains(Thread.CurrentThread.ManagedThreadId)) Threads.Add(Thread.CurrentThread.ManagedThreadId); }
+        public bool IsEnabled() { return false; }
+        public double GetInterval() { return 0.5; }
+        public bool RunsInBackground() { return false; }
+
+        public override void Stop()
+        {
+            Thread adder = new Thread(() => Manager.AddTasks(new ITask[] { new CountingTask() }));
+            adder.Start();
+            adder.Join(300);
+        }
     }
 
     private static Type LauncherType(string name)
@@ -61,6 +81,22 @@ public class StartTests
             MainForm.BuildTrayMenuItems()[1].PerformClick();
             Assert.Equal(runs, task.Runs);
         }
+    }
+
+    [Fact]
+    public void LoopStartedAgainRightAfterStopRunsAloneAndStopsItsMonitorsFirst()
+    {
+        TaskManager manager = new TaskManager();
+        ThreadsTask task = new ThreadsTask { Manager = manager };
+        manager.AddTasks(new ITask[] { task });
+        manager.Start2();
+        Thread.Sleep(700);
+        manager.Stop();
+        manager.Start2();
+        lock (task.Threads) task.Threads.Clear();
+        Thread.Sleep(1500);
+        manager.Stop();
+        lock (task.Threads) Assert.Single(task.Threads);
     }
 
     [Fact]
