@@ -122,7 +122,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
         Try
 
             ' A CancelledException gives "Done" when GetCancelled is true, else "Interrupted";
-            ' other exceptions leave the status unchanged.
+            ' other exceptions are logged and leave the status unchanged.
             WorkThread = System.Threading.Thread.CurrentThread
 
             ft.b(Me)
@@ -139,6 +139,8 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
                 SetStatus(Localizator.SG.Get(2182, "Interrupted"))
                 Return
             End If
+        Catch ex As Exception
+            ErrorLogger.c(ex)
 
         Finally
 

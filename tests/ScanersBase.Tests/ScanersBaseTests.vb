@@ -169,4 +169,28 @@ Public Class ScanersBaseTests
         Assert.True(System.IO.File.Exists(old2))
     End Sub
 
+    ''' <summary>A job whose work fails.</summary>
+    Private Class FailingJob
+        Inherits ThreadedJob(Of EventArgs)
+
+        Protected Overrides Sub Title()
+            Throw New IOException("The drive is gone")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AJobThatFailsOnItsOwnThreadEndsAndTheProgramGoesOn()
+        Dim job As New FailingJob()
+        Dim worker As Threading.Thread = Nothing
+        Dim ended As New Threading.ManualResetEvent(False)
+        job.AddStarted(Sub(s, e)
+                           worker = Threading.Thread.CurrentThread
+                           ended.Set()
+                       End Sub)
+        job.AddChanged(True)
+        Assert.True(ended.WaitOne(10000))
+        Assert.True(worker.Join(10000))
+        Assert.False(job.IsRunning)
+    End Sub
+
 End Class
