@@ -41,9 +41,10 @@ Public Class FileTypeScanner
             Dim valueNames As String() = RootKey.GetValueNames
             For i As Integer = 0 To valueNames.Length - 1
                 Dim name As String = valueNames(i)
+                ValueName = ""
                 Try
-                    ' Only REG_SZ values are read. Values of other kinds are never assigned to
-                    ' ValueName.
+                    ' Only REG_SZ values are read. For values of other kinds ValueName stays
+                    ' empty.
                     If RootKey.GetValueKind(name) = RegistryValueKind.String Then
                         ValueName = RootKey.GetValue(name, "")
                     End If
@@ -232,6 +233,7 @@ Public Class FileTypeScanner
             Dim valueNames As String() = RootKey.GetValueNames
             For i As Integer = 0 To valueNames.Length - 1
                 Dim name As String = valueNames(i)
+                ValueName = ""
                 Try
                     If RootKey.GetValueKind(name) = RegistryValueKind.String Then
                         ValueName = RootKey.GetValue(name, "")

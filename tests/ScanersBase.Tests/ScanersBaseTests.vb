@@ -58,6 +58,17 @@ Public Class ScanersBaseTests
         Assert.DoesNotContain(found, Function(k) k.Contains("hddogood"))
     End Sub
 
+    <Theory>
+    <InlineData(".hddostale")>
+    <InlineData("hddostale")>
+    Public Sub FileTypeScannerReportsNoNumberValueWithTheDataOfTheValueBefore(ByVal root As String)
+        Put(Registry.ClassesRoot, root, "Path", Missing)
+        Put(Registry.ClassesRoot, root & "\Sub").SetValue("Count", 1)
+        Dim found = Keys(Scan(New FileTypeScanner()))
+        Assert.Contains(root & "|path", found)
+        Assert.DoesNotContain(root & "\sub|count", found)
+    End Sub
+
     <Fact>
     Public Sub AppPathScannerReportsAnEmptyAppPathAndAValueNamingAMissingFile()
         Put(Registry.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\hddo.exe")
