@@ -377,6 +377,7 @@ Public Class FileTypeScanner
                     ElseIf HasValidEntries(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath) = True Then
                         ' The extension is logged only if fileExtsValid is still True after its
                         ' whole subtree has been walked.
+                        fileExtsValid = True
                         ScanFileExtKeys("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath)
                         If fileExtsValid = True Then
                             LogEvent("HKEY_CURRENT_USER", "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath, "", "", "Invalid FileExt")

@@ -70,6 +70,15 @@ Public Class ScanersBaseTests
     End Sub
 
     <Fact>
+    Public Sub FileTypeScannerReportsAnExplorerExtensionWithNothingBelowIt()
+        Const exts As String = "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\"
+        Put(Registry.CurrentUser, exts & ".hddoopen")
+        Put(Registry.CurrentUser, exts & ".hddoopen\OpenWithList")
+        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.Parent & "|" & i.GetTags()(1)).ToList()
+        Assert.Contains(exts & ".hddoopen|Invalid FileExt", found)
+    End Sub
+
+    <Fact>
     Public Sub AppPathScannerReportsAnEmptyAppPathAndAValueNamingAMissingFile()
         Put(Registry.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\hddo.exe")
         Put(Registry.LocalMachine, "SOFTWARE\HDDOApp", "Bad", Missing)
