@@ -86,7 +86,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ScanFolder(CookieFiles, Localizator.SG.Get(2197, "Cookie", New Object() {}))
         End If
         If (OptionChecker.a("RecentFiles")) Then
-            Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", Localizator.SG.Get(2198, "Recent", New Object() {}), " "), String)
+            Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", " "), String)
             ScanFolder(RecentFiles, Localizator.SG.Get(2198, "Recent", New Object() {}))
         End If
         If (OptionChecker.a("LocalTemp")) Then

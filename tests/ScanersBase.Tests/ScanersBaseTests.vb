@@ -129,6 +129,18 @@ Public Class ScanersBaseTests
         Assert.DoesNotContain("fresh.tmp", found)
     End Sub
 
+    <Fact>
+    Public Sub TempFileCleanerScansTheRecentFolderInAnotherLanguage()
+        Put(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", temp)
+        NewFile("old.tmp", 30)
+        Localizer.Texts(2198) = "Récent"
+        Try
+            Assert.Contains("Récent File", Scan(New TempFileCleaner(temp)).Select(Function(r) r.Description))
+        Finally
+            Localizer.Texts.Remove(2198)
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("Bad", "value", True)>
     <InlineData("", "key", False)>
