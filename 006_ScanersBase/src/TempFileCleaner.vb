@@ -175,8 +175,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         Dim CTI As System.IO.DirectoryInfo
                         For n As Int32 = 0 To TDir.Length - 1
                             CTI = TDir(n)
-
-                            AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                            Try
+                                AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                            Catch ex As CancelledException
+                                Throw
+                            Catch ex As Exception
+                                ErrorLogger.c(ex)
+                            End Try
                         Next
 
                     End With
