@@ -379,7 +379,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Function MatchesCustomPattern(ByVal filePath As String) As Boolean
         MatchesCustomPattern = False
 
-        If ScanSettings.Options.e.Count = 0 Then
+        If ScanSettings.Options.e Is Nothing OrElse ScanSettings.Options.e.Count = 0 Then
             Return False
         End If
         Try
