@@ -35,9 +35,9 @@ Friend Module ShellInterop
     ''' </summary>
     <Flags()> _
     Public Enum ResolveFlags
-        NoUserInterface = 4
-        NoSearch = 1
-        NoTrack = 2
+        NoUserInterface = 1
+        NoSearch = 16
+        NoTrack = 32
     End Enum
 
 #End Region
@@ -48,6 +48,14 @@ Friend Module ShellInterop
     <InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown)> _
     <GuidAttribute("0000010B-0000-0000-C000-000000000046")> _
     Public Interface IFileSaver
+
+        Sub GetClassID(<Out()> ByRef pClassID As Guid)
+
+        <PreserveSig()> _
+        Function IsDirty() As Integer
+
+        Sub Load(<MarshalAs(UnmanagedType.LPWStr)> ByVal pszFileName As String, _
+              ByVal dwMode As Integer)
 
         Sub Save(<MarshalAs(UnmanagedType.LPWStr)> ByVal pszFile As String, _
               ByVal fRemember As Integer)
@@ -60,20 +68,20 @@ Friend Module ShellInterop
 
     ''' <summary>
     ''' Marshalled sequentially in declaration order, so reordering fields changes the native
-    ''' layout. The ByValTStr fields are fixed inline buffers of 14 and 260 characters.
+    ''' layout. The ByValTStr fields are fixed inline buffers of 260 and 14 characters.
     ''' </summary>
     Public Structure FileFindData
         Private Const MAX_PATH As Integer = 260 'taken from windef.h
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=14)> Public AlternateFileName As String
-        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)> Public FileName As String
         Public Attributes As Integer
-        Public Reserved0 As Integer
-        Public Reserved1 As Integer
         Public CreationTime As System.Runtime.InteropServices.ComTypes.FILETIME
         Public LastAccessTime As System.Runtime.InteropServices.ComTypes.FILETIME
         Public LastWriteTime As System.Runtime.InteropServices.ComTypes.FILETIME
         Public SizeHigh As Integer
         Public SizeLow As Integer
+        Public Reserved0 As Integer
+        Public Reserved1 As Integer
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=MAX_PATH)> Public FileName As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=14)> Public AlternateFileName As String
     End Structure
 
 #End Region

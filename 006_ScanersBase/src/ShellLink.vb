@@ -17,7 +17,7 @@ Friend Class ShellLink
     Public Function b() As String
         Dim target As New StringBuilder(260)
         Dim data As New ShellInterop.FileFindData()
-        CType(link, ShellInterop.IShortcutReader).GetPath(target, target.Capacity, data, ShellInterop.ResolveFlags.NoTrack)
+        CType(link, ShellInterop.IShortcutReader).GetPath(target, target.Capacity, data, 0)
         Return target.ToString()
     End Function
 
