@@ -133,6 +133,8 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
                 End If
             End If
+        Catch ex As CancelledException
+            Throw
         Catch ex As Exception
             ErrorLogger.c(ex)
         End Try
@@ -188,6 +190,8 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 End If
 
             End If
+        Catch ex As CancelledException
+            Throw
         Catch ex As Exception
             ErrorLogger.c(ex)
         End Try
