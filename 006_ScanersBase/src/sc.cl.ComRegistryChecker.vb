@@ -252,7 +252,7 @@ Public Class ComRegistryChecker
                         ' An unbraced value is never reported here; only a braced value that is
                         ' not registered is.
                         If value.StartsWith("{") AndAlso value.EndsWith("}") AndAlso IsRegisteredGuid(value) = False Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, "Invalid VersionIndependentProgID", "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2219, "Invalid TypeLib"), "key")
                         End If
                     Else
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, Localizator.SG.Get(2209, "Null TypeLib")), "key")
