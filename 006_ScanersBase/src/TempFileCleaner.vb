@@ -431,9 +431,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         End Try
         If ScanSettings.Options.l Then
             Try
-                ' Folders whose path contains the user temp path, or the Windows temp folder, are
-                ' excluded.
-                If InStr(folderPath.ToLower, System.IO.Path.GetTempPath.ToLower) > 0 OrElse InStr(folderPath.ToLower, (System.IO.Directory.GetParent(System.Environment.SystemDirectory).ToString & "\temp").ToLower) > 0 Then
+                ' The user temp folder and the folders below it, and folders whose path contains
+                ' the Windows temp folder, are excluded.
+                If InStr((folderPath & System.IO.Path.DirectorySeparatorChar).ToLower, System.IO.Path.GetTempPath.ToLower) > 0 OrElse InStr(folderPath.ToLower, (System.IO.Directory.GetParent(System.Environment.SystemDirectory).ToString & "\temp").ToLower) > 0 Then
                     IsExcludedFolder = True
                 Else
                     Return IsExcludedFolder
