@@ -483,10 +483,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         ' These checks are exclusive and run in order. A custom-pattern match
                         ' wins, and when g is set the zero-byte check never runs.
                         If (MatchesCustomPattern(S)) Then
-                            ' Remove(0,1) strips the dot from the extension, so "a.tmp" gives "TMP
-                            ' File". With no extension, Remove throws and the file is logged and
-                            ' skipped.
-                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.Remove(0, 1) & Localizator.SG.Get(2202, " File", New Object() {}))
+                            ' TrimStart strips the dot from the extension, so "a.tmp" gives "TMP
+                            ' File", and a file with no extension gives " File".
+                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
                         ElseIf (ScanSettings.Options.g) Then
                             If (IsBrokenLink(S)) Then
                                 AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
