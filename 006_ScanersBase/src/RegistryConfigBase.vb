@@ -63,21 +63,22 @@ Public MustInherit Class RegistryConfigBase
         SyncLock GetType(RegistryConfigBase)
             Try
 
-                Dim k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
-                If k Is Nothing Then Return False
+                Using k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
+                    If k Is Nothing Then Return False
 
-                If k.ValueCount >= 2 Then Return False
-                ' Unlike HasEntries, any default value here, even an empty string, counts as data.
-                If k.GetValue("", Nothing) IsNot Nothing Then Return False
+                    If k.ValueCount >= 2 Then Return False
+                    ' Unlike HasEntries, any default value here, even an empty string, counts as data.
+                    If k.GetValue("", Nothing) IsNot Nothing Then Return False
 
-                Dim sa As String() = k.GetValueNames
-                For Each ss As String In sa
-                    If ss <> "" Then
-                        Return False
-                    End If
-                Next
+                    Dim sa As String() = k.GetValueNames
+                    For Each ss As String In sa
+                        If ss <> "" Then
+                            Return False
+                        End If
+                    Next
 
-                Return True
+                    Return True
+                End Using
 
             Catch ex As CancelledException
                 Throw
