@@ -44,6 +44,7 @@ Public Class SoftwareRegistryScanner
                 subKey = hive.OpenSubKey(keyPath)
                 If Not subKey Is Nothing Then
                     subKeyNames = subKey.GetSubKeyNames
+                    subKey.Close()
                     For index = 0 To subKeyNames.Length - 1
                         subKeyName = subKeyNames(index)
                         ' Each child gets its own Try so one unreadable subkey is logged and its
@@ -84,6 +85,7 @@ Public Class SoftwareRegistryScanner
             RootKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(("SOFTWARE"))
             If Not RootKey Is Nothing Then
                 machineKeyNames = RootKey.GetSubKeyNames
+                RootKey.Close()
                 For machineIndex = 0 To machineKeyNames.Length - 1
                     BasePath = machineKeyNames(machineIndex)
                     SetStatus("Software: " & "SOFTWARE\" & BasePath) 'update status
@@ -120,6 +122,7 @@ Public Class SoftwareRegistryScanner
             RootKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(("SOFTWARE"))
             If Not RootKey Is Nothing Then
                 userKeyNames = RootKey.GetSubKeyNames
+                RootKey.Close()
                 For userIndex = 0 To userKeyNames.Length - 1
                     BasePath = userKeyNames(userIndex)
                     SetStatus("Software: " & "SOFTWARE\" & BasePath) 'update status
