@@ -152,6 +152,7 @@ Public Class ComRegistryChecker
                     ' CStr of a value that is not a string can throw. The catch below logs it and
                     ' the other checks still run.
                     value = CStr(serverKey.GetValue("", ""))
+                    serverKey.Close()
                     If value <> "" Then
                         ' A braced value is checked as a registered COM ID. Any other value goes
                         ' to GuidValidator.c.
@@ -179,6 +180,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(progIdKey.GetValue("", ""))
+                    progIdKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
@@ -215,6 +217,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(progIdKey.GetValue("", ""))
+                    progIdKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
@@ -248,6 +251,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(typeLibKey.GetValue("", ""))
+                    typeLibKey.Close()
                     If value <> "" Then
                         ' An unbraced value is never reported here; only a braced value that is
                         ' not registered is.
@@ -273,6 +277,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(iconKey.GetValue("", ""))
+                    iconKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2211, "Invalid DefaultIcon"), "key")
@@ -294,6 +299,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(serverKey.GetValue("", ""))
+                    serverKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, "Invalid LocalServer32", "key")
@@ -315,6 +321,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(bitmapKey.GetValue("", ""))
+                    bitmapKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2214, "Invalid ToolboxBitmap32"), "key")
@@ -337,6 +344,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(handlerKey.GetValue("", ""))
+                    handlerKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") AndAlso IsRegisteredGuid(value) = False Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2216, "Invalid DropHandler"), "key")
@@ -360,6 +368,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(serverKey.GetValue("", ""))
+                    serverKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
@@ -394,6 +403,7 @@ Public Class ComRegistryChecker
             Dim parentKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath)
             If parentKey Is Nothing = False Then
                 Dim subKeyNames() As String = subKeyNamesOf(parentKey)
+                parentKey.Close()
                 Dim index As Integer = 0
                 Do While index < subKeyNames.Length
                     Dim subKeyName As String = subKeyNames(index)
@@ -436,6 +446,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(typeLibKey.GetValue("", ""))
+                    typeLibKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             Try
@@ -464,6 +475,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(proxyKey.GetValue("", ""))
+                    proxyKey.Close()
                     If value <> "" Then
                         ' A proxy/stub reference is accepted if the ID is registered under any of
                         ' the three roots.
@@ -493,6 +505,7 @@ Public Class ComRegistryChecker
             Dim parentKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath, False)
             If parentKey Is Nothing = False Then
                 Dim subKeyNames() As String = parentKey.GetSubKeyNames
+                parentKey.Close()
                 Dim index As Integer = 0
                 Dim subKeyName As String
                 Do While index < subKeyNames.Length
@@ -523,6 +536,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(win32Key.GetValue("", ""))
+                    win32Key.Close()
                     If value <> "" Then
                         ' A one-character last part is dropped before the check, for example
                         ' "C:\lib\a.tlb\2" becomes "C:\lib\a.tlb". A value with no directory part
@@ -548,6 +562,7 @@ Public Class ComRegistryChecker
                         Return
                     End If
                     value = CStr(helpKey.GetValue("", ""))
+                    helpKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2225, "Invalid HELPDIR"), "key")
@@ -575,6 +590,7 @@ Public Class ComRegistryChecker
             Dim parentKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath, False)
             If parentKey Is Nothing = False Then
                 Dim subKeyNames() As String = parentKey.GetSubKeyNames
+                parentKey.Close()
                 Dim index As Integer = 0
                 Dim subKeyName As String
                 Do While index < subKeyNames.Length
