@@ -60,6 +60,7 @@ Public Class FileTypeScanner
                     End If
                 End If
             Next
+            RootKey.Close()
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
@@ -76,6 +77,7 @@ Public Class FileTypeScanner
             Dim key As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath)
             If key Is Nothing Then Exit Sub
             Dim subKeyNames As String() = key.GetSubKeyNames
+            key.Close()
             For i As Integer = 0 To subKeyNames.Length - 1
                 Dim subKeyName As String = subKeyNames(i)
                 CheckFileTypeValues(keyPath & "\" & subKeyName)
@@ -104,6 +106,7 @@ Public Class FileTypeScanner
             Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(keyPath)
             If key Is Nothing Then Exit Sub
             Dim subKeyNames As String() = key.GetSubKeyNames
+            key.Close()
             For i As Integer = 0 To subKeyNames.Length - 1
                 Dim subKeyName As String = subKeyNames(i)
                 ' fileExtsValid is one shared field, so once any subkey sets it False, every level
@@ -136,6 +139,7 @@ Public Class FileTypeScanner
                 Dim key As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath)
                 If key IsNot Nothing Then
                     defaultValue = key.GetValue("", "")
+                    key.Close()
                 End If
             Catch ex As Exception
                 ErrorLogger.c(ex)
@@ -194,6 +198,7 @@ Public Class FileTypeScanner
                     Dim handlersKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath)
                     If handlersKey IsNot Nothing Then
                         Dim handlerNames As String() = handlersKey.GetSubKeyNames
+                        handlersKey.Close()
                         For i As Integer = 0 To handlerNames.Length - 1
                             Dim handlerName As String = handlerNames(i)
                             ' A handler subkey may be named by a braced CLSID itself. Otherwise
@@ -209,6 +214,7 @@ Public Class FileTypeScanner
                                     ' This block is the last of the suffix checks, so reusing
                                     ' defaultValue here cannot affect the checks above.
                                     defaultValue = handlerKey.GetValue("", "")
+                                    handlerKey.Close()
                                     If defaultValue = "" Then
                                         LogEvent("HKEY_CLASSES_ROOT", keyPath & "\" & handlerName, "", "", "Null ContextMenuHandlers")
                                     ElseIf defaultValue.StartsWith("{") AndAlso defaultValue.EndsWith("}") Then
@@ -250,6 +256,7 @@ Public Class FileTypeScanner
                     End If
                 End If
             Next
+            RootKey.Close()
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
@@ -265,6 +272,7 @@ Public Class FileTypeScanner
             Dim key As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath)
             If key Is Nothing Then Exit Sub
             Dim subKeyNames As String() = key.GetSubKeyNames
+            key.Close()
             For i As Integer = 0 To subKeyNames.Length - 1
                 Dim subKeyName As String = subKeyNames(i)
                 CheckFileTypeKey(keyPath & "\" & subKeyName)
@@ -444,6 +452,7 @@ Public Class FileTypeScanner
                                 End Try
                             Next
                         End If
+                        listKey.Close()
                     End If
                 Catch ex As CancelledException
                     Throw
@@ -471,6 +480,7 @@ Public Class FileTypeScanner
                                 End Try
                             Next
                         End If
+                        progidsKey.Close()
                     End If
                 Catch ex As CancelledException
                     Throw
