@@ -189,6 +189,7 @@ Public Class RegistryAppPathScanner
                             ErrorLogger.c(ex)
                         End Try
                     Next
+                    subKey.Close()
                 End If
             End If
         Catch ex As CancelledException
@@ -225,6 +226,7 @@ Public Class RegistryAppPathScanner
                             ErrorLogger.c(ex)
                         End Try
                     Next
+                    subKey.Close()
                 End If
             End If
         Catch ex As CancelledException
@@ -275,6 +277,7 @@ Public Class RegistryAppPathScanner
                         ErrorLogger.c(ex)
                     End Try
                 Next
+                RootKey.Close()
             End If
         Catch ex As CancelledException
             Throw
@@ -317,6 +320,7 @@ Public Class RegistryAppPathScanner
                         ErrorLogger.c(ex)
                     End Try
                 Next
+                parentKey.Close()
             End If
         Catch ex As CancelledException
             Throw
@@ -423,6 +427,7 @@ Public Class RegistryAppPathScanner
                     End Try
                     index += 1
                 End While
+                RootKey.Close()
             End If
         Catch ex As CancelledException
             Throw
