@@ -86,7 +86,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ScanFolder(CookieFiles, Localizator.SG.Get(2197, "Cookie", New Object() {}))
         End If
         If (OptionChecker.a("RecentFiles")) Then
-            Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", Localizator.SG.Get(2198, "Recent", New Object() {}), " "), String)
+            Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", " "), String)
             ScanFolder(RecentFiles, Localizator.SG.Get(2198, "Recent", New Object() {}))
         End If
         If (OptionChecker.a("LocalTemp")) Then
@@ -133,6 +133,8 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
                 End If
             End If
+        Catch ex As CancelledException
+            Throw
         Catch ex As Exception
             ErrorLogger.c(ex)
         End Try
@@ -175,14 +177,21 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         Dim CTI As System.IO.DirectoryInfo
                         For n As Int32 = 0 To TDir.Length - 1
                             CTI = TDir(n)
-
-                            AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                            Try
+                                AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                            Catch ex As CancelledException
+                                Throw
+                            Catch ex As Exception
+                                ErrorLogger.c(ex)
+                            End Try
                         Next
 
                     End With
                 End If
 
             End If
+        Catch ex As CancelledException
+            Throw
         Catch ex As Exception
             ErrorLogger.c(ex)
         End Try
@@ -374,7 +383,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Function MatchesCustomPattern(ByVal filePath As String) As Boolean
         MatchesCustomPattern = False
 
-        If ScanSettings.Options.e.Count = 0 Then
+        If ScanSettings.Options.e Is Nothing OrElse ScanSettings.Options.e.Count = 0 Then
             Return False
         End If
         Try
@@ -422,9 +431,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         End Try
         If ScanSettings.Options.l Then
             Try
-                ' Folders whose path contains the user temp path, or the Windows temp folder, are
-                ' excluded.
-                If InStr(folderPath.ToLower, System.IO.Path.GetTempPath.ToLower) > 0 OrElse InStr(folderPath.ToLower, (System.IO.Directory.GetParent(System.Environment.SystemDirectory).ToString & "\temp").ToLower) > 0 Then
+                ' The user temp folder and the folders below it, and folders whose path contains
+                ' the Windows temp folder, are excluded.
+                If InStr((folderPath & System.IO.Path.DirectorySeparatorChar).ToLower, System.IO.Path.GetTempPath.ToLower) > 0 OrElse InStr(folderPath.ToLower, (System.IO.Directory.GetParent(System.Environment.SystemDirectory).ToString & "\temp").ToLower) > 0 Then
                     IsExcludedFolder = True
                 Else
                     Return IsExcludedFolder
@@ -474,10 +483,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         ' These checks are exclusive and run in order. A custom-pattern match
                         ' wins, and when g is set the zero-byte check never runs.
                         If (MatchesCustomPattern(S)) Then
-                            ' Remove(0,1) strips the dot from the extension, so "a.tmp" gives "TMP
-                            ' File". With no extension, Remove throws and the file is logged and
-                            ' skipped.
-                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.Remove(0, 1) & Localizator.SG.Get(2202, " File", New Object() {}))
+                            ' TrimStart strips the dot from the extension, so "a.tmp" gives "TMP
+                            ' File", and a file with no extension gives " File".
+                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
                         ElseIf (ScanSettings.Options.g) Then
                             If (IsBrokenLink(S)) Then
                                 AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")

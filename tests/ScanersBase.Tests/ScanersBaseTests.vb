@@ -58,6 +58,26 @@ Public Class ScanersBaseTests
         Assert.DoesNotContain(found, Function(k) k.Contains("hddogood"))
     End Sub
 
+    <Theory>
+    <InlineData(".hddostale")>
+    <InlineData("hddostale")>
+    Public Sub FileTypeScannerReportsNoNumberValueWithTheDataOfTheValueBefore(ByVal root As String)
+        Put(Registry.ClassesRoot, root, "Path", Missing)
+        Put(Registry.ClassesRoot, root & "\Sub").SetValue("Count", 1)
+        Dim found = Keys(Scan(New FileTypeScanner()))
+        Assert.Contains(root & "|path", found)
+        Assert.DoesNotContain(root & "\sub|count", found)
+    End Sub
+
+    <Fact>
+    Public Sub FileTypeScannerReportsAnExplorerExtensionWithNothingBelowIt()
+        Const exts As String = "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\"
+        Put(Registry.CurrentUser, exts & ".hddoopen")
+        Put(Registry.CurrentUser, exts & ".hddoopen\OpenWithList")
+        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.Parent & "|" & i.GetTags()(1)).ToList()
+        Assert.Contains(exts & ".hddoopen|Invalid FileExt", found)
+    End Sub
+
     <Fact>
     Public Sub AppPathScannerReportsAnEmptyAppPathAndAValueNamingAMissingFile()
         Put(Registry.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\hddo.exe")
@@ -107,6 +127,18 @@ Public Class ScanersBaseTests
         Dim found = Scan(New TempFileCleaner(temp)).Select(Function(r) Path.GetFileName(r.Path.Replace("\", "/"))).ToList()
         Assert.Contains("old.tmp", found)
         Assert.DoesNotContain("fresh.tmp", found)
+    End Sub
+
+    <Fact>
+    Public Sub TempFileCleanerScansTheRecentFolderInAnotherLanguage()
+        Put(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", temp)
+        NewFile("old.tmp", 30)
+        Localizer.Texts(2198) = "Récent"
+        Try
+            Assert.Contains("Récent File", Scan(New TempFileCleaner(temp)).Select(Function(r) r.Description))
+        Finally
+            Localizer.Texts.Remove(2198)
+        End Try
     End Sub
 
     <Theory>
@@ -167,6 +199,30 @@ Public Class ScanersBaseTests
         Assert.Equal(0, panel.GetItemCount())
         Assert.False(System.IO.File.Exists(old1))
         Assert.True(System.IO.File.Exists(old2))
+    End Sub
+
+    ''' <summary>A job whose work fails.</summary>
+    Private Class FailingJob
+        Inherits ThreadedJob(Of EventArgs)
+
+        Protected Overrides Sub Title()
+            Throw New IOException("The drive is gone")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AJobThatFailsOnItsOwnThreadEndsAndTheProgramGoesOn()
+        Dim job As New FailingJob()
+        Dim worker As Threading.Thread = Nothing
+        Dim ended As New Threading.ManualResetEvent(False)
+        job.AddStarted(Sub(s, e)
+                           worker = Threading.Thread.CurrentThread
+                           ended.Set()
+                       End Sub)
+        job.AddChanged(True)
+        Assert.True(ended.WaitOne(10000))
+        Assert.True(worker.Join(10000))
+        Assert.False(job.IsRunning)
     End Sub
 
 End Class
