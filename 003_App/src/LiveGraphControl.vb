@@ -72,9 +72,9 @@ Public Class LiveGraphControl
                 Loop
                 Me._samples(Me._samples.Count - 1) = Me._sampleValue
             End If
-            ' Never keeps more than 500 samples, whatever the width.
+            ' Never keeps more than 500 samples, whatever the width: the oldest go.
             Do While Me._samples.Count > 500
-                Me._samples.RemoveAt(Me._samples.Count - 1)
+                Me._samples.RemoveAt(0)
             Loop
             Me.Invalidate()
             ' Each enum value is a sleep time in milliseconds.
