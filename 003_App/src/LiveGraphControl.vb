@@ -58,24 +58,27 @@ Public Class LiveGraphControl
                 Me._gridOffset = 0
             End If
             ' The list holds Width/2 samples, e.g. 100 for a width of 200. The Count = 0 test
-            ' keeps at least one sample when Width is 0 or 1.
-            If Me._samples.Count < Me.Width / 2 OrElse Me._samples.Count = 0 Then
-                Me._samples.Add(Me._sampleValue)
-            Else
-                ' When full, shifts every sample one place left and puts the new value last, so
-                ' the count stays the same.
-                Dim iLastStored As Integer = Me._samples.Count - 2
-                Dim iIdx As Integer = 0
-                Do While iIdx <= iLastStored
-                    Me._samples(iIdx) = Me._samples(iIdx + 1)
-                    iIdx += 1
+            ' keeps at least one sample when Width is 0 or 1. Locked, as OnPaint and OnResize use
+            ' it on the window's thread.
+            SyncLock Me._samples
+                If Me._samples.Count < Me.Width / 2 OrElse Me._samples.Count = 0 Then
+                    Me._samples.Add(Me._sampleValue)
+                Else
+                    ' When full, shifts every sample one place left and puts the new value last, so
+                    ' the count stays the same.
+                    Dim iLastStored As Integer = Me._samples.Count - 2
+                    Dim iIdx As Integer = 0
+                    Do While iIdx <= iLastStored
+                        Me._samples(iIdx) = Me._samples(iIdx + 1)
+                        iIdx += 1
+                    Loop
+                    Me._samples(Me._samples.Count - 1) = Me._sampleValue
+                End If
+                ' Never keeps more than 500 samples, whatever the width: the oldest go.
+                Do While Me._samples.Count > 500
+                    Me._samples.RemoveAt(0)
                 Loop
-                Me._samples(Me._samples.Count - 1) = Me._sampleValue
-            End If
-            ' Never keeps more than 500 samples, whatever the width: the oldest go.
-            Do While Me._samples.Count > 500
-                Me._samples.RemoveAt(0)
-            Loop
+            End SyncLock
             Me.Invalidate()
             ' Each enum value is a sleep time in milliseconds.
             Thread.Sleep(CInt(Me._refreshInterval))
@@ -101,17 +104,19 @@ Public Class LiveGraphControl
         n = 1
         ' Starts at 1 because each segment joins sample n-1 to sample n. The newest sample sits at
         ' Width - 2.
-        Do While n < Me._samples.Count
-            If CInt(Me._samples(n)) > Me.GetMidLimit() Or CInt(Me._samples(n)) < Me.GetLowLimit() Then
-                ' HighLimit maps to y 0 and Threshold maps to Height. For height 100, limits 100/0
-                ' and value 25, y is 75. The divisor is at least 50, because High never drops
-                ' below 75 and Threshold never rises above 25.
-                e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
-            Else
-                e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
-            End If
-            n += 1
-        Loop
+        SyncLock Me._samples
+            Do While n < Me._samples.Count
+                If CInt(Me._samples(n)) > Me.GetMidLimit() Or CInt(Me._samples(n)) < Me.GetLowLimit() Then
+                    ' HighLimit maps to y 0 and Threshold maps to Height. For height 100, limits 100/0
+                    ' and value 25, y is 75. The divisor is at least 50, because High never drops
+                    ' below 75 and Threshold never rises above 25.
+                    e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
+                Else
+                    e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
+                End If
+                n += 1
+            Loop
+        End SyncLock
         e.Graphics.DrawString("100%", Me.Font, pW.Brush, 0.0!, 0.0!)
         e.Graphics.DrawString("0", Me.Font, pW.Brush, 0.0!, CSng((Me.Height - 15)))
         ControlPaint.DrawBorder3D(e.Graphics, 0, 0, Me.Width, Me.Height, Border3DStyle.Flat)
@@ -120,9 +125,11 @@ Public Class LiveGraphControl
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
         MyBase.OnResize(e)
         ' Drops the oldest samples from the front so the newest stay at the right edge.
-        If Me._samples.Count > (Me.Width / 2) Then
-            Me._samples.RemoveRange(0, Me._samples.Count - CInt((Me.Width / 2)))
-        End If
+        SyncLock Me._samples
+            If Me._samples.Count > (Me.Width / 2) Then
+                Me._samples.RemoveRange(0, Me._samples.Count - CInt((Me.Width / 2)))
+            End If
+        End SyncLock
     End Sub
 
     Protected Overrides ReadOnly Property DefaultSize() As Size
