@@ -117,8 +117,12 @@ Public Class LiveGraphControl
                 n += 1
             Loop
         End SyncLock
-        e.Graphics.DrawString("100%", Me.Font, pW.Brush, 0.0!, 0.0!)
-        e.Graphics.DrawString("0", Me.Font, pW.Brush, 0.0!, CSng((Me.Height - 15)))
+        Using textBrush As Brush = pW.Brush
+            e.Graphics.DrawString("100%", Me.Font, textBrush, 0.0!, 0.0!)
+            e.Graphics.DrawString("0", Me.Font, textBrush, 0.0!, CSng((Me.Height - 15)))
+        End Using
+        pHl.Dispose()
+        pW.Dispose()
         ControlPaint.DrawBorder3D(e.Graphics, 0, 0, Me.Width, Me.Height, Border3DStyle.Flat)
     End Sub
 
