@@ -87,11 +87,12 @@ Public Class IndicatorControl
     End Sub
 
     Protected Sub DrawCriticalLabel(ByVal writer As Graphics)
-        Dim pen As Pen = New Pen(Color.Red)
-        ' The threshold caption is shown only while dragging.
-        If _pressed Then
-            writer.DrawString(String.Concat(Localizer.a(604, "Critical value", New Object() {}), ": ", _criticalValue), Font, pen.Brush, 0.0F, 0.0F)
-        End If
+        Using pen As Pen = New Pen(Color.Red), textBrush As Brush = pen.Brush
+            ' The threshold caption is shown only while dragging.
+            If _pressed Then
+                writer.DrawString(String.Concat(Localizer.a(604, "Critical value", New Object() {}), ": ", _criticalValue), Font, textBrush, 0.0F, 0.0F)
+            End If
+        End Using
     End Sub
 
     Protected Sub DrawScale(ByVal writer As Graphics)
@@ -107,12 +108,14 @@ Public Class IndicatorControl
             y -= 2
         End If
         writer.DrawLine(pen, x, y, x, Height - y)
+        pen.Dispose()
         pen = New Pen(Color.FromArgb(60, 0, 0, 0), 2)
         If _highLight Then
             pen.Width = 3
         End If
         ' A translucent copy offset 2 pixels right and down serves as a shadow.
         writer.DrawLine(pen, x + 2, y + 2, x + 2, Height - y + 2)
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -139,12 +142,17 @@ Public Class IndicatorControl
             points(2) = New Point(7, 0)
             points(3) = New Point(0, 14)
             gr.SmoothingMode = SmoothingMode.HighQuality
-            gr.FillPolygon(pen.Brush, points)
-            gr.DrawPolygon(New Pen(Color.Black), points)
+            Using fill As Brush = pen.Brush
+                gr.FillPolygon(fill, points)
+            End Using
+            gr.DrawPolygon(Pens.Black, points)
+            pen.Dispose()
             pen = New Pen(Color.FromArgb(40, 0, 0, 0), 3)
             gr.DrawLine(pen, 2, 16, 16, 16)
+            pen.Dispose()
             pen = New Pen(Color.FromArgb(40, 0, 0, 0), 2)
             gr.DrawLine(pen, 15, 15, 9, 0)
+            pen.Dispose()
         End Using
         picture.MakeTransparent(color0)
         Return picture
