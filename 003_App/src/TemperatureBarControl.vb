@@ -17,14 +17,15 @@ Public Class TemperatureBarControl
     End Sub
 
     Protected Sub DrawCriticalMarker(ByVal g As Graphics)
-        Dim p As New Pen(Color.Red)
-        If Me._pressed Then
-            ' The scale setting is read on each paint, default 1, so a changed scale shows on the
-            ' next repaint.
-            Dim u As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
-            Dim s As String = TemperatureConverter.ConvertFromCelsius(u, CDbl(Me._criticalValue)) & " " & TemperatureConverter.GetUnitSymbol(u)
-            g.DrawString(Localizer.a(604, "Critical value", New Object() {}) & ": " & s, Me.Font, p.Brush, 0.0!, 0.0!)
-        End If
+        Using p As New Pen(Color.Red), b As Brush = p.Brush
+            If Me._pressed Then
+                ' The scale setting is read on each paint, default 1, so a changed scale shows on the
+                ' next repaint.
+                Dim u As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+                Dim s As String = TemperatureConverter.ConvertFromCelsius(u, CDbl(Me._criticalValue)) & " " & TemperatureConverter.GetUnitSymbol(u)
+                g.DrawString(Localizer.a(604, "Critical value", New Object() {}) & ": " & s, Me.Font, b, 0.0!, 0.0!)
+            End If
+        End Using
     End Sub
 
     Protected Overrides Function LoadBackgroundImage() As Image
