@@ -64,30 +64,31 @@ Public Class TrayIcon
 
                 Using background As New Bitmap(If(Me.iconBackground, EmbeddedResources.LoadImage("tray_background.png")))
 
-                    Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background)
+                    Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background), textPen As New Pen(textColor), textBrush As Brush = textPen.Brush, _
+                          crossPen As New Pen(System.Drawing.Color.Red, 2), font8 As New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), font6 As New Drawing.Font(Drawing.FontFamily.GenericMonospace, 6)
 
                         If amountOfDirtySectorsIsVisible Then
 
                             If amountOfDirtySectors > -10 And amountOfDirtySectors < 10 Then
 
 
-                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), New Pen(textColor).Brush, 2, 0)
+                                graph.DrawString(amountOfDirtySectors.ToString, font8, textBrush, 2, 0)
 
                             ElseIf amountOfDirtySectors > -10 And amountOfDirtySectors < 100 Then
 
-                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), New Pen(textColor).Brush, -1, 0)
+                                graph.DrawString(amountOfDirtySectors.ToString, font8, textBrush, -1, 0)
 
                             Else
-                                graph.DrawString(amountOfDirtySectors.ToString, New Drawing.Font(Drawing.FontFamily.GenericMonospace, 6), New Pen(textColor).Brush, -1, 3)
+                                graph.DrawString(amountOfDirtySectors.ToString, font6, textBrush, -1, 3)
                             End If
 
                         End If
 
-                        graph.DrawRectangle(New Pen(Me.textColor), 0, 0, 15, 15)
+                        graph.DrawRectangle(textPen, 0, 0, 15, 15)
 
                         If Not hasDirtySectors Then
-                            graph.DrawLine(New Pen(System.Drawing.Color.Red, 2), 2, 2, 13, 13)
-                            graph.DrawLine(New Pen(System.Drawing.Color.Red, 2), 2, 13, 13, 2)
+                            graph.DrawLine(crossPen, 2, 2, 13, 13)
+                            graph.DrawLine(crossPen, 2, 13, 13, 2)
                         End If
 
                         handle = background.GetHicon()
