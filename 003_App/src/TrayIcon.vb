@@ -100,7 +100,7 @@ Public Class TrayIcon
                                 trayNotifyIcon.Icon.Dispose()
                             End If
 
-                            trayNotifyIcon.Icon = generatedIcon
+                            trayNotifyIcon.Icon = CType(generatedIcon.Clone(), Icon)
                         Finally
                             If (generatedIcon Is Nothing) = False Then
                                 generatedIcon.Dispose()
