@@ -92,13 +92,14 @@ Public Class OptionsPanel
     Private Shared Function IsRunOnWindowsStartup() As Boolean
         Try
 
-            ' CreateSubKey opens the Run key for writing and creates it if it is absent, so the
-            ' lookup does not fail on a missing key.
-            Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+            ' OpenSubKey opens the Run key for reading only, so the lookup needs no write access and
+            ' makes no key; a missing key gives Nothing and reads as not started.
+            Using regKey As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
 
-            Dim result = regKey.GetValue("HDD Observer", Nothing)
+                Dim result = regKey?.GetValue("HDD Observer", Nothing)
 
-            Return result IsNot Nothing
+                Return result IsNot Nothing
+            End Using
 
         Catch
             ' Any registry failure reads as "not started at logon", so the box shows unchecked.

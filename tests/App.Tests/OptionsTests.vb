@@ -94,9 +94,12 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub StartOnLogonWritesAndRemovesTheRunValue()
+        Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", False)
         Using panel As New OptionsPanel()
             Dim autorun As AlertCheckBox = Field(Of AlertCheckBox)(panel, "autorunBox")
             Assert.False(autorun.Checked)
+            ' The page only reads the Run key, which needs no write access and makes no key.
+            Assert.Null(Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run"))
             autorun.Checked = True
             Assert.Equal(Application.ExecutablePath, RunValue())
         End Using
