@@ -113,15 +113,16 @@ Public Class OptionsPanel
     ''' </summary>
     Public Shared Sub SetAutorunEnabled(ByVal runOnWindowsStartup As Boolean)
         Try
-            Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
+            Using regKey As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
 
-            If runOnWindowsStartup Then
-                regKey.SetValue("HDD Observer", Application.ExecutablePath)
-            Else
-                ' If the value is absent, DeleteValue throws; the exception is caught and logged,
-                ' and nothing else changes.
-                regKey.DeleteValue("HDD Observer")
-            End If
+                If runOnWindowsStartup Then
+                    regKey.SetValue("HDD Observer", Application.ExecutablePath)
+                Else
+                    ' If the value is absent, DeleteValue throws; the exception is caught and logged,
+                    ' and nothing else changes.
+                    regKey.DeleteValue("HDD Observer")
+                End If
+            End Using
         Catch ex As Exception
             ErrorLogger.LogError(ex)
         End Try
