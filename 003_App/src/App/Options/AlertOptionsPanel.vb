@@ -35,13 +35,15 @@ Public Class AlertOptionsPanel
     End Sub
 
     Private Function IsAutoStartEnabled() As Boolean
-        ' CreateSubKey opens with write access and creates the key if absent; any failure here
-        ' reads as disabled instead of raising an error.
+        ' OpenSubKey opens for reading only, so a user without administrator rights reads it too; a
+        ' missing key or any failure here reads as disabled instead of raising an error.
         Try
-            Dim value As Object = Registry.LocalMachine.CreateSubKey(Labels.AutoStartKeyPath()).GetValue(Labels.AutoStartValueName(), Nothing)
-            ' Any value under that name counts as enabled; its content is not compared with the
-            ' executable path.
-            Return Not value Is Nothing
+            Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(Labels.AutoStartKeyPath())
+                Dim value As Object = key?.GetValue(Labels.AutoStartValueName(), Nothing)
+                ' Any value under that name counts as enabled; its content is not compared with the
+                ' executable path.
+                Return Not value Is Nothing
+            End Using
         Catch
             Return False
         End Try
