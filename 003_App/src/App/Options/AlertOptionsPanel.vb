@@ -51,11 +51,13 @@ Public Class AlertOptionsPanel
 
     Public Shared Sub SetAutoStart(ByVal enabled As Boolean)
         Try
-            If enabled Then
-                Registry.LocalMachine.CreateSubKey(Labels.AutoStartKeyPath()).SetValue(Labels.AutoStartValueName(), Application.ExecutablePath)
-            Else
-                Registry.LocalMachine.CreateSubKey(Labels.AutoStartKeyPath()).DeleteValue(Labels.AutoStartValueName())
-            End If
+            Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(Labels.AutoStartKeyPath())
+                If enabled Then
+                    key.SetValue(Labels.AutoStartValueName(), Application.ExecutablePath)
+                Else
+                    key.DeleteValue(Labels.AutoStartValueName())
+                End If
+            End Using
         Catch ex As Exception
             ' Errors are shown, not rethrown, so checkBox1 keeps the user's choice even when the
             ' registry write failed.
