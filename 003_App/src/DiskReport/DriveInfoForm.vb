@@ -66,7 +66,7 @@ Public Partial Class DriveInfoForm
         Me.txtHitsMin.Value = String.Concat(CInt(Me.disk_.HitsMin), " Mb")
         Me.txtTransMin.Value = String.Concat(CInt(Me.disk_.TransfersMin), " Mb")
         Me.txtTimeMin.Value = String.Concat(Me.disk_.TimeMin, "%")
-        Me.txtSizeMin.Value = String.Concat(Me.disk_.SizeMin \ 24, " Gb")
+        Me.txtSizeMin.Value = String.Concat(Me.disk_.SizeMin \ 1024, " Gb")
         Me.txtLastAlert.Value = Me.disk_.LastAlert.ToLongTimeString
         'Refresca las particiones
         Dim needRecreatePartitions As Boolean = False
