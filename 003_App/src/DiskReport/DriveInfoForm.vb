@@ -208,7 +208,7 @@ Public Partial Class DriveInfoForm
                 Next
 
                 'Ahora añadimos información de rendimiento
-                Content += vbCrLf & "Información de rendimiento{0}Hits      | Transfers      | Time      | Size" & vbCrLf
+                Content += vbCrLf & "Información de rendimiento" & vbCrLf & "Hits      | Transfers      | Time      | Size" & vbCrLf
                 For Each vHdd As HDDLib.HealthRecord In disk_.PerformanceValues
                     ' Records with no name or a blank name are left out of the report.
                     If (vHdd.Name Is Nothing = False) AndAlso vHdd.Name.Trim.Length > 0 Then
