@@ -50,6 +50,10 @@ Public Module ShellIcons
 
     End Function
 
+    <DllImport("user32.dll", EntryPoint:="DestroyIcon")> _
+    Private Function DestroyIcon(ByVal handle As IntPtr) As Boolean
+    End Function
+
     Public Function GetShellIcon(ByVal name As String, ByVal size As IconSize, Optional ByVal savePath As String = "") As System.Drawing.Icon
         Try
             Dim info As FileInfo = New FileInfo(True)
@@ -58,7 +62,8 @@ Public Module ShellIcons
 
             flags = flags + size
             SHGetFileInfo(name, 256, info, cbFileInfo, flags)
-            Dim fileIcon = System.Drawing.Icon.FromHandle(info.IconHandle)
+            Dim fileIcon = CType(System.Drawing.Icon.FromHandle(info.IconHandle).Clone(), System.Drawing.Icon)
+            DestroyIcon(info.IconHandle)
 
             If (savePath <> Nothing) AndAlso (savePath <> "") Then
                 Dim fs As IO.FileStream = New IO.FileStream(savePath, IO.FileMode.Create)
