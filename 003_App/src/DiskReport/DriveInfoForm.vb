@@ -66,7 +66,7 @@ Public Partial Class DriveInfoForm
         Me.txtHitsMin.Value = String.Concat(CInt(Me.disk_.HitsMin), " Mb")
         Me.txtTransMin.Value = String.Concat(CInt(Me.disk_.TransfersMin), " Mb")
         Me.txtTimeMin.Value = String.Concat(Me.disk_.TimeMin, "%")
-        Me.txtSizeMin.Value = String.Concat(Me.disk_.SizeMin \ 24, " Gb")
+        Me.txtSizeMin.Value = String.Concat(Me.disk_.SizeMin \ 1024, " Gb")
         Me.txtLastAlert.Value = Me.disk_.LastAlert.ToLongTimeString
         'Refresca las particiones
         Dim needRecreatePartitions As Boolean = False
@@ -107,7 +107,7 @@ Public Partial Class DriveInfoForm
     Private Sub UpdateUsedSize()
         Dim Size As Long = 0
         For Each c As Char In Me.disk_.Drives
-            Size += AppState.DriveEntry.GetDrive(c).FreeSpace
+            Size += AppState.DriveEntry.GetDrive(c).TotalSize - AppState.DriveEntry.GetDrive(c).FreeSpace
         Next
         Me.txtUsedSize.Value = String.Concat(Size \ 1024 \ 1024, " Mb")
     End Sub
@@ -208,7 +208,7 @@ Public Partial Class DriveInfoForm
                 Next
 
                 'Ahora añadimos información de rendimiento
-                Content += vbCrLf & "Información de rendimiento{0}Hits      | Transfers      | Time      | Size" & vbCrLf
+                Content += vbCrLf & "Información de rendimiento" & vbCrLf & "Hits      | Transfers      | Time      | Size" & vbCrLf
                 For Each vHdd As HDDLib.HealthRecord In disk_.PerformanceValues
                     ' Records with no name or a blank name are left out of the report.
                     If (vHdd.Name Is Nothing = False) AndAlso vHdd.Name.Trim.Length > 0 Then
