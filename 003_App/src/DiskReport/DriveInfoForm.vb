@@ -107,7 +107,8 @@ Public Partial Class DriveInfoForm
     Private Sub UpdateUsedSize()
         Dim Size As Long = 0
         For Each c As Char In Me.disk_.Drives
-            Size += AppState.DriveEntry.GetDrive(c).TotalSize - AppState.DriveEntry.GetDrive(c).FreeSpace
+            Dim drive = AppState.DriveEntry.GetDrive(c)
+            Size += drive.TotalSize - drive.FreeSpace
         Next
         Me.txtUsedSize.Value = String.Concat(Size \ 1024 \ 1024, " Mb")
     End Sub
