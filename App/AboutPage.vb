@@ -7,7 +7,7 @@ Public Class AboutPage
     Private ReadOnly productLabel As New Label With {.AutoSize = True}
 
     Public Sub New()
-        Caption = Localizer.a(209, "About")
+        Caption = Localizer.GetString(209, "About")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.about.ico")
         productLabel.Font = New Font(Font.FontFamily, 12, FontStyle.Bold)

@@ -11,7 +11,7 @@ Public Class DefragPage
     Inherits PanelBase
     Implements IRefreshable
 
-    Private ReadOnly drives As DiskDrive() = DiskDriveRegistry.b().c()
+    Private ReadOnly drives As DiskDrive() = DiskDriveRegistry.GetInstance().GetDrives()
     Private ReadOnly boxes As New List(Of DiskDriveControl)
     Private ReadOnly choices As New List(Of RadioButton)
     Private ReadOnly analyzeButton As New Button()
@@ -24,7 +24,7 @@ Public Class DefragPage
     Private reported As Boolean
 
     Public Sub New()
-        Caption = Localizer.a(212, "Disk Defragmenter")
+        Caption = Localizer.GetString(212, "Disk Defragmenter")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.defrag.ico")
 
@@ -173,7 +173,7 @@ Public Class DefragPage
                          If job.Mode = DefragWrapper.DefragmentMode Then
                              statusLabel.Text = "Defragmenting" & " " & job.a & "..."
                          Else
-                             statusLabel.Text = Localizer.a(620, "Analyzing") & " " & job.a & "..."
+                             statusLabel.Text = Localizer.GetString(620, "Analyzing") & " " & job.a & "..."
                          End If
                          UpdateDrives()
                          UpdateButtons()
@@ -212,7 +212,7 @@ Public Class DefragPage
                          ElseIf reported Then
                              drive.IsAnalyzed = True
                              progress.Value = 100
-                             statusLabel.Text = job.a & "  " & Localizer.a(618, "Fragmentation") & ": " & drive.d() & " %"
+                             statusLabel.Text = job.a & "  " & Localizer.GetString(618, "Fragmentation") & ": " & drive.d() & " %"
                          Else
                              statusLabel.Text = String.Format("Drive {0} could not be read", job.a)
                          End If

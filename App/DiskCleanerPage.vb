@@ -19,7 +19,7 @@ Public Class DiskCleanerPage
     Private scanning As Boolean
 
     Public Sub New()
-        Caption = Localizer.a(211, "Disk Cleaner")
+        Caption = Localizer.GetString(211, "Disk Cleaner")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.disk_cleaner.ico")
 
@@ -61,10 +61,10 @@ Public Class DiskCleanerPage
             Controls.Remove(filter._countLabel)
             deleteButton.Dispose()
         End If
-        deleteButton = New Button With {.Text = Localizer.a(1106, "Delete"), .Enabled = False}
+        deleteButton = New Button With {.Text = Localizer.GetString(1106, "Delete"), .Enabled = False}
         deleteButton.SetBounds(Width - 148, Height - 36, 140, 26)
         deleteButton.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
-        filter = New FilterPanel(Of ScanResult)(optionsPanel, deleteButton, statusLabel, cleaner, LogPaths.s)
+        filter = New FilterPanel(Of ScanResult)(optionsPanel, deleteButton, statusLabel, cleaner, LogPaths.DataFolder)
         filter._countLabel.SetBounds(deleteButton.Left - 56, deleteButton.Top + 3, 48, 20)
         filter._countLabel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         Controls.AddRange(New Control() {deleteButton, filter._countLabel})
@@ -132,7 +132,7 @@ Public Class DiskCleanerPage
         If filling Then Return
         Dim item As ScanResult = DirectCast(e.Item.Tag, ScanResult)
         item.IsSelected = e.Item.Checked
-        UnselectedItems.GetInstance(LogPaths.s).SetExcluded(GetType(ScanResult), item.DisplayName, Not item.IsSelected)
+        UnselectedItems.GetInstance(LogPaths.DataFolder).SetExcluded(GetType(ScanResult), item.DisplayName, Not item.IsSelected)
         UpdateDeleteText()
     End Sub
 
@@ -144,7 +144,7 @@ Public Class DiskCleanerPage
         If resultList.Items.Count > 0 Then
             deleteButton.Text = DirectCast(resultList.Items(0).Tag, IScanListItem).GetKeyFor(ticked.ToArray())
         Else
-            deleteButton.Text = Localizer.a(1106, "Delete")
+            deleteButton.Text = Localizer.GetString(1106, "Delete")
         End If
     End Sub
 End Class

@@ -10,9 +10,9 @@ Partial Public Class DiskDriveControl
         fragmentationBar.Text = "..."
 
         toolTip1 = New ToolTip()
-        toolTip1.SetToolTip(fragmentationBar, Localizer.a(619, "Fragmentation analyzis is done only when the computer is idle", New Object() {}))
-        label1.Text = Localizer.a(617, "Free Space", New Object() {})
-        label2.Text = Localizer.a(618, "Fragmentation", New Object() {})
+        toolTip1.SetToolTip(fragmentationBar, Localizer.GetString(619, "Fragmentation analyzis is done only when the computer is idle", New Object() {}))
+        label1.Text = Localizer.GetString(617, "Free Space", New Object() {})
+        label2.Text = Localizer.GetString(618, "Fragmentation", New Object() {})
 
     End Sub
 
@@ -34,7 +34,7 @@ Partial Public Class DiskDriveControl
 
         Select Case True
             Case Drive.IsAnalyzing
-                Me.fragmentationBar.Text = Localizer.a(620, "Analyzing", New Object() {}) & "... " & Drive.AnalyzingPercent & Localizer.a(621, "% done", New Object() {})
+                Me.fragmentationBar.Text = Localizer.GetString(620, "Analyzing", New Object() {}) & "... " & Drive.AnalyzingPercent & Localizer.GetString(621, "% done", New Object() {})
             Case Drive.IsAnalyzed
                 Me.fragmentationBar.Text = Drive.FragmentationPercent & " %"
             Case Else

@@ -27,9 +27,9 @@ Public Class DriveItemPage
         performance.Initialize(Key("Performance"), Color.GreenYellow)
         health.Initialize(Key("Health"), Color.GreenYellow)
         temperature.Initialize(Key("Temperature"), Color.GreenYellow)
-        performance.CriticalValue = AppSettings.a(Key("Performance") & "Critical", AlertSettings.GetThreshold("HddMOnPerfAlert"))
-        health.CriticalValue = AppSettings.a(Key("Health") & "Critical", AlertSettings.GetThreshold("HddMOnHealthAlert"))
-        temperature.CriticalValue = AppSettings.a(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
+        performance.CriticalValue = AppSettings.GetValue(Key("Performance") & "Critical", AlertSettings.GetThreshold("HddMOnPerfAlert"))
+        health.CriticalValue = AppSettings.GetValue(Key("Health") & "Critical", AlertSettings.GetThreshold("HddMOnHealthAlert"))
+        temperature.CriticalValue = AppSettings.GetValue(Key("Temperature") & "Critical", AlertSettings.GetThreshold("HddMOnTempAlert"))
         EventBus.Instance().Subscribe(New EventCallback(AddressOf OnSmartUpdated), New EventKind() {EventKind.SmartUpdated})
 
         ' Below the indicators: Mono's larger font widens both, so they do not fit side by side.
@@ -47,7 +47,7 @@ Public Class DriveItemPage
         performance.Value = CInt(Drive.h)
         health.Value = CInt(Drive.g)
         ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
-        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), Drive.e)))
+        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale), Drive.e)))
         temperature.Value = Drive.e
         For Each box As DiskDriveControl In logicalDrives
             box.UpdateDisplay()
@@ -73,8 +73,8 @@ Public Class DriveItemPage
     End Function
 
     Public Sub SaveState()
-        AppSettings.a(Key("Performance") & "Critical", performance.CriticalValue.ToString())
-        AppSettings.a(Key("Health") & "Critical", health.CriticalValue.ToString())
-        AppSettings.a(Key("Temperature") & "Critical", temperature.CriticalValue.ToString())
+        AppSettings.SetValue(Key("Performance") & "Critical", performance.CriticalValue.ToString())
+        AppSettings.SetValue(Key("Health") & "Critical", health.CriticalValue.ToString())
+        AppSettings.SetValue(Key("Temperature") & "Critical", temperature.CriticalValue.ToString())
     End Sub
 End Class

@@ -20,18 +20,18 @@ Public Class GeneralStatusPanel
     End Sub
 
     Private Sub ApplyLocalization()
-        Me.header.Text = Localizer.a(207, "General Status", New Object(-1) {})
-        Me.label10.Text = String.Format("{0}:", Localizer.a(413, "Overall system status", New Object(-1) {}))
-        Me.totalDrives.a(Localizer.a(401, "Total drives detected", New Object(-1) {}))
-        Me.totalSmartDrives.a(Localizer.a(405, "Total SMART capable drives", New Object(-1) {}))
-        Me.maxTemp.a(Localizer.a(406, "Maximal Temperature detected", New Object(-1) {}))
-        Me.minHealth.a(Localizer.a(407, "Minimal HDD Health detected", New Object(-1) {}))
-        Me.minPerf.a(Localizer.a(408, "Minimal HDD Performance detected", New Object(-1) {}))
-        Me.tempWarning.a(Localizer.a(409, "HDD Temperature warning", New Object(-1) {}))
-        Me.healthWarning.a(Localizer.a(410, "HDD Health warning", New Object(-1) {}))
-        Me.perfWarning.a(Localizer.a(411, "HDD Performance warning", New Object(-1) {}))
-        Me.activityLabel.Text = Localizer.a(412, "Drives activity", New Object(-1) {})
-        MyBase.Caption = Localizer.a(207, "General Status", New Object(-1) {})
+        Me.header.Text = Localizer.GetString(207, "General Status", New Object(-1) {})
+        Me.label10.Text = String.Format("{0}:", Localizer.GetString(413, "Overall system status", New Object(-1) {}))
+        Me.totalDrives.a(Localizer.GetString(401, "Total drives detected", New Object(-1) {}))
+        Me.totalSmartDrives.a(Localizer.GetString(405, "Total SMART capable drives", New Object(-1) {}))
+        Me.maxTemp.a(Localizer.GetString(406, "Maximal Temperature detected", New Object(-1) {}))
+        Me.minHealth.a(Localizer.GetString(407, "Minimal HDD Health detected", New Object(-1) {}))
+        Me.minPerf.a(Localizer.GetString(408, "Minimal HDD Performance detected", New Object(-1) {}))
+        Me.tempWarning.a(Localizer.GetString(409, "HDD Temperature warning", New Object(-1) {}))
+        Me.healthWarning.a(Localizer.GetString(410, "HDD Health warning", New Object(-1) {}))
+        Me.perfWarning.a(Localizer.GetString(411, "HDD Performance warning", New Object(-1) {}))
+        Me.activityLabel.Text = Localizer.GetString(412, "Drives activity", New Object(-1) {})
+        MyBase.Caption = Localizer.GetString(207, "General Status", New Object(-1) {})
     End Sub
 
     Private Sub GeneralStatusPanel_HandleCreated(sender As Object, e As EventArgs)
@@ -57,48 +57,48 @@ Public Class GeneralStatusPanel
         ' Checks go from the lowest bound up, so each band is half-open: below 20 Critical, 20 to
         ' under 30 Bad, under 50 Moderate, under 80 Good, otherwise Excellent.
         If Me.generalStatusControl.Value < 20 Then
-            Me.generalStatusControl.Text = Localizer.a(505, "Critical", New Object(-1) {})
+            Me.generalStatusControl.Text = Localizer.GetString(505, "Critical", New Object(-1) {})
             Return
         End If
         If Me.generalStatusControl.Value < 30 Then
-            Me.generalStatusControl.Text = Localizer.a(504, "Bad", New Object(-1) {})
+            Me.generalStatusControl.Text = Localizer.GetString(504, "Bad", New Object(-1) {})
             Return
         End If
         If Me.generalStatusControl.Value < 50 Then
-            Me.generalStatusControl.Text = Localizer.a(503, "Moderate", New Object(-1) {})
+            Me.generalStatusControl.Text = Localizer.GetString(503, "Moderate", New Object(-1) {})
             Return
         End If
         If Me.generalStatusControl.Value < 80 Then
-            Me.generalStatusControl.Text = Localizer.a(502, "Good", New Object(-1) {})
+            Me.generalStatusControl.Text = Localizer.GetString(502, "Good", New Object(-1) {})
             Return
         End If
-        Me.generalStatusControl.Text = Localizer.a(501, "Excellent", New Object(-1) {})
+        Me.generalStatusControl.Text = Localizer.GetString(501, "Excellent", New Object(-1) {})
     End Sub
 
     Public Sub UpdateDriveInfo()
         ' A count of one takes the singular word, and zero or less shows "no drives".
         If MeasurementTracker.FirstCounter > 0 Then
             If MeasurementTracker.FirstCounter > 1 Then
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(403, "drives", New Object(-1) {})))
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.GetString(403, "drives", New Object(-1) {})))
             Else
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.GetString(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
+            Me.totalDrives.b(Localizer.GetString(404, "no drives", New Object(-1) {}))
         End If
         If MeasurementTracker.SecondCounter > 0 Then
             If MeasurementTracker.SecondCounter > 1 Then
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(403, "drives", New Object(-1) {})))
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.GetString(403, "drives", New Object(-1) {})))
             Else
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.GetString(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalSmartDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
+            Me.totalSmartDrives.b(Localizer.GetString(404, "no drives", New Object(-1) {}))
         End If
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
         If MeasurementTracker.SecondCounter > 0 Then
-            Dim scale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+            Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
             Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) & " " & TemperatureConverter.GetUnitSymbol(scale))
             Me.minPerf.b(MeasurementTracker.FifthCounter & " %")
             Me.minHealth.b(MeasurementTracker.FourthCounter & " %")
@@ -111,7 +111,7 @@ Public Class GeneralStatusPanel
         End If
         ' Alert limits show even with no drives, in the same current scale as the temperature
         ' reading.
-        Dim alertScale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+        Dim alertScale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
         Dim tempLimit As String = TemperatureConverter.ConvertFromCelsius(alertScale, AlertSettings.GetThreshold("HddMOnTempAlert")) & " " & TemperatureConverter.GetUnitSymbol(alertScale)
         Me.tempWarning.b("> " & tempLimit)
         Me.healthWarning.b("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")

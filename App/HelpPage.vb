@@ -8,7 +8,7 @@ Public Class HelpPage
                                                     .BorderStyle = BorderStyle.None}
 
     Public Sub New()
-        Caption = Localizer.a(104, "&Help").Replace("&", "")
+        Caption = Localizer.GetString(104, "&Help").Replace("&", "")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.help.ico")
         helpText.BackColor = BackColor

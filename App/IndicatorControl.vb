@@ -38,8 +38,8 @@ Public Class IndicatorControl
     End Sub
 
     Private Sub ApplyStrings()
-        colorLink.Text = Localizer.a(606, "Color", New Object() {})
-        showInTrayBox.Text = Localizer.a(605, "Show in tray", New Object() {})
+        colorLink.Text = Localizer.GetString(606, "Color", New Object() {})
+        showInTrayBox.Text = Localizer.GetString(605, "Show in tray", New Object() {})
     End Sub
 
     Private Sub colorLink_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
@@ -65,7 +65,7 @@ Public Class IndicatorControl
         PushValue()
         ' The saved color is keyed by name plus "Color", and iconColor applies only when nothing
         ' is saved.
-        Dim colorValue = AppSettings.a(_displayNameKey & "Color", iconColor.ToArgb())
+        Dim colorValue = AppSettings.GetValue(_displayNameKey & "Color", iconColor.ToArgb())
         Dim savedColor = Color.FromArgb(colorValue)
         SetIconColor(savedColor)
         ' Attached before Binding is assigned, so a Checked change made by the binding also shows
@@ -90,7 +90,7 @@ Public Class IndicatorControl
         Using pen As Pen = New Pen(Color.Red), textBrush As Brush = pen.Brush
             ' The threshold caption is shown only while dragging.
             If _pressed Then
-                writer.DrawString(String.Concat(Localizer.a(604, "Critical value", New Object() {}), ": ", _criticalValue), Font, textBrush, 0.0F, 0.0F)
+                writer.DrawString(String.Concat(Localizer.GetString(604, "Critical value", New Object() {}), ": ", _criticalValue), Font, textBrush, 0.0F, 0.0F)
             End If
         End Using
     End Sub
@@ -285,7 +285,7 @@ Public Class IndicatorControl
         dlg.Color = _controller.GetTextColor()
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Saved under the same key Initialize reads.
-            AppSettings.a(_displayNameKey & "Color", dlg.Color.ToArgb().ToString())
+            AppSettings.SetValue(_displayNameKey & "Color", dlg.Color.ToArgb().ToString())
             SetIconColor(dlg.Color)
         End If
     End Sub
@@ -300,7 +300,7 @@ Public Class IndicatorControl
         If showInTrayBox.Checked Then
             ' A new menu is built each time the box is checked.
             cn = New ContextMenuStrip()
-            cn.Items.Add(New ToolStripMenuItem(Localizer.a(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
+            cn.Items.Add(New ToolStripMenuItem(Localizer.GetString(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
             cn.Items.AddRange(MainForm.BuildTrayMenuItems())
             _controller.Show(cn)
         Else

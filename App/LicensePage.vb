@@ -18,7 +18,7 @@ Public Class LicensePage
         Icon = EmbeddedResources.LoadIcon("big_icos.license.ico")
         stateLabel.SetBounds(12, header.Bottom + 16, Width - 24, 40)
         stateLabel.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-        registerButton.Text = Localizer.a(1727, "Register", New Object() {})
+        registerButton.Text = Localizer.GetString(1727, "Register", New Object() {})
         registerButton.SetBounds(12, stateLabel.Bottom + 8, 90, 24)
         AddHandler registerButton.Click, AddressOf registerButton_Click
         Controls.Add(stateLabel)
@@ -33,7 +33,7 @@ Public Class LicensePage
         ElseIf AppInfo.e() Then
             stateLabel.Text = "Your trial time has elapsed."
         Else
-            stateLabel.Text = String.Format(Localizer.a(1726, "You have {0} days until your trial expires. Please, register.", New Object() {}), AppInfo.d())
+            stateLabel.Text = String.Format(Localizer.GetString(1726, "You have {0} days until your trial expires. Please, register.", New Object() {}), AppInfo.d())
         End If
         registerButton.Visible = Not AppInfo.f()
     End Sub

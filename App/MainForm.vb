@@ -90,11 +90,11 @@ Public NotInheritable Class MainForm
 #Region "Main menu"
 
     Private Sub InitializeMainMenu()
-        manuBarSubItem.Caption = Localizer.a(101, "&File")
-        toolsBarSubItem.Caption = Localizer.a(103, "&Tools")
-        helpBarSubItem.Caption = Localizer.a(104, "&Help")
-        closeBarButtonItem.Caption = Localizer.a(102, "&Close to tray")
-        barManagerHomePageBarButtonItem.Caption = Localizer.a(304, "Home Page")
+        manuBarSubItem.Caption = Localizer.GetString(101, "&File")
+        toolsBarSubItem.Caption = Localizer.GetString(103, "&Tools")
+        helpBarSubItem.Caption = Localizer.GetString(104, "&Help")
+        closeBarButtonItem.Caption = Localizer.GetString(102, "&Close to tray")
+        barManagerHomePageBarButtonItem.Caption = Localizer.GetString(304, "Home Page")
     End Sub
 
     Private Sub MainFormHandleCreated(ByVal sender As Object, ByVal e As EventArgs)
@@ -120,7 +120,7 @@ Public NotInheritable Class MainForm
 
     Private Shared Sub LanguageItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs)
         LanguageService.SetLanguage(e.Item.Caption)
-        If ErrorLogger.AskQuestion(Localizer.a(1907, "Do you want to restart {0} now?", "HDD Observer")) = DialogResult.Yes Then
+        If ErrorLogger.AskQuestion(Localizer.GetString(1907, "Do you want to restart {0} now?", "HDD Observer")) = DialogResult.Yes Then
             ' ExitApplication runs before the new process starts, so this instance saves its state
             ' first.
             ExitApplication()
@@ -187,36 +187,36 @@ Public NotInheritable Class MainForm
 #Region "Panels"
 
     Private Sub CreateNavigationGroups()
-        generalStatusGroup = New NavigationGroup(Localizer.a(207, "General Status"), _
+        generalStatusGroup = New NavigationGroup(Localizer.GetString(207, "General Status"), _
                                                  New PanelBase() {New GeneralStatusPanel()})
-        diskCleanerGroup = New NavigationGroup(Localizer.a(211, "Disk Cleaner"), _
+        diskCleanerGroup = New NavigationGroup(Localizer.GetString(211, "Disk Cleaner"), _
                                                New PanelBase() {New DiskCleanerPage()})
-        defragGroup = New NavigationGroup(Localizer.a(212, "Disk Defragmenter"), _
+        defragGroup = New NavigationGroup(Localizer.GetString(212, "Disk Defragmenter"), _
                                           New PanelBase() {New DefragPage()})
-        registryDefragGroup = New NavigationGroup(Localizer.a(214, "Registry Defragmenter"), _
+        registryDefragGroup = New NavigationGroup(Localizer.GetString(214, "Registry Defragmenter"), _
                                                   New PanelBase() {New RegistryDefragPage()})
-        registryCleanerGroup = New NavigationGroup(Localizer.a(213, "Registry Cleaner"), _
+        registryCleanerGroup = New NavigationGroup(Localizer.GetString(213, "Registry Cleaner"), _
                                                    New PanelBase() {New RegistryCleanerPage()})
-        windowsToolsGroup = New NavigationGroup(Localizer.a(215, "Windows Disk Tools"), _
-                                                New PanelBase() {New ToolItemPage(Localizer.a(215, "Windows Disk Tools"), _
+        windowsToolsGroup = New NavigationGroup(Localizer.GetString(215, "Windows Disk Tools"), _
+                                                New PanelBase() {New ToolItemPage(Localizer.GetString(215, "Windows Disk Tools"), _
                                                                                   EmbeddedResources.LoadIcon("big_icos.windows_tools.ico"), _
                                                                                   ToolProvider.CreateTools(SystemTool.GetSystemTools()))})
-        optionsGroup = New NavigationGroup(Localizer.a(208, "Options"), _
+        optionsGroup = New NavigationGroup(Localizer.GetString(208, "Options"), _
                                            New PanelBase() {New OptionsPanel()})
-        aboutGroup = New NavigationGroup(Localizer.a(209, "About"), _
+        aboutGroup = New NavigationGroup(Localizer.GetString(209, "About"), _
                                          New PanelBase() {New AboutPage(), New HelpPage(), New LicensePage()})
     End Sub
 
     Private Sub CreateDockPanels()
-        panelMenu = New GroupPage With {.HasBorder = False, .CaptionText = Localizer.a(206, "Menu")}
+        panelMenu = New GroupPage With {.HasBorder = False, .CaptionText = Localizer.GetString(206, "Menu")}
         AddHandler panelMenu.NodeSelected, AddressOf GroupNodeSelected
 
         ' The order of these groups matters: ToggleMonitoring shows the first one while monitoring
         ' is off.
-        toolsMenuPanel = New GroupPage(Localizer.a(210, "Tools"), "big_icos.tools.ico", _
+        toolsMenuPanel = New GroupPage(Localizer.GetString(210, "Tools"), "big_icos.tools.ico", _
                                        New NavigationGroup() {diskCleanerGroup, defragGroup, registryCleanerGroup, _
                                                               registryDefragGroup, windowsToolsGroup}) _
-                         With {.HasBorder = False, .CaptionText = Localizer.a(210, "Tools")}
+                         With {.HasBorder = False, .CaptionText = Localizer.GetString(210, "Tools")}
         AddHandler toolsMenuPanel.NodeSelected, AddressOf GroupNodeSelected
 
         panelContainer.AddPanels(New PanelBase() {panelMenu, toolsMenuPanel})
@@ -421,7 +421,7 @@ Public NotInheritable Class MainForm
         ' Application.Exit below raises FormClosing again; this flag stops a second save.
         If settingsSaved Then Return
 
-        AppSettings.a("HaveIcons", _instance.ShouldStayInTray().ToString())
+        AppSettings.SetValue("HaveIcons", _instance.ShouldStayInTray().ToString())
         settingsSaved = True
         ' Published before the save, so values written by handlers of this event are included in
         ' the saved settings.
@@ -436,7 +436,7 @@ Public NotInheritable Class MainForm
 
     Public Function ShouldStayInTray() As Boolean
         ' Activity display defaults to on, so by default the app stays in the tray.
-        If AppSettings.a("ShowHddsActivity", True) Then Return True
+        If AppSettings.GetValue("ShowHddsActivity", True) Then Return True
         For Each navGroup As NavigationGroup In driveGroups
             If CType(navGroup.GetPages()(0), DriveItemPage).ShowsTrayIcon() Then Return True
         Next
@@ -465,7 +465,7 @@ Public NotInheritable Class MainForm
         Dim items As New List(Of ToolStripMenuItem)
 
         Dim item As New ToolStripMenuItem _
-        (Localizer.a(1804, "Show/Hide"), Nothing, Sub(sender As Object, e As EventArgs) ToggleVisibility())
+        (Localizer.GetString(1804, "Show/Hide"), Nothing, Sub(sender As Object, e As EventArgs) ToggleVisibility())
         Try
             item.Font = _
                 New System.Drawing.Font( _
@@ -477,12 +477,12 @@ Public NotInheritable Class MainForm
         items.Add(item)
 
         item = New ToolStripMenuItem _
-        (Localizer.a(1805, "Disable/Enable Monitoring"), Nothing, _
+        (Localizer.GetString(1805, "Disable/Enable Monitoring"), Nothing, _
          Sub(sender As Object, e As EventArgs) _instance.Invoke(New MethodInvoker(AddressOf ToggleMonitoring)))
         items.Add(item)
 
         item = New ToolStripMenuItem _
-        (Localizer.a(1806, "Exit"), Nothing, Sub(sender As Object, e As EventArgs) ExitApplication())
+        (Localizer.GetString(1806, "Exit"), Nothing, Sub(sender As Object, e As EventArgs) ExitApplication())
         items.Add(item)
 
         Return items.ToArray()
@@ -525,7 +525,7 @@ Public NotInheritable Class MainForm
         Try
             System.Diagnostics.Process.Start(Project.HomePageUrl)
         Catch
-            ErrorLogger.ShowWarning(String.Format("{0} {1}", Localizer.a(1901, "Cannot open webpage"), Project.HomePageUrl))
+            ErrorLogger.ShowWarning(String.Format("{0} {1}", Localizer.GetString(1901, "Cannot open webpage"), Project.HomePageUrl))
         End Try
     End Sub
 
@@ -535,10 +535,10 @@ Public NotInheritable Class MainForm
         ' Events can arrive before the handle exists; captions are filled later by
         ' MainFormHandleCreated.
         If Not Me.IsHandleCreated Then Return
-        totalDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(301, "Total drives"), MeasurementTracker.FirstCounter)
-        smartDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(302, "S.M.A.R.T. capable drives"), MeasurementTracker.SecondCounter)
+        totalDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.GetString(301, "Total drives"), MeasurementTracker.FirstCounter)
+        smartDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.GetString(302, "S.M.A.R.T. capable drives"), MeasurementTracker.SecondCounter)
         ' One decimal place with a leading zero, for example 7 gives "7.0%" and 0.5 gives "0.5%".
-        hddActivityStaticItem.Caption = String.Format("{0}: {1}%", Localizer.a(303, "Drives activity"), _
+        hddActivityStaticItem.Caption = String.Format("{0}: {1}%", Localizer.GetString(303, "Drives activity"), _
                                                       FormatNumber(MeasurementTracker.Value, 1, TriState.True))
     End Sub
 

@@ -36,7 +36,7 @@ Public Class OptionsPanel
         ' Setting Value can raise smartCheckEdit_ValueChanged, which writes the interval straight
         ' back to settings. A missing setting gives 60, the same as the designer value, so no
         ' write happens then.
-        smartCheckEdit.Value = AppSettings.a("SMARTCheckInterval", 60)
+        smartCheckEdit.Value = AppSettings.GetValue("SMARTCheckInterval", 60)
 
         EventBus.Instance().Subscribe(New EventCallback(AddressOf OnStatusChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
 
@@ -46,42 +46,42 @@ Public Class OptionsPanel
 
     Private Sub InitLocalization()
 
-        header.Text = Localizer.a(208, "Options", New Object() {})
-        perfBox.Properties.Caption = Localizer.a(911, "Show Performance Alerts", New Object() {})
-        label1.Text = Localizer.a(918, "Critical Performance", New Object() {})
+        header.Text = Localizer.GetString(208, "Options", New Object() {})
+        perfBox.Properties.Caption = Localizer.GetString(911, "Show Performance Alerts", New Object() {})
+        label1.Text = Localizer.GetString(918, "Critical Performance", New Object() {})
 
-        healthBox.Properties.Caption = Localizer.a(912, "Show Health Alerts", New Object() {})
-        label2.Text = Localizer.a(919, "Critical Health", New Object() {})
+        healthBox.Properties.Caption = Localizer.GetString(912, "Show Health Alerts", New Object() {})
+        label2.Text = Localizer.GetString(919, "Critical Health", New Object() {})
 
-        freeSpaceBox.Properties.Caption = Localizer.a(913, "Show Free Space Alerts", New Object() {})
-        label8.Text = Localizer.a(920, "Critical Free Space", New Object() {})
+        freeSpaceBox.Properties.Caption = Localizer.GetString(913, "Show Free Space Alerts", New Object() {})
+        label8.Text = Localizer.GetString(920, "Critical Free Space", New Object() {})
 
-        junkFilesBox.Properties.Caption = Localizer.a(914, "Show Junk Files Alerts", New Object() {})
-        label10.Text = Localizer.a(921, "Critical Junk Files", New Object() {})
+        junkFilesBox.Properties.Caption = Localizer.GetString(914, "Show Junk Files Alerts", New Object() {})
+        label10.Text = Localizer.GetString(921, "Critical Junk Files", New Object() {})
 
-        fragmentationBox.Properties.Caption = Localizer.a(915, "Show Fragmentation Alerts", New Object() {})
-        label12.Text = Localizer.a(922, "Critical Fragmentation", New Object() {})
+        fragmentationBox.Properties.Caption = Localizer.GetString(915, "Show Fragmentation Alerts", New Object() {})
+        label12.Text = Localizer.GetString(922, "Critical Fragmentation", New Object() {})
 
-        hddActivity.Properties.Caption = Localizer.a(902, "Show Hard Drives Activity in Tray", New Object() {})
+        hddActivity.Properties.Caption = Localizer.GetString(902, "Show Hard Drives Activity in Tray", New Object() {})
 
-        autorunBox.Properties.Caption = Localizer.a(901, "Start on Windows Logon", New Object() {})
+        autorunBox.Properties.Caption = Localizer.GetString(901, "Start on Windows Logon", New Object() {})
 
-        alertTimeoutBox.Properties.Caption = Localizer.a(916, "Play Sound on Alert", New Object() {})
+        alertTimeoutBox.Properties.Caption = Localizer.GetString(916, "Play Sound on Alert", New Object() {})
 
-        label13.Text = Localizer.a(906, "seconds", New Object() {})
-        label14.Text = Localizer.a(923, "Timeout", New Object() {})
+        label13.Text = Localizer.GetString(906, "seconds", New Object() {})
+        label14.Text = Localizer.GetString(923, "Timeout", New Object() {})
 
-        checkFrequencyBox.Properties.Caption = Localizer.a(904, "Automatic (dynamic)", New Object() {})
+        checkFrequencyBox.Properties.Caption = Localizer.GetString(904, "Automatic (dynamic)", New Object() {})
 
-        freqCheckGroupBox.Text = Localizer.a(903, "Performance, Health and Temperature check frequency", New Object() {})
+        freqCheckGroupBox.Text = Localizer.GetString(903, "Performance, Health and Temperature check frequency", New Object() {})
 
-        label17.Text = Localizer.a(905, "Fixed frequency", New Object() {})
-        smartCheckLabel.Text = Localizer.a(906, "seconds", New Object() {})
+        label17.Text = Localizer.GetString(905, "Fixed frequency", New Object() {})
+        smartCheckLabel.Text = Localizer.GetString(906, "seconds", New Object() {})
 
-        label15.Text = Localizer.a(925, "hours", New Object() {})
-        label16.Text = Localizer.a(924, "Check interval", New Object() {})
+        label15.Text = Localizer.GetString(925, "hours", New Object() {})
+        label16.Text = Localizer.GetString(924, "Check interval", New Object() {})
 
-        newsCheckBox.Properties.Caption = Localizer.a(917, "Check for news and new versions in internet", New Object() {})
+        newsCheckBox.Properties.Caption = Localizer.GetString(917, "Check for news and new versions in internet", New Object() {})
 
     End Sub
 
@@ -152,7 +152,7 @@ Public Class OptionsPanel
 
     Private Sub smartCheckEdit_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' With IsFloatValue off, the value is a whole number, so 60 is stored as "60".
-        AppSettings.a("SMARTCheckInterval", smartCheckEdit.Value.ToString())
+        AppSettings.SetValue("SMARTCheckInterval", smartCheckEdit.Value.ToString())
     End Sub
 
     Public Sub OnStatusChanged(ByVal snapshot As DriveDataSnapshot)

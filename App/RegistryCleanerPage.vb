@@ -18,7 +18,7 @@ Public Class RegistryCleanerPage
     Private stopping As Boolean
 
     Public Sub New()
-        Caption = Localizer.a(213, "Registry Cleaner")
+        Caption = Localizer.GetString(213, "Registry Cleaner")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.registry_cleaner.ico")
 
@@ -44,7 +44,7 @@ Public Class RegistryCleanerPage
         For Each scanner As IEventSource(Of RegistryItem) In New IEventSource(Of RegistryItem)() { _
                 New FileTypeScanner(), New RegistryAppPathScanner(), New SoftwareRegistryScanner(), _
                 New HelpRegistryReader(), New ComRegistryChecker()}
-            Dim panel As New FilterPanel(Of RegistryItem)(scanButton, fixButton, statusLabel, scanner, LogPaths.s)
+            Dim panel As New FilterPanel(Of RegistryItem)(scanButton, fixButton, statusLabel, scanner, LogPaths.DataFolder)
             AddHandler panel.ItemChanged, AddressOf PanelItemChanged
             AddHandler panel.RefreshFinished, AddressOf PanelRefreshFinished
             panels.Add(panel)
@@ -126,7 +126,7 @@ Public Class RegistryCleanerPage
         Dim entry As IScanListItem = TryCast(e.Item.Tag, IScanListItem)
         If entry Is Nothing OrElse entry.IsSelected = e.Item.Checked Then Return
         entry.IsSelected = e.Item.Checked
-        UnselectedItems.GetInstance(LogPaths.s).SetExcluded(GetType(RegistryItem), entry.DisplayName, Not e.Item.Checked)
+        UnselectedItems.GetInstance(LogPaths.DataFolder).SetExcluded(GetType(RegistryItem), entry.DisplayName, Not e.Item.Checked)
     End Sub
 
     Private Sub ResultMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)

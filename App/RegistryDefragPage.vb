@@ -5,7 +5,7 @@ Public Class RegistryDefragPage
     Inherits PanelBase
 
     Public Sub New()
-        Caption = Localizer.a(214, "Registry Defragmenter")
+        Caption = Localizer.GetString(214, "Registry Defragmenter")
         CaptionText = Caption
         Icon = EmbeddedResources.LoadIcon("big_icos.registry_defrag.ico")
     End Sub

@@ -12,11 +12,11 @@ Public Class SettingBinding
     End Sub
 
     Public Function Load() As Boolean
-        Return AppSettings.a(key, defaultValue)
+        Return AppSettings.GetValue(key, defaultValue)
     End Function
 
     Public Sub Save(ByVal value As Boolean)
-        AppSettings.a(key, value.ToString())
+        AppSettings.SetValue(key, value.ToString())
     End Sub
 
 End Class

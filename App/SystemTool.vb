@@ -28,7 +28,7 @@ Friend Class SystemTool
       End If
       Process.Start("cmd.exe", Me.arguments)
     Catch exception As Exception
-      ErrorLogger.c(exception)
+      ErrorLogger.LogError(exception)
     End Try
   End Sub
 
@@ -64,28 +64,28 @@ Friend Class SystemTool
     Dim toolList As List(Of ITool)
     ' The upper bound 19 gives 20 slots; a new entry needs a larger bound.
     Dim tools(19) As ITool
-    tools(0) = CreateTool(systemDirectory & "\dfrgui.exe", Localizer.a(&H641, "Disk Defragmenter", New Object() {}), "", Localizer.a(&H642, "Defragments your disks so that your computer runs faster and more efficiently.", New Object() {}), False)
-    tools(1) = CreateTool(systemDirectory & "\diskmgmt.msc", Localizer.a(&H643, "Disk Management", New Object() {}), "", Localizer.a(&H644, "Disk Management is a system utility for managing hard disks and the volumes or" & ControlChars.CrLf & "partitions that they contain.", New Object() {}), False)
-    tools(2) = CreateTool(systemDirectory & "\cleanmgr.exe", Localizer.a(&H645, "Disk Cleanup", New Object() {}), "", Localizer.a(&H646, "Enables you to clear your disk of unnecessary files.", New Object() {}), False)
+    tools(0) = CreateTool(systemDirectory & "\dfrgui.exe", Localizer.GetString(&H641, "Disk Defragmenter", New Object() {}), "", Localizer.GetString(&H642, "Defragments your disks so that your computer runs faster and more efficiently.", New Object() {}), False)
+    tools(1) = CreateTool(systemDirectory & "\diskmgmt.msc", Localizer.GetString(&H643, "Disk Management", New Object() {}), "", Localizer.GetString(&H644, "Disk Management is a system utility for managing hard disks and the volumes or" & ControlChars.CrLf & "partitions that they contain.", New Object() {}), False)
+    tools(2) = CreateTool(systemDirectory & "\cleanmgr.exe", Localizer.GetString(&H645, "Disk Cleanup", New Object() {}), "", Localizer.GetString(&H646, "Enables you to clear your disk of unnecessary files.", New Object() {}), False)
     ' For shell tools the existence check uses path, even though cmd.exe is what runs.
-    tools(3) = CreateTool(systemDirectory & "\chkdsk.exe", Localizer.a(&H647, "Disk Check", New Object() {}), "/k chkdsk.exe", "", True)
-    tools(4) = CreateTool(systemDirectory & "\diskpart.exe", Localizer.a(&H648, "Disk Partition Utility", New Object() {}), "/k diskpart.exe", "", True)
-    tools(5) = CreateTool(systemDirectory & "\migwiz\migwiz.exe", Localizer.a(&H649, "Windows Easy Transfer", New Object() {}), "", Localizer.a(&H64A, "Migrates files and settings from one computer to another.", New Object() {}), False)
-    tools(6) = CreateTool(systemDirectory & "\sfc.exe", Localizer.a(&H64B, "Windows File Protection", New Object() {}), "/k sfc.exe/scannow", "", True)
-    tools(7) = CreateTool(systemDirectory & "\sigverif.exe", Localizer.a(&H64C, "File Signature Verification", New Object() {}), "", Localizer.a(&H64D, "Using File Signature Verification, you can identify unsigned files on" & ControlChars.CrLf & "your computer and view the information about them.", New Object() {}), False)
-    tools(8) = CreateTool(systemDirectory & "\convert.exe", Localizer.a(&H64E, "FAT To NTFS Converter", New Object() {}), "/k convert.exe/?", Localizer.a(&H64F, "Converts your FAT partitions into NTFS preserving all folders and files", New Object() {}), True)
+    tools(3) = CreateTool(systemDirectory & "\chkdsk.exe", Localizer.GetString(&H647, "Disk Check", New Object() {}), "/k chkdsk.exe", "", True)
+    tools(4) = CreateTool(systemDirectory & "\diskpart.exe", Localizer.GetString(&H648, "Disk Partition Utility", New Object() {}), "/k diskpart.exe", "", True)
+    tools(5) = CreateTool(systemDirectory & "\migwiz\migwiz.exe", Localizer.GetString(&H649, "Windows Easy Transfer", New Object() {}), "", Localizer.GetString(&H64A, "Migrates files and settings from one computer to another.", New Object() {}), False)
+    tools(6) = CreateTool(systemDirectory & "\sfc.exe", Localizer.GetString(&H64B, "Windows File Protection", New Object() {}), "/k sfc.exe/scannow", "", True)
+    tools(7) = CreateTool(systemDirectory & "\sigverif.exe", Localizer.GetString(&H64C, "File Signature Verification", New Object() {}), "", Localizer.GetString(&H64D, "Using File Signature Verification, you can identify unsigned files on" & ControlChars.CrLf & "your computer and view the information about them.", New Object() {}), False)
+    tools(8) = CreateTool(systemDirectory & "\convert.exe", Localizer.GetString(&H64E, "FAT To NTFS Converter", New Object() {}), "/k convert.exe/?", Localizer.GetString(&H64F, "Converts your FAT partitions into NTFS preserving all folders and files", New Object() {}), True)
     ' This name is passed as is, not through Localizer.
     tools(9) = CreateTool(systemDirectory & "\Icacls.exe", "Icacls", "/k Icacls.exe", "", True)
-    tools(10) = CreateTool(systemDirectory & "\fc.exe", Localizer.a(&H661, "File Compare", New Object() {}), "/k fc.exe/?", "", True)
-    tools(11) = CreateTool(systemDirectory & "\makecab.exe", Localizer.a(&H651, "Make Cab File", New Object() {}), "/k makecab.exe", "", True)
-    tools(12) = CreateTool(systemDirectory & "\cmd.exe", Localizer.a(&H652, "Command Prompt", New Object() {}), "", "", True)
-    tools(13) = CreateTool(systemDirectory & "\iexpress.exe", Localizer.a(&H653, "Create self-extracting package", New Object() {}), "", Localizer.a(&H654, "Helps you create a self-extracting/self-installing package.", New Object() {}), False)
-    tools(14) = CreateTool(systemDirectory & "\sdclt.exe", Localizer.a(&H655, "Backup Status and Configuration", New Object() {}), "", Localizer.a(&H656, "Configures backup and shows the status of the last backup.", New Object() {}), False)
-    tools(15) = CreateTool(systemDirectory & "\rekeywiz.exe", Localizer.a(&H657, "Encrypting File System", New Object() {}), "", Localizer.a(&H658, "Encrypting File System (EFS) is a feature of Windows that allows you to store" & ControlChars.CrLf & "folders and files on your hard disk in an encrypted format.", New Object() {}), False)
-    tools(16) = CreateTool(systemDirectory & "\mrt.exe", Localizer.a(&H659, "Malicious Software Removal Tool", New Object() {}), "", Localizer.a(&H65A, "This tool scans for and automatically removes prevalent malicious software.", New Object() {}), False)
-    tools(17) = CreateTool(systemDirectory & "\rstrui.exe", Localizer.a(&H65B, "System Restore", New Object() {}), "", Localizer.a(&H65C, "Restore system to a chosen restore point.", New Object() {}), False)
-    tools(18) = CreateTool(systemDirectory & "\shrpubw.exe", Localizer.a(&H65D, "Create Shared Folder", New Object() {}), "", Localizer.a(&H65E, "Helps you share a computer folder so that it can be accessed" & ControlChars.CrLf & "by people on other computers in your network.", New Object() {}), False)
-    tools(19) = CreateTool(systemDirectory & "\fsmgmt.msc", Localizer.a(&H65F, "Shared Folders", New Object() {}), "", Localizer.a(&H660, "Displays shared folders, current sessions, and open files.", New Object() {}), False)
+    tools(10) = CreateTool(systemDirectory & "\fc.exe", Localizer.GetString(&H661, "File Compare", New Object() {}), "/k fc.exe/?", "", True)
+    tools(11) = CreateTool(systemDirectory & "\makecab.exe", Localizer.GetString(&H651, "Make Cab File", New Object() {}), "/k makecab.exe", "", True)
+    tools(12) = CreateTool(systemDirectory & "\cmd.exe", Localizer.GetString(&H652, "Command Prompt", New Object() {}), "", "", True)
+    tools(13) = CreateTool(systemDirectory & "\iexpress.exe", Localizer.GetString(&H653, "Create self-extracting package", New Object() {}), "", Localizer.GetString(&H654, "Helps you create a self-extracting/self-installing package.", New Object() {}), False)
+    tools(14) = CreateTool(systemDirectory & "\sdclt.exe", Localizer.GetString(&H655, "Backup Status and Configuration", New Object() {}), "", Localizer.GetString(&H656, "Configures backup and shows the status of the last backup.", New Object() {}), False)
+    tools(15) = CreateTool(systemDirectory & "\rekeywiz.exe", Localizer.GetString(&H657, "Encrypting File System", New Object() {}), "", Localizer.GetString(&H658, "Encrypting File System (EFS) is a feature of Windows that allows you to store" & ControlChars.CrLf & "folders and files on your hard disk in an encrypted format.", New Object() {}), False)
+    tools(16) = CreateTool(systemDirectory & "\mrt.exe", Localizer.GetString(&H659, "Malicious Software Removal Tool", New Object() {}), "", Localizer.GetString(&H65A, "This tool scans for and automatically removes prevalent malicious software.", New Object() {}), False)
+    tools(17) = CreateTool(systemDirectory & "\rstrui.exe", Localizer.GetString(&H65B, "System Restore", New Object() {}), "", Localizer.GetString(&H65C, "Restore system to a chosen restore point.", New Object() {}), False)
+    tools(18) = CreateTool(systemDirectory & "\shrpubw.exe", Localizer.GetString(&H65D, "Create Shared Folder", New Object() {}), "", Localizer.GetString(&H65E, "Helps you share a computer folder so that it can be accessed" & ControlChars.CrLf & "by people on other computers in your network.", New Object() {}), False)
+    tools(19) = CreateTool(systemDirectory & "\fsmgmt.msc", Localizer.GetString(&H65F, "Shared Folders", New Object() {}), "", Localizer.GetString(&H660, "Displays shared folders, current sessions, and open files.", New Object() {}), False)
     toolList = New List(Of ITool)(tools)
     RemoveMissingAndSort(toolList)
     Return toolList.ToArray()

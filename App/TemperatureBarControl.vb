@@ -21,9 +21,9 @@ Public Class TemperatureBarControl
             If Me._pressed Then
                 ' The scale setting is read on each paint, default 1, so a changed scale shows on the
                 ' next repaint.
-                Dim u As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+                Dim u As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
                 Dim s As String = TemperatureConverter.ConvertFromCelsius(u, CDbl(Me._criticalValue)) & " " & TemperatureConverter.GetUnitSymbol(u)
-                g.DrawString(Localizer.a(604, "Critical value", New Object() {}) & ": " & s, Me.Font, b, 0.0!, 0.0!)
+                g.DrawString(Localizer.GetString(604, "Critical value", New Object() {}) & ": " & s, Me.Font, b, 0.0!, 0.0!)
             End If
         End Using
     End Sub

@@ -32,12 +32,12 @@ Public Class TemperatureOptionsPanel
         For Each scale As TemperatureScale In [Enum].GetValues(GetType(TemperatureScale))
             scaleBox.Items.Add(scale)
         Next
-        scaleBox.SelectedItem = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
+        scaleBox.SelectedItem = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
         AddHandler scaleBox.SelectedIndexChanged, AddressOf ScaleChanged
     End Sub
 
     Private Sub ScaleChanged(ByVal sender As Object, ByVal e As EventArgs)
-        AppSettings.a("CurrentTempScale", CInt(scaleBox.SelectedItem).ToString())
+        AppSettings.SetValue("CurrentTempScale", CInt(scaleBox.SelectedItem).ToString())
         EventBus.Instance().Publish(EventKind.TempScaleChanged)
     End Sub
 End Class

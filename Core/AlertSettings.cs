@@ -21,7 +21,7 @@ public static class AlertSettings
         lock (defaults)
             if (defaults.TryGetValue(key, out rule))
                 defaultValue = rule.Value;
-        return AppSettings.a(key, defaultValue);
+        return AppSettings.GetValue(key, defaultValue);
     }
 
     public static int GetThreshold(string key, int defaultValue = 0)
@@ -30,16 +30,16 @@ public static class AlertSettings
         lock (defaults)
             if (defaults.TryGetValue(key, out rule))
                 defaultValue = rule.Key;
-        return AppSettings.a(key + "Threshold", defaultValue);
+        return AppSettings.GetValue(key + "Threshold", defaultValue);
     }
 
     public static void SetEnabled(string key, bool enabled)
     {
-        AppSettings.a(key, enabled.ToString());
+        AppSettings.SetValue(key, enabled.ToString());
     }
 
     public static void SetThreshold(string key, int threshold)
     {
-        AppSettings.a(key + "Threshold", threshold.ToString());
+        AppSettings.SetValue(key + "Threshold", threshold.ToString());
     }
 }

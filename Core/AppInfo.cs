@@ -75,11 +75,11 @@ public static class AppInfo
         {
             // Only a missing date is a first run; one that cannot be read, or lies after today,
             // leaves no days of trial.
-            DateTime firstRun = AppSettings.a("FirstRunDate", DateTime.MinValue);
+            DateTime firstRun = AppSettings.GetValue("FirstRunDate", DateTime.MinValue);
             if (AppSettings.GetString("FirstRunDate", null) == null)
             {
                 firstRun = DateTime.Now;
-                AppSettings.a("FirstRunDate", firstRun.ToString("o", CultureInfo.InvariantCulture));
+                AppSettings.SetValue("FirstRunDate", firstRun.ToString("o", CultureInfo.InvariantCulture));
             }
             else if (firstRun.Date > DateTime.Now.Date)
                 firstRun = DateTime.MinValue;
@@ -108,8 +108,8 @@ public static class AppInfo
     {
         if (!Verify(name, key, out answer))
             return false;
-        AppSettings.a("RegistrationName", name);
-        AppSettings.a("RegistrationKey", key);
+        AppSettings.SetValue("RegistrationName", name);
+        AppSettings.SetValue("RegistrationKey", key);
         g();
         return true;
     }
@@ -119,7 +119,7 @@ public static class AppInfo
     /// </summary>
     public static bool CanSendStatistics()
     {
-        return AppSettings.a("SendStatistics", false);
+        return AppSettings.GetValue("SendStatistics", false);
     }
 
     /// <summary>

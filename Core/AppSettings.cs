@@ -4,25 +4,25 @@ using Microsoft.Win32;
 
 /// <summary>
 /// The program's settings, kept as text values under HKCU\Software\HDD Observer. A getter returns
-/// the caller's default while the value is missing or unreadable; a(key, text) stores a value.
+/// the caller's default while the value is missing or unreadable; SetValue stores a value.
 /// </summary>
 public static class AppSettings
 {
     public const string KeyPath = @"Software\HDD Observer";
 
-    public static bool a(string key, bool defaultValue)
+    public static bool GetValue(string key, bool defaultValue)
     {
         bool value;
         return bool.TryParse(Read(key), out value) ? value : defaultValue;
     }
 
-    public static int a(string key, int defaultValue)
+    public static int GetValue(string key, int defaultValue)
     {
         int value;
         return int.TryParse(Read(key), NumberStyles.Integer, CultureInfo.InvariantCulture, out value) ? value : defaultValue;
     }
 
-    public static DateTime a(string key, DateTime defaultValue)
+    public static DateTime GetValue(string key, DateTime defaultValue)
     {
         DateTime value;
         return DateTime.TryParse(Read(key), CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, out value) ? value : defaultValue;
@@ -33,7 +33,7 @@ public static class AppSettings
         return Read(key) ?? defaultValue;
     }
 
-    public static void a(string key, string value)
+    public static void SetValue(string key, string value)
     {
         using (RegistryKey settings = Registry.CurrentUser.CreateSubKey(KeyPath))
             settings.SetValue(key, value);

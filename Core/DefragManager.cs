@@ -171,7 +171,7 @@ namespace HDDObserver.Implementation.DF
                     Thread.CurrentThread.Priority = (ThreadPriority) job.Priority;
                     Raise(this.analysisStarted, new DiskEventArgs(job));
                     if (this.wrapper.Run(job.a, job.Mode, job.Speed, job.FreeSpace) == 0)
-                        AppSettings.a("Disk" + job.a[0].ToString().ToUpper() + "DefragTime", DateTime.Now.ToString("o", CultureInfo.InvariantCulture));
+                        AppSettings.SetValue("Disk" + job.a[0].ToString().ToUpper() + "DefragTime", DateTime.Now.ToString("o", CultureInfo.InvariantCulture));
                 }
                 catch (Exception ex)
                 {

@@ -5,21 +5,21 @@ using HDDObserver.Implementation;
 using HDDObserver.Implementation.CS;
 
 /// <summary>
-/// The program's drives: a() connects to the service, b() (GetInstance()) is the one list, whose
-/// physical drives the service reads (count a(), S.M.A.R.T. on? a(i), reader b(i)) and whose
-/// logical drives c() are this machine's fixed drives, found by their first letter with a(char).
+/// The program's drives: Connect() connects to the service, GetInstance() is the one list, whose
+/// physical drives the service reads (GetDriveCount(), IsSmart(i), GetReader(i)) and whose
+/// logical drives GetDrives() are this machine's fixed drives, found by their first letter with GetDrive(letter).
 /// </summary>
 public static class DiskDriveRegistry
 {
     private static readonly object Lock = new object();
     private static Drives instance;
 
-    public static void a()
+    public static void Connect()
     {
         ServiceProxy.Connect();
     }
 
-    public static Drives b()
+    public static Drives GetInstance()
     {
         lock (Lock)
         {
@@ -29,11 +29,6 @@ public static class DiskDriveRegistry
             }
             return instance;
         }
-    }
-
-    public static Drives GetInstance()
-    {
-        return b();
     }
 
     public class Drives
@@ -53,28 +48,23 @@ public static class DiskDriveRegistry
             drives = list.ToArray();
         }
 
-        public int a()
+        public int GetDriveCount()
         {
             return ServiceProxy.Service.GetDriveCount();
         }
 
-        public bool a(int drive)
+        public bool IsSmart(int drive)
         {
-            return b(drive).IsSmart;
+            return GetReader(drive).IsSmart;
         }
 
-        public SmartReader b(int drive)
+        public SmartReader GetReader(int drive)
         {
             return ServiceProxy.Service.GetReader(drive);
         }
 
-        public DiskDrive[] c()
-        {
-            return drives;
-        }
-
         /// <summary>The drive whose mount point starts with letter, in either case; null if none.</summary>
-        public DiskDrive a(char letter)
+        public DiskDrive GetDrive(char letter)
         {
             foreach (DiskDrive drive in drives)
             {
@@ -88,12 +78,7 @@ public static class DiskDriveRegistry
 
         public DiskDrive[] GetDrives()
         {
-            return c();
-        }
-
-        public DiskDrive GetDrive(char letter)
-        {
-            return a(letter);
+            return drives;
         }
     }
 }

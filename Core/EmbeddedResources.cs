@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Reflection;
 
 using System.Windows.Forms;
-using Localizator;
 
 /// <summary>
 /// Loads icons and images from one assembly's manifest resources and caches them by full resource
@@ -44,7 +43,7 @@ public static class EmbeddedResources
 				   var manifestResourceStream = resourceAssembly.GetManifestResourceStream(key);
 				    if (manifestResourceStream == null)
 				    {
-					    throw new Exception(SG.Get(2545, SG.Get(2545, "Icon ")) + name + SG.Get(2546, " not found."));
+					    throw new Exception(Localizer.GetString(2545, Localizer.GetString(2545, "Icon ")) + name + Localizer.GetString(2546, " not found."));
 				    }
 				    icon = new Icon(manifestResourceStream);
 				    manifestResourceStream.Close();
@@ -57,7 +56,7 @@ public static class EmbeddedResources
 		    {
 			    // Any failure, including an uninitialized assembly, comes back as the same
 			    // localized "not found" message with the cause attached.
-			    throw new Exception(SG.Get(2545, SG.Get(2545, "Icon ")) + name + SG.Get(2546, " not found."), innerException);
+			    throw new Exception(Localizer.GetString(2545, Localizer.GetString(2545, "Icon ")) + name + Localizer.GetString(2546, " not found."), innerException);
 		    }
 	    }
 
@@ -81,7 +80,7 @@ public static class EmbeddedResources
 					    var manifestResourceStream = resourceAssembly.GetManifestResourceStream(key);
 					    if (manifestResourceStream == null)
 					    {
-						    throw new Exception(SG.Get(2547, SG.Get(2547, "Image ")) + name + SG.Get(2546, " not found."));
+						    throw new Exception(Localizer.GetString(2547, Localizer.GetString(2547, "Image ")) + name + Localizer.GetString(2546, " not found."));
 					    }
 					    // A bitmap reads its stream as long as it lives: it gets a copy of its own.
 					    var imageStream = new System.IO.MemoryStream();
@@ -98,7 +97,7 @@ public static class EmbeddedResources
 		    }
 		    catch (Exception innerException)
 		    {
-			    throw new Exception(SG.Get(2547, SG.Get(2547, "Image ")) + name + SG.Get(2546, " not found."), innerException);
+			    throw new Exception(Localizer.GetString(2547, Localizer.GetString(2547, "Image ")) + name + Localizer.GetString(2546, " not found."), innerException);
 		    }
 
 

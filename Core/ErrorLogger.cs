@@ -7,23 +7,18 @@ using System.Windows.Forms;
 /// </summary>
 public static class ErrorLogger
 {
-    public static void d(string message)
+    public static void LogInfo(string message)
     {
         Write("INFO", message);
-    }
-
-    public static void c(Exception ex)
-    {
-        LogError(ex);
     }
 
     /// <summary>
     /// An error the user must see: logged, then shown.
     /// </summary>
-    public static void c(string message)
+    public static void ShowError(string message)
     {
         Write("ERROR", message);
-        MessageBox.Show(message, LogPaths.p, MessageBoxButtons.OK, MessageBoxIcon.Error);
+        MessageBox.Show(message, Project.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
     }
 
     public static void LogError(Exception ex)
@@ -43,12 +38,12 @@ public static class ErrorLogger
 
     public static DialogResult AskQuestion(string question, IWin32Window owner = null)
     {
-        return MessageBox.Show(owner, question, LogPaths.p, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
+        return MessageBox.Show(owner, question, Project.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question);
     }
 
     public static void ShowWarning(string message)
     {
-        MessageBox.Show(message, LogPaths.p, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+        MessageBox.Show(message, Project.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning);
     }
 
     private static void Write(string level, string message)
@@ -57,7 +52,7 @@ public static class ErrorLogger
         {
             lock (typeof(ErrorLogger))
             {
-                Directory.CreateDirectory(LogPaths.s);
+                Directory.CreateDirectory(LogPaths.DataFolder);
                 File.AppendAllText(LogPaths.GetLogFilePath(), string.Format("{0:yyyy-MM-dd HH:mm:ss} {1} {2}{3}", DateTime.Now, level, message, Environment.NewLine));
             }
         }

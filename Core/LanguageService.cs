@@ -34,7 +34,7 @@ public static class LanguageService
 
     public static void SetLanguage(string language)
     {
-        AppSettings.a("Language", language);
+        AppSettings.SetValue("Language", language);
     }
 
     /// <summary>

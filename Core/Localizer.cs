@@ -8,7 +8,7 @@ public static class Localizer
 {
     public static readonly Dictionary<int, string> Texts = new Dictionary<int, string>();
 
-    public static string a(int id, string text, params object[] args)
+    public static string GetString(int id, string text, params object[] args)
     {
         string found;
         lock (Texts)
@@ -17,16 +17,5 @@ public static class Localizer
                 text = found;
         }
         return args == null || args.Length == 0 ? text : string.Format(text, args);
-    }
-}
-
-namespace Localizator
-{
-    public static class SG
-    {
-        public static string Get(int id, string text, params object[] args)
-        {
-            return Localizer.a(id, text, args);
-        }
     }
 }

@@ -2,16 +2,14 @@ using System;
 using System.IO;
 
 /// <summary>
-/// Where the program keeps its files: s is the application-data folder, p the product title.
+/// Where the program keeps its files: DataFolder is its application-data folder.
 /// </summary>
 public static class LogPaths
 {
-    public const string p = "HDD Observer";
-
-    public static readonly string s = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), p);
+    public static readonly string DataFolder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Project.ProductName);
 
     public static string GetLogFilePath()
     {
-        return Path.Combine(s, "HDDObserver.log");
+        return Path.Combine(DataFolder, "HDDObserver.log");
     }
 }

@@ -7,12 +7,12 @@ using System.IO;
 /// </summary>
 public static class Project
 {
-    public const string ProductName = LogPaths.p;
+    public const string ProductName = "HDD Observer";
     public const string HomePageUrl = "http://hddobserver.example/";
     public static readonly Color SecondaryDarkColor = Color.FromArgb(100, 111, 131);
 
     public static string GetMessagesFilePath()
     {
-        return Path.Combine(LogPaths.s, "Messages.xml");
+        return Path.Combine(LogPaths.DataFolder, "Messages.xml");
     }
 }

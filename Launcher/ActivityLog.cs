@@ -12,8 +12,8 @@ public static class ActivityLog
         {
             lock (typeof(ActivityLog))
             {
-                Directory.CreateDirectory(LogPaths.s);
-                File.AppendAllText(Path.Combine(LogPaths.s, "activity.log"), DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff ") + (args.Length == 0 ? format : string.Format(format, args)) + Environment.NewLine);
+                Directory.CreateDirectory(LogPaths.DataFolder);
+                File.AppendAllText(Path.Combine(LogPaths.DataFolder, "activity.log"), DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff ") + (args.Length == 0 ? format : string.Format(format, args)) + Environment.NewLine);
             }
         }
         catch (IOException)

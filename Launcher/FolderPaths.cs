@@ -20,19 +20,19 @@ public static class FolderPaths
     {
         List<string> list = new List<string>();
         string systemRoot = Environment.GetEnvironmentVariable("SystemRoot");
-        FolderPaths.Add(list, FolderPaths.Combine(systemRoot, "temp"), Localizer.a(2194, "System Temp"));
+        FolderPaths.Add(list, FolderPaths.Combine(systemRoot, "temp"), Localizer.GetString(2194, "System Temp"));
         FolderPaths.Add(list, FolderPaths.Combine(systemRoot, @"system32\wbem\logs"), "Wbem Log");
-        FolderPaths.Add(list, FolderPaths.Combine(systemRoot, "Minidump"), Localizer.a(2201, "Memory Mini Dump"));
-        FolderPaths.Add(list, Environment.GetEnvironmentVariable("TEMP"), Localizer.a(2196, "Temp"));
-        FolderPaths.Add(list, Path.GetTempPath(), Localizer.a(2196, "Temp"));
-        FolderPaths.Add(list, FolderPaths.Combine(FolderPaths.ShellFolder("Local AppData"), "Temp"), Localizer.a(2199, "Local Temp"));
+        FolderPaths.Add(list, FolderPaths.Combine(systemRoot, "Minidump"), Localizer.GetString(2201, "Memory Mini Dump"));
+        FolderPaths.Add(list, Environment.GetEnvironmentVariable("TEMP"), Localizer.GetString(2196, "Temp"));
+        FolderPaths.Add(list, Path.GetTempPath(), Localizer.GetString(2196, "Temp"));
+        FolderPaths.Add(list, FolderPaths.Combine(FolderPaths.ShellFolder("Local AppData"), "Temp"), Localizer.GetString(2199, "Local Temp"));
         FolderPaths.Add(list, FolderPaths.ShellFolder("Cache"), "User Temp");
-        FolderPaths.Add(list, Registry.GetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\Cache\Paths", "Directory", null) as string, Localizer.a(1115, "Internet Explorer"));
-        FolderPaths.Add(list, FolderPaths.ShellFolder("Cookies"), Localizer.a(2197, "Cookie"));
-        FolderPaths.Add(list, FolderPaths.ShellFolder("Recent"), Localizer.a(2198, "Recent"));
+        FolderPaths.Add(list, Registry.GetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\Cache\Paths", "Directory", null) as string, Localizer.GetString(1115, "Internet Explorer"));
+        FolderPaths.Add(list, FolderPaths.ShellFolder("Cookies"), Localizer.GetString(2197, "Cookie"));
+        FolderPaths.Add(list, FolderPaths.ShellFolder("Recent"), Localizer.GetString(2198, "Recent"));
         foreach (DiskDrive drive in DiskDriveRegistry.GetInstance().GetDrives())
         {
-            FolderPaths.Add(list, Path.Combine(drive.m(), "temp"), Localizer.a(2195, "Root Temp"));
+            FolderPaths.Add(list, Path.Combine(drive.m(), "temp"), Localizer.GetString(2195, "Root Temp"));
             FolderPaths.Add(list, Path.Combine(drive.m(), "$Recycle.Bin"), "Recycle Bin");
             FolderPaths.Add(list, Path.Combine(drive.m(), "RECYCLER"), "Recycle Bin");
         }
@@ -42,7 +42,7 @@ public static class FolderPaths
     public static string[] GetJunkFiles()
     {
         List<string> list = new List<string>();
-        FolderPaths.Add(list, FolderPaths.Combine(Environment.GetEnvironmentVariable("SystemRoot"), "MEMORY.DMP"), Localizer.a(2200, "Memory Dump"));
+        FolderPaths.Add(list, FolderPaths.Combine(Environment.GetEnvironmentVariable("SystemRoot"), "MEMORY.DMP"), Localizer.GetString(2200, "Memory Dump"));
         return list.ToArray();
     }
 

@@ -28,7 +28,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     public double Interval()
     {
-        return AppSettings.a(this.TaskName() + "Interval", 3600);
+        return AppSettings.GetValue(this.TaskName() + "Interval", 3600);
     }
 
     double ITask.GetInterval()
@@ -54,7 +54,7 @@ public class FragmentationCheckTask : IRunnableTask
         {
             return;
         }
-        ErrorLogger.d("Starting fragmentation check...");
+        ErrorLogger.LogInfo("Starting fragmentation check...");
         // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
         // below spins until one of them does.
         this.isRunning = true;
@@ -64,7 +64,7 @@ public class FragmentationCheckTask : IRunnableTask
         DefragManager.a().d(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
         // The drive list is captured once per run, so drives added later are not checked until the
         // next run.
-        this.drives = DiskDriveRegistry.b().c();
+        this.drives = DiskDriveRegistry.GetInstance().GetDrives();
         List<DefragJob> jobs = new List<DefragJob>();
         for (int i = 0; i < this.drives.Length; i++)
         {
@@ -72,7 +72,7 @@ public class FragmentationCheckTask : IRunnableTask
             char letter = drive.m()[0];
             // A drive with no stored defrag time falls back to DateTime.MinValue, so it is always
             // queued.
-            DateTime lastDefragTime = AppSettings.a("Disk" + letter.ToString().ToUpper() + "DefragTime", DateTime.MinValue);
+            DateTime lastDefragTime = AppSettings.GetValue("Disk" + letter.ToString().ToUpper() + "DefragTime", DateTime.MinValue);
             TimeSpan sinceLastDefrag = DateTime.Now - lastDefragTime;
             // Days counts whole days, so a drive is queued only from its eighth full day after the
             // last defrag onward.
@@ -91,7 +91,7 @@ public class FragmentationCheckTask : IRunnableTask
                 this.ReportProgress(DefragManager.a().c());
                 Thread.Sleep(1000);
             }
-            ErrorLogger.d("Finished fragmentation check.");
+            ErrorLogger.LogInfo("Finished fragmentation check.");
         }
         // Handlers are detached on every path past the guards, so repeated runs do not stack
         // duplicate subscriptions.
@@ -108,14 +108,14 @@ public class FragmentationCheckTask : IRunnableTask
 
     private void OnAnalysisFinished(object sender, DiskEventArgs e)
     {
-        DiskDrive drive = DiskDriveRegistry.b().a(e.a.a[0]);
+        DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]);
         drive.a(false);
         drive.IsAnalyzed = true;
         // Raising the alert returns early; otherwise any earlier alert for the same drive is
         // cleared by its key.
         if (AlertSettings.IsEnabled("HddMOnFragmentationAlert") && drive.d() > AlertSettings.GetThreshold("HddMOnFragmentationAlert"))
         {
-            NoticeBoard.Add(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.a(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.a(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.a(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
+            NoticeBoard.Add(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.GetString(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.GetString(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.GetString(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
             return;
         }
         NoticeBoard.Remove(drive.m() + "FragmentationAlert");
@@ -128,7 +128,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     private void OnAnalysisStarted(object sender, DiskEventArgs e)
     {
-        DiskDriveRegistry.b().a(e.a.a[0]).a(true);
+        DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]).a(true);
     }
 
     private void OnFragmentationChanged(object sender, FragmentationEventArgs e)
@@ -167,10 +167,10 @@ public class FragmentationCheckTask : IRunnableTask
         {
             return;
         }
-        DiskDrive drive = DiskDriveRegistry.b().a(mountPoint[0]);
+        DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(mountPoint[0]);
         drive.a(fragmentation);
         drive.b(percentDone);
-        ErrorLogger.d(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation));
+        ErrorLogger.LogInfo(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation));
     }
 
     private void OnDefragFinished(object sender, EventArgs e)
@@ -203,7 +203,7 @@ public class FragmentationCheckTask : IRunnableTask
     /// </summary>
     public void Run()
     {
-        DiskDrive[] allDrives = DiskDriveRegistry.b().c();
+        DiskDrive[] allDrives = DiskDriveRegistry.GetInstance().GetDrives();
         for (int i = 0; i < allDrives.Length; i++)
         {
             allDrives[i].a(false);

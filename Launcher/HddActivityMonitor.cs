@@ -80,7 +80,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 				return;
 			}
 		}
-		bool showActivity = AppSettings.a("ShowHddsActivity", true);
+		bool showActivity = AppSettings.GetValue("ShowHddsActivity", true);
 		if (!showActivity)
 		{
 			// When display is turned off, only subscribers are notified. No sample is taken, so

@@ -74,7 +74,7 @@ public class JunkFilesTask : ScheduledTaskBase
             // removed, so the board reflects the latest scan.
             if (total >= AlertSettings.GetThreshold("HddMOnJunkFilesAlert"))
             {
-                NoticeBoard.Add(new ActionNotice("LastDiskCleaningClutter", NoticeSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
+                NoticeBoard.Add(new ActionNotice("LastDiskCleaningClutter", NoticeSeverity.Warning, Localizer.GetString(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.GetString(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.GetString(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
             }
             else
             {
@@ -84,7 +84,7 @@ public class JunkFilesTask : ScheduledTaskBase
         }
         catch (Exception exception)
         {
-            ErrorLogger.c(exception);
+            ErrorLogger.LogError(exception);
         }
     }
 
@@ -116,7 +116,7 @@ public class JunkFilesTask : ScheduledTaskBase
         }
         catch (Exception exception)
         {
-            ErrorLogger.c(exception);
+            ErrorLogger.LogError(exception);
             return 0L;
         }
     }

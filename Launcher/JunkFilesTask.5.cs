@@ -75,7 +75,7 @@ public class JunkFilesTask : JunkTaskBase
                 {
                     // The fixed key lets the clearing call below remove this same warning once the
                     // clutter drops under the threshold.
-                    NotificationCenter.a(new AlertNotification("LastDiskCleaningClutter", AlertSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), num), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), () => ComponentRegistry.a(typeof(ClutterAlertHandler), true)));
+                    NotificationCenter.a(new AlertNotification("LastDiskCleaningClutter", AlertSeverity.Warning, Localizer.GetString(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.GetString(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), num), Localizer.GetString(1706, "Start 'Disk Cleaner'", new object[0]), () => ComponentRegistry.a(typeof(ClutterAlertHandler), true)));
                     EventHub.a().a(new TaskCompletedEvent(TaskState.Completed));
                     return;
                 }

@@ -144,7 +144,7 @@ using HDDObserver.Implementation.CS;
 
 		private static void SetAlert(long junk)
 		{
-			AlertManager.Set(new Alert("LastDiskCleaningClutter", AlertSeverity.Alert, Localizator.SG.Get(1704, "Drives Cleaning", new object[0]), string.Format(Localizator.SG.Get(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), junk), Localizator.SG.Get(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
+			AlertManager.Set(new Alert("LastDiskCleaningClutter", AlertSeverity.Alert, Localizer.GetString(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.GetString(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), junk), Localizer.GetString(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
 		}
 
 

@@ -28,7 +28,7 @@ class Launcher
     {
         ActivityLog.a("Program Start");
 
-        ErrorLogger.d("Starting program...");
+        ErrorLogger.LogInfo("Starting program...");
 
         ActivityLog.a("Log message written");
 
@@ -87,8 +87,8 @@ class Launcher
                     catch (Exception ex)
                     {
                         startupCheck = false;
-                        ErrorLogger.c(ex);
-                        ErrorLogger.d("RemAsker.Ask() failed. Begin to listen RemListener.Listen().");
+                        ErrorLogger.LogError(ex);
+                        ErrorLogger.LogInfo("RemAsker.Ask() failed. Begin to listen RemListener.Listen().");
                     }
 
                     if (startupCheck)
@@ -105,19 +105,19 @@ class Launcher
                     catch (Exception) { }
                 }
 
-                DiskDriveRegistry.a();
+                DiskDriveRegistry.Connect();
                 ActivityLog.a("IPC client inited");
 
                 // The log directory must exist before tasks or logging write into it.
-                if (!Directory.Exists(LogPaths.s))
-                    Directory.CreateDirectory(LogPaths.s);
+                if (!Directory.Exists(LogPaths.DataFolder))
+                    Directory.CreateDirectory(LogPaths.DataFolder);
                 ActivityLog.a("App data dir created");
 
-                if (AppSettings.a("IsFirstTimeStarted", true))
+                if (AppSettings.GetValue("IsFirstTimeStarted", true))
                     OptionsPanel.SetAutorunEnabled(true);
                 ActivityLog.a("First time start checked");
 
-                UnselectedItems.GetInstance(LogPaths.s);
+                UnselectedItems.GetInstance(LogPaths.DataFolder);
                 ActivityLog.a("Registry faker list loaded");
 
                 EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
@@ -160,14 +160,14 @@ class Launcher
 
                 if (Contains(args, "nohide"))
                     trayIcon.ShowMainForm();
-                else if (AppSettings.a("FirstStart", true))
+                else if (AppSettings.GetValue("FirstStart", true))
                 {
-                    AppSettings.a("FirstStart", "false");
+                    AppSettings.SetValue("FirstStart", "false");
                     trayIcon.ShowMainForm();
                 }
                 else
                 {
-                    if (!AppSettings.a("HaveIcons", true))
+                    if (!AppSettings.GetValue("HaveIcons", true))
                         trayIcon.CheckFirstTimeStart();
 
                     ActivityLog.a("Main form shown");
@@ -187,15 +187,15 @@ class Launcher
                 pf.Stop();
                 UnselectedItems.a();
                 Application.DoEvents();
-                ErrorLogger.d("Stoped.");
+                ErrorLogger.LogInfo("Stoped.");
             }
             catch (ApplicationException ex)
             {
-                ErrorLogger.c(ex.Message);
+                ErrorLogger.ShowError(ex.Message);
             }
             catch (Exception ex)
             {
-                ErrorLogger.c(ex);
+                ErrorLogger.LogError(ex);
             }
         }
     }
@@ -224,7 +224,7 @@ class Launcher
         }
         catch (Exception ex)
         {
-            ErrorLogger.c(ex);
+            ErrorLogger.LogError(ex);
         }
 
         {
@@ -257,7 +257,7 @@ class Launcher
             }
             );
         }
-        catch (Exception ex) { ErrorLogger.c(ex); }
+        catch (Exception ex) { ErrorLogger.LogError(ex); }
     }
 
     /// <summary>
@@ -276,7 +276,7 @@ class Launcher
 
     private static void taskManager_ExceptionCatched(object sender, ExceptionEventArgs e)
     {
-        ErrorLogger.c(e.Error());
+        ErrorLogger.LogError(e.Error());
     }
 
     private static void umsg_OnMessage(object sender, EventArgs e)

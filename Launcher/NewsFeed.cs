@@ -25,7 +25,7 @@ public static class NewsFeed
                 continue;
             NoticeBoard.Add(new ActionNotice("News" + item[0], NoticeSeverity.Info, item[1], item[2]));
             shown.Add(item[0]);
-            AppSettings.a("ShownNews", string.Join(",", shown.ToArray()));
+            AppSettings.SetValue("ShownNews", string.Join(",", shown.ToArray()));
         }
     }
 }

@@ -65,7 +65,7 @@ internal class ServiceManager
             }
             catch (Exception exception)
             {
-                ErrorLogger.c(string.Format("Service error: {0} Try to reinstall application.", exception.Message));
+                ErrorLogger.ShowError(string.Format("Service error: {0} Try to reinstall application.", exception.Message));
             }
         }
         finally
@@ -126,11 +126,11 @@ public class HealthCheckTask : ITask
     /// </summary>
     public double Interval()
     {
-        if (AppSettings.a("SMARTCheckAutomatic", true))
+        if (AppSettings.GetValue("SMARTCheckAutomatic", true))
         {
-            return AppSettings.a(this.HealthTaskName() + "Interval", 30);
+            return AppSettings.GetValue(this.HealthTaskName() + "Interval", 30);
         }
-        return AppSettings.a("SMARTCheckInterval", 60);
+        return AppSettings.GetValue("SMARTCheckInterval", 60);
     }
 
     double ITask.GetInterval()
@@ -158,21 +158,21 @@ public class HealthCheckTask : ITask
             MeasurementTracker.FifthCounter = 101;
             int smartDriveCount = 0;
             bool recordAdded = false;
-            int driveCount = DiskDriveRegistry.b().a();
+            int driveCount = DiskDriveRegistry.GetInstance().GetDriveCount();
             for (int i = 0; i < driveCount; i++)
             {
-                SmartReader reader = DiskDriveRegistry.b().b(i);
+                SmartReader reader = DiskDriveRegistry.GetInstance().GetReader(i);
                 string hddName = reader.HddName;
                 string capacity = reader.Capacity;
                 // A drive for which this check returns false is skipped and is not counted in
                 // smartDriveCount.
-                if (!DiskDriveRegistry.b().a(i))
+                if (!DiskDriveRegistry.GetInstance().IsSmart(i))
                 {
                     continue;
                 }
                 // The stored value, or a random one in -10..-1 when none is stored, plus 100;
                 // example: -4 gives 96.
-                int spinDelay = AppSettings.a(reader.HddName + " Spin Delay", this.random.Next(-10, 0)) + 100;
+                int spinDelay = AppSettings.GetValue(reader.HddName + " Spin Delay", this.random.Next(-10, 0)) + 100;
                 smartDriveCount++;
                 int workTime = reader.WorkTime;
                 int temperature = reader.Temperature;
@@ -244,7 +244,7 @@ public class HealthCheckTask : ITask
                 EventBus.Instance().Publish(EventKind.SmartUpdated);
             }
             MeasurementTracker.SecondCounter = smartDriveCount;
-            MeasurementTracker.FirstCounter = DiskDriveRegistry.b().a();
+            MeasurementTracker.FirstCounter = DiskDriveRegistry.GetInstance().GetDriveCount();
             EventBus.Instance().Publish(EventKind.DrivesChanged);
             UpdateDriveCountNotice(smartDriveCount);
             // Still 101 means no drive was read, so both minimums are reported as 0 instead of
@@ -266,7 +266,7 @@ public class HealthCheckTask : ITask
     {
         if (smartDriveCount == 0)
         {
-            NoticeBoard.Add(new ActionNotice("SmartHddCountMessage", NoticeSeverity.Warning, Localizer.a(1713, "S.M.A.R.T. HDD Count", new object[0]), string.Format(Localizer.a(1714, "No S.M.A.R.T. capable hard drives found.", new object[0]), new object[0])));
+            NoticeBoard.Add(new ActionNotice("SmartHddCountMessage", NoticeSeverity.Warning, Localizer.GetString(1713, "S.M.A.R.T. HDD Count", new object[0]), string.Format(Localizer.GetString(1714, "No S.M.A.R.T. capable hard drives found.", new object[0]), new object[0])));
             return;
         }
         NoticeBoard.Remove("SmartHddCountMessage");
@@ -280,8 +280,8 @@ public class HealthCheckTask : ITask
     {
         if (AlertSettings.IsEnabled("HddMOnPerfAlert") && record.h < AlertSettings.GetThreshold("HddMOnPerfAlert"))
         {
-            string message = string.Format(Localizer.a(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.a, (int)record.h);
-            NoticeBoard.Add(new ActionNotice(record.GetName() + "PerfAlert", NoticeSeverity.Critical, Localizer.a(1715, "Performance Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
+            string message = string.Format(Localizer.GetString(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.a, (int)record.h);
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "PerfAlert", NoticeSeverity.Critical, Localizer.GetString(1715, "Performance Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
@@ -289,10 +289,10 @@ public class HealthCheckTask : ITask
         }
         if (AlertSettings.IsEnabled("HddMOnTempAlert") && record.e > AlertSettings.GetThreshold("HddMOnTempAlert"))
         {
-            TemperatureScale unit = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
+            TemperatureScale unit = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
             string temperature = TemperatureConverter.ConvertFromCelsius(unit, record.e) + " " + TemperatureConverter.GetUnitSymbol(unit);
-            string message = string.Format(Localizer.a(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.a, temperature);
-            NoticeBoard.Add(new ActionNotice(record.GetName() + "TempAlert", NoticeSeverity.Critical, Localizer.a(1718, "Temperature Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
+            string message = string.Format(Localizer.GetString(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.a, temperature);
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "TempAlert", NoticeSeverity.Critical, Localizer.GetString(1718, "Temperature Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
@@ -300,8 +300,8 @@ public class HealthCheckTask : ITask
         }
         if (AlertSettings.IsEnabled("HddMOnHealthAlert") && record.g < AlertSettings.GetThreshold("HddMOnHealthAlert"))
         {
-            string message = string.Format(Localizer.a(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.a, (int)record.g);
-            NoticeBoard.Add(new ActionNotice(record.GetName() + "HealthAlert", NoticeSeverity.Critical, Localizer.a(1720, "Health Alert", new object[0]), message, Localizer.a(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
+            string message = string.Format(Localizer.GetString(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.a, (int)record.g);
+            NoticeBoard.Add(new ActionNotice(record.GetName() + "HealthAlert", NoticeSeverity.Critical, Localizer.GetString(1720, "Health Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
             return;
         }
         NoticeBoard.Remove(record.GetName() + "HealthAlert");
@@ -319,7 +319,7 @@ public class HealthCheckTask : ITask
     /// </summary>
     private static void UpdateFreeSpaceAlerts(DriveSnapshot record)
     {
-        DiskDrive[] allDrives = DiskDriveRegistry.b().c();
+        DiskDrive[] allDrives = DiskDriveRegistry.GetInstance().GetDrives();
         record.GetDrives().Clear();
         char[] letters = record.j;
         for (int i = 0; i < letters.Length; i++)
@@ -340,7 +340,7 @@ public class HealthCheckTask : ITask
             // The threshold defaults to 5 when not set.
             if (AlertSettings.IsEnabled("HddMOnFreeSpaceAlert", false) && drive.g() < AlertSettings.GetThreshold("HddMOnFreeSpaceAlert", 5))
             {
-                NoticeBoard.Add(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.a(1722, "Free Space Alert", new object[0]), string.Format(Localizer.a(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.a(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
+                NoticeBoard.Add(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.GetString(1722, "Free Space Alert", new object[0]), string.Format(Localizer.GetString(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.GetString(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
             }
             else
             {

@@ -20,7 +20,7 @@ public class TaskManager
     public TaskManager()
     {
         this.tasks = new List<ITask>();
-        ErrorLogger.d("ThreadId in TaskManager.TaskManager(): " + Thread.CurrentThread.ManagedThreadId);
+        ErrorLogger.LogInfo("ThreadId in TaskManager.TaskManager(): " + Thread.CurrentThread.ManagedThreadId);
         MainForm.StateChanged += new EventHandler<ToggleEventArgs>(this.OnSettingsChanged);
     }
 
@@ -167,7 +167,7 @@ public class TaskManager
             }
             this.cycle += 1UL;
         }
-        ErrorLogger.d("Current cycle: " + this.cycle);
+        ErrorLogger.LogInfo("Current cycle: " + this.cycle);
     }
 
     private void RunTask(IRunnableTask task)

@@ -89,20 +89,20 @@ public class TrayIconManager
                 // line or a plain title is shown.
                 if (MeasurementTracker.SecondCounter > 0 || MeasurementTracker.ThirdCounter > 0)
                 {
-                    TemperatureScale scale = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
+                    TemperatureScale scale = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
                     string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.ThirdCounter) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
-                    this.notifier.SetTrayText(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
-                                            Localizer.a(629, "Perf", new object[0]) + ": {2}%\r\n" +
-                                            Localizer.a(630, "Health", new object[0]) + ": {1}%\r\n" +
-                                            Localizer.a(631, "Temp", new object[0]) + ": {0}",
+                    this.notifier.SetTrayText(string.Format(Localizer.GetString(1815, "Activity", new object[0]) + ": {3}%\r\n" +
+                                            Localizer.GetString(629, "Perf", new object[0]) + ": {2}%\r\n" +
+                                            Localizer.GetString(630, "Health", new object[0]) + ": {1}%\r\n" +
+                                            Localizer.GetString(631, "Temp", new object[0]) + ": {0}",
                         temperature, MeasurementTracker.FourthCounter, MeasurementTracker.FifthCounter,
                         Strings.Format(this.activityMonitor.GetLoad(), "0.0")));
                 }
-                else if (AppSettings.a("ShowHddsActivity", true))
+                else if (AppSettings.GetValue("ShowHddsActivity", true))
                 {
-                    tip = string.Format("{0}\r\n" + Localizer.a(1814, "Total HDD activity", new object[0]) + ": {1}%",
-                        LogPaths.p, Strings.Format(this.activityMonitor.GetLoad(), "0.0"));
+                    tip = string.Format("{0}\r\n" + Localizer.GetString(1814, "Total HDD activity", new object[0]) + ": {1}%",
+                        Project.ProductName, Strings.Format(this.activityMonitor.GetLoad(), "0.0"));
 
                     // Tooltips longer than 63 characters fall back to the product name, as Windows
                     // tray tooltips are limited in length.
@@ -110,12 +110,12 @@ public class TrayIconManager
                 }
                 else
                 {
-                    this.notifier.SetTrayText(LogPaths.p);
+                    this.notifier.SetTrayText(Project.ProductName);
                 }
             }
             catch (Exception ex)
             {
-                ErrorLogger.c(ex);
+                ErrorLogger.LogError(ex);
             }
         }
 
@@ -165,7 +165,7 @@ public class TrayIconManager
         {
             // When the first-start flag is already cleared and "nohide" was not given, the form is
             // toggled on its state; otherwise the flag is cleared and the form shown.
-            if (!AppSettings.a("IsFirstTimeStarted", true) && !this.noHide)
+            if (!AppSettings.GetValue("IsFirstTimeStarted", true) && !this.noHide)
             {
                 if (this.mainForm.Visible)
                     this.mainForm.HideWindow();
@@ -174,7 +174,7 @@ public class TrayIconManager
             }
             else
             {
-                AppSettings.a("IsFirstTimeStarted", false.ToString());
+                AppSettings.SetValue("IsFirstTimeStarted", false.ToString());
                 this.mainForm.ShowWindow();
             }
         }
@@ -184,7 +184,7 @@ public class TrayIconManager
             ContextMenuStrip menu = new ContextMenuStrip();
 
 
-            menu.Items.Add(new ToolStripMenuItem(Localizer.a(1803, "Hide Icon", new object[0]), null, HideIconClicked));
+            menu.Items.Add(new ToolStripMenuItem(Localizer.GetString(1803, "Hide Icon", new object[0]), null, HideIconClicked));
 
             menu.Items.AddRange(MainForm.BuildTrayMenuItems());
 
@@ -195,7 +195,7 @@ public class TrayIconManager
         {
             // Hiding the icon stores the setting, then broadcasts both the visibility change and a
             // general settings change.
-            AppSettings.a("ShowHddsActivity", false.ToString());
+            AppSettings.SetValue("ShowHddsActivity", false.ToString());
 
             EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.HddActivityVisibilityChanged));
             EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.SettingsChanged));

@@ -66,11 +66,11 @@ class TrialCheckTask : ITask
                 // Otherwise a notice keyed "TrialDaysRemained" shows the remaining days, with a
                 // Register action; the state handler removes it by the same key.
                 NoticeBoard.Add(new ActionNotice("TrialDaysRemained", NoticeSeverity.Info,
-                    Localizer.a(1725, "Trial", new object[0]),
+                    Localizer.GetString(1725, "Trial", new object[0]),
                     string.Format(
-                        Localizer.a(1726, "You have {0} days until your trial expires. Please, register.", new object[0]),
+                        Localizer.GetString(1726, "You have {0} days until your trial expires. Please, register.", new object[0]),
                     AppInfo.d()),
-                    Localizer.a(1727, "Register", new object[0]), ShowRegistrationForm));
+                    Localizer.GetString(1727, "Register", new object[0]), ShowRegistrationForm));
 
             }
         }

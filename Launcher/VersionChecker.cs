@@ -14,6 +14,6 @@ public static class VersionChecker
             latest = client.DownloadString(AppInfo.ServerUrl("version")).Trim();
         if (new Version(latest) > new Version(AppInfo.Version))
             NoticeBoard.Add(new ActionNotice("NewVersion", NoticeSeverity.Info, "New Version",
-                string.Format("{0} {1} is available (this is {2}).", LogPaths.p, latest, AppInfo.Version)));
+                string.Format("{0} {1} is available (this is {2}).", Project.ProductName, latest, AppInfo.Version)));
     }
 }

@@ -16,7 +16,7 @@ public class cs : Form
 
     public cs()
     {
-        Text = "Register " + LogPaths.p;
+        Text = "Register " + Project.ProductName;
         FormBorderStyle = FormBorderStyle.FixedDialog;
         MaximizeBox = false;
         MinimizeBox = false;
@@ -38,7 +38,7 @@ public class cs : Form
         Controls.Add(answerLabel);
 
         registerButton.Name = "registerButton";
-        registerButton.Text = Localizer.a(1727, "Register", new object[0]);
+        registerButton.Text = Localizer.GetString(1727, "Register", new object[0]);
         registerButton.SetBounds(212, 114, 75, 24);
         registerButton.Click += new EventHandler(registerButton_Click);
         Controls.Add(registerButton);

@@ -55,7 +55,7 @@ Public Class HelpRegistryReader
             ' moves on to the next value.
             Throw
           Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
           End Try
         Next
       End If
@@ -64,7 +64,7 @@ Public Class HelpRegistryReader
       Throw
     Catch ex As Exception
       ' An error here is logged, so the Html Help pass still runs.
-      ErrorLogger.c(ex)
+      ErrorLogger.LogError(ex)
     End Try
 
     Try
@@ -98,14 +98,14 @@ Public Class HelpRegistryReader
         Catch ex As CancelledException
           Throw
         Catch ex As Exception
-          ErrorLogger.c(ex)
+          ErrorLogger.LogError(ex)
         End Try
       Next
 
     Catch ex As CancelledException
       Throw
     Catch ex As Exception
-      ErrorLogger.c(ex)
+      ErrorLogger.LogError(ex)
     End Try
   End Sub
 

@@ -30,7 +30,7 @@ Friend Class EventQueueDrainer(Of TItem As {EventArgs, IScanListItem})
           Catch ex As CancelledException
             Throw
           Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
           End Try
         End If
 
@@ -43,7 +43,7 @@ Friend Class EventQueueDrainer(Of TItem As {EventArgs, IScanListItem})
     Catch ex As CancelledException
       Throw
     Catch ex As Exception
-      ErrorLogger.c(ex)
+      ErrorLogger.LogError(ex)
     End Try
   End Sub
 

@@ -23,7 +23,7 @@ Public Class FileTypeScanner
             ' scan would carry on.
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
             Return False
         End Try
     End Function
@@ -51,12 +51,12 @@ Public Class FileTypeScanner
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 If ValueName <> "" Then
                     extensionHasValue = True
                     If GuidValidator.c(ValueName) Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2229, "Invalid File Type"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizer.GetString(2229, "Invalid File Type"))
                     End If
                 End If
             Next
@@ -64,7 +64,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -89,7 +89,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -122,7 +122,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -142,7 +142,7 @@ Public Class FileTypeScanner
                     key.Close()
                 End If
             Catch ex As Exception
-                ErrorLogger.c(ex)
+                ErrorLogger.LogError(ex)
             End Try
             Try
                 ' The suffix tests use the lowercased path, so "Shell\Open\Command" matches
@@ -150,48 +150,48 @@ Public Class FileTypeScanner
                 ' has its own check.
                 If keyPath.ToLower.EndsWith("\defaulticon") Then
                     If defaultValue = "" Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2210, "Null DefaultIcon"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2210, "Null DefaultIcon"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\command") Then
                     If defaultValue = "" Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2230, "Null Command"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2230, "Null Command"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\clsid") Then
                     If defaultValue = "" Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2231, "Null FileType CLSID"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2231, "Null FileType CLSID"))
                     ElseIf defaultValue.StartsWith("{") AndAlso defaultValue.EndsWith("}") Then
                         If ClsidExists(defaultValue) = False Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2232, "Null CLSID"))
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2232, "Null CLSID"))
                         End If
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\curver") Then
                     If defaultValue = "" Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2233, "Null CurVer"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2233, "Null CurVer"))
                     ElseIf Registry.ClassesRoot.OpenSubKey(defaultValue) Is Nothing Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", defaultValue, Localizator.SG.Get(2234, "Invalid CurVer"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", defaultValue, Localizer.GetString(2234, "Invalid CurVer"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\shellnew") Then
                     If HasEntries(Registry.ClassesRoot, keyPath) = True Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2235, "Null ShellNew"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2235, "Null ShellNew"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\open") Then
                     If HasEntries(Registry.ClassesRoot, keyPath) = True Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2236, "Null Open"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2236, "Null Open"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\print") Then
                     If HasEntries(Registry.ClassesRoot, keyPath) = True Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2237, "Null Print"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2237, "Null Print"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\printto") Then
                     If HasEntries(Registry.ClassesRoot, keyPath) = True Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2238, "Null PrintTo"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2238, "Null PrintTo"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\contextmenuhandlers") Then
@@ -230,7 +230,7 @@ Public Class FileTypeScanner
             Catch ex As CancelledException
                 Throw
             Catch ex As Exception
-                ErrorLogger.c(ex)
+                ErrorLogger.LogError(ex)
             End Try
             ' This reopens the key for the value scan. The first open was local to the inner Try,
             ' so a failure there does not skip this step.
@@ -247,12 +247,12 @@ Public Class FileTypeScanner
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 If ValueName <> "" Then
                     fileTypeHasValue = True
                     If GuidValidator.c(ValueName) Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2239, "Invalid FileType"))
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizer.GetString(2239, "Invalid FileType"))
                     End If
                 End If
             Next
@@ -260,7 +260,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -282,7 +282,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -340,7 +340,7 @@ Public Class FileTypeScanner
                                     CheckFileTypeValues(BasePath)
                                     CheckFileTypeSubKeys(BasePath)
                                     If extensionHasValue = False Then
-                                        LogEvent("HKEY_CLASSES_ROOT", BasePath, "", "", Localizator.SG.Get(2240, "Null File Extension"))
+                                        LogEvent("HKEY_CLASSES_ROOT", BasePath, "", "", Localizer.GetString(2240, "Null File Extension"))
                                     End If
                                 End If
                             End If
@@ -352,20 +352,20 @@ Public Class FileTypeScanner
                             CheckFileTypeKey(BasePath)
                             ScanFileTypeKeys(BasePath)
                             If fileTypeHasValue = False Then
-                                LogEvent("HKEY_CLASSES_ROOT", BasePath, "", "", Localizator.SG.Get(2241, "Null File Type"))
+                                LogEvent("HKEY_CLASSES_ROOT", BasePath, "", "", Localizer.GetString(2241, "Null File Type"))
                             End If
                         End If
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         SetStatus("File Type: HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts")
         ThrowIfStopped()
@@ -397,13 +397,13 @@ Public Class FileTypeScanner
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -448,7 +448,7 @@ Public Class FileTypeScanner
                                 Catch ex As CancelledException
                                     Throw
                                 Catch ex As Exception
-                                    ErrorLogger.c(ex)
+                                    ErrorLogger.LogError(ex)
                                 End Try
                             Next
                         End If
@@ -457,7 +457,7 @@ Public Class FileTypeScanner
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 Try
                     Dim progidsKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithProgids")
@@ -476,7 +476,7 @@ Public Class FileTypeScanner
                                 Catch ex As CancelledException
                                     Throw
                                 Catch ex As Exception
-                                    ErrorLogger.c(ex)
+                                    ErrorLogger.LogError(ex)
                                 End Try
                             Next
                         End If
@@ -485,7 +485,7 @@ Public Class FileTypeScanner
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 ' This is reached when neither OpenWithList nor OpenWithProgids was examined for
                 ' this extension.
@@ -496,7 +496,7 @@ Public Class FileTypeScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 

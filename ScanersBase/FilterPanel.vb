@@ -31,7 +31,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         _filterKey = filterKey
         AddHandler _filterButton.Click, AddressOf OnFilterClick
         AddHandler _listControl.EnabledChanged, AddressOf OnListEnabledChanged
-        filterButton.Text = Localizator.SG.Get(1308, "Filter")
+        filterButton.Text = Localizer.GetString(1308, "Filter")
     End Sub
 
     Public Sub New(ByVal hostControl As Control, ByVal listControl As Control, ByVal statusLabel As Label, ByVal source As IEventSource(Of T), ByVal filterKey As String)

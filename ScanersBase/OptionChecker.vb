@@ -5,7 +5,7 @@
 Public NotInheritable Class OptionChecker
 
     Public Shared Function a(ByVal key As String) As Boolean
-        Return AppSettings.a(key, key <> "ScanQuick")
+        Return AppSettings.GetValue(key, key <> "ScanQuick")
     End Function
 
     Public Shared Function getBooleanSetting(ByVal key As String) As Boolean

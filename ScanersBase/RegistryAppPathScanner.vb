@@ -26,7 +26,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         Return ""
     End Function
@@ -41,7 +41,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         Return False
     End Function
@@ -154,7 +154,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         Return ""
     End Function
@@ -163,12 +163,12 @@ Public Class RegistryAppPathScanner
         Try
             If HasEntries(root, path) Then
                 ' The hive name is fixed because callers pass only Registry.LocalMachine as root.
-                Me.LogEvent("HKEY_LOCAL_MACHINE", path, "", "", Localizator.SG.Get(2226, "Invalid AppPath"), "key")
+                Me.LogEvent("HKEY_LOCAL_MACHINE", path, "", "", Localizer.GetString(2226, "Invalid AppPath"), "key")
             End If
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -186,7 +186,7 @@ Public Class RegistryAppPathScanner
                         Catch ex As CancelledException
                             Throw
                         Catch ex As Exception
-                            ErrorLogger.c(ex)
+                            ErrorLogger.LogError(ex)
                         End Try
                     Next
                     subKey.Close()
@@ -195,7 +195,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -207,7 +207,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -223,7 +223,7 @@ Public Class RegistryAppPathScanner
                         Catch ex As CancelledException
                             Throw
                         Catch ex As Exception
-                            ErrorLogger.c(ex)
+                            ErrorLogger.LogError(ex)
                         End Try
                     Next
                     subKey.Close()
@@ -232,7 +232,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -254,27 +254,27 @@ Public Class RegistryAppPathScanner
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                         ValueName = ""
                     End Try
                     Try
                         ' The name is tested first and the data only when the name does not match,
                         ' so each value is logged at most once.
                         If GuidValidator.c(entryName) Then
-                            Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                            Me.LogEvent(root.Name, path, entryName, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
                             ' Cancellation is checked after each logged entry, so stopping takes
                             ' effect during long scans.
                             ThrowIfStopped()
                         ElseIf ValueName <> "" Then
                             If GuidValidator.c(ValueName) Then
-                                Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                                Me.LogEvent(root.Name, path, entryName, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
                                 ThrowIfStopped()
                             End If
                         End If
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                     End Try
                 Next
                 RootKey.Close()
@@ -282,7 +282,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -317,7 +317,7 @@ Public Class RegistryAppPathScanner
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                     End Try
                 Next
                 parentKey.Close()
@@ -325,7 +325,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -366,7 +366,7 @@ Public Class RegistryAppPathScanner
                     Me.CheckAppPathEntries(Registry.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & BasePath)
                     Me.ScanAppPathKeys(Registry.LocalMachine, "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & BasePath)
                     If Me.pathsValid Then
-                        Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & BasePath, "", "", Localizator.SG.Get(2226, "Invalid AppPath"), "key")
+                        Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & BasePath, "", "", Localizer.GetString(2226, "Invalid AppPath"), "key")
                     End If
                     ' Reset after each App Paths entry so the next entry's result does not depend
                     ' on this one.
@@ -377,7 +377,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
             ' Any failure in this section ends the method, so the Classes\Applications pass below
             ' is skipped as well.
             Return
@@ -402,7 +402,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
             Return
         End Try
     End Sub
@@ -420,10 +420,10 @@ Public Class RegistryAppPathScanner
                     Try
                         ValueName = DecodeUserAssistName(BasePath)
                         If GuidValidator.c(ValueName) Then
-                            Me.LogEvent(root.Name, path, BasePath, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                            Me.LogEvent(root.Name, path, BasePath, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
                         End If
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                     End Try
                     index += 1
                 End While
@@ -432,7 +432,7 @@ Public Class RegistryAppPathScanner
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 #End Region

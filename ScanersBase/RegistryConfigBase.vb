@@ -50,7 +50,7 @@ Public MustInherit Class RegistryConfigBase
             Catch ex As CancelledException
                 Throw
             Catch ex As Exception
-                ErrorLogger.c(ex)
+                ErrorLogger.LogError(ex)
             End Try
         End SyncLock
 
@@ -83,7 +83,7 @@ Public MustInherit Class RegistryConfigBase
             Catch ex As CancelledException
                 Throw
             Catch ex As Exception
-                ErrorLogger.c(ex)
+                ErrorLogger.LogError(ex)
             End Try
         End SyncLock
 

@@ -95,7 +95,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
     Public ReadOnly Property Validate() As ContextMenu Implements IScanListItem.Menu
         Get
             ' A new menu is built on every read.
-            Dim mi As New MenuItem(Localizator.SG.Get(1143, "Open in Regedit"), AddressOf OpenInRegedit)
+            Dim mi As New MenuItem(Localizer.GetString(1143, "Open in Regedit"), AddressOf OpenInRegedit)
 
             Return New ContextMenu(New MenuItem() {mi})
         End Get
@@ -104,7 +104,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
     Public Function GetKeyFor(ByVal A_0() As IScanListItem) As String Implements IScanListItem.GetKeyFor
 
         ' Counts the array passed in: three items give "Delete (3)".
-        Return String.Format(Localizator.SG.Get(1106, "Delete") & " ({0})", A_0.Length)
+        Return String.Format(Localizer.GetString(1106, "Delete") & " ({0})", A_0.Length)
 
     End Function
 
@@ -126,9 +126,9 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
 
     Public Function DisplayName() As ColumnHeader() Implements IScanListItem.Columns
 
-        Dim ch1 As New ColumnHeader() With {.Text = Localizator.SG.Get(1118, "Name"), .Width = 370}
-        Dim ch2 As New ColumnHeader() With {.Text = Localizator.SG.Get(1120, "Type"), .Width = 150, .TextAlign = HorizontalAlignment.Center}
-        Dim ch3 As New ColumnHeader() With {.Text = Localizator.SG.Get(1147, "Location"), .Width = 170}
+        Dim ch1 As New ColumnHeader() With {.Text = Localizer.GetString(1118, "Name"), .Width = 370}
+        Dim ch2 As New ColumnHeader() With {.Text = Localizer.GetString(1120, "Type"), .Width = 150, .TextAlign = HorizontalAlignment.Center}
+        Dim ch3 As New ColumnHeader() With {.Text = Localizer.GetString(1147, "Location"), .Width = 170}
 
         Return New ColumnHeader() {ch1, ch2, ch3}
 
@@ -144,7 +144,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
             fh.a(key, pPath)
 
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
 
     End Sub

@@ -54,7 +54,7 @@ Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
     End Property
 
     Public Function GetKeyFor(ByVal items() As IScanListItem) As String Implements IScanListItem.GetKeyFor
-        Return String.Format(Localizator.SG.Get(1106, "Delete") & " ({0})", items.Length)
+        Return String.Format(Localizer.GetString(1106, "Delete") & " ({0})", items.Length)
     End Function
 
     Public Sub Validate() Implements IScanListItem.Validate
@@ -73,9 +73,9 @@ Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
     End Function
 
     Public Function Columns() As ColumnHeader() Implements IScanListItem.Columns
-        Dim ch1 As New ColumnHeader() With {.Text = Localizator.SG.Get(1118, "Name"), .Width = 370}
+        Dim ch1 As New ColumnHeader() With {.Text = Localizer.GetString(1118, "Name"), .Width = 370}
         Dim ch2 As New ColumnHeader() With {.Text = "Size", .Width = 80, .TextAlign = HorizontalAlignment.Right}
-        Dim ch3 As New ColumnHeader() With {.Text = Localizator.SG.Get(1120, "Type"), .Width = 150}
+        Dim ch3 As New ColumnHeader() With {.Text = Localizer.GetString(1120, "Type"), .Width = 150}
         Dim ch4 As New ColumnHeader() With {.Text = "Last Access", .Width = 130}
         Return New ColumnHeader() {ch1, ch2, ch3, ch4}
     End Function
@@ -84,7 +84,7 @@ Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
         Try
             Process.Start("explorer.exe", "/select,""" & Path & """")
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 

@@ -58,36 +58,36 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ScanFolder(TempInternetFiles, "User Temp")
 
             Dim InternetExplorerCache As String = DirectCast(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\Cache\Paths", "Directory", " "), String)
-            ScanFolder(InternetExplorerCache, Localizator.SG.Get(1115, "Internet Explorer", New Object() {}))
+            ScanFolder(InternetExplorerCache, Localizer.GetString(1115, "Internet Explorer", New Object() {}))
         End If
         If (OptionChecker.a("WindowsTemp")) Then
             SystemTemp = System.Environment.GetEnvironmentVariable("SystemRoot") & "\temp"
-            ScanFolder(SystemTemp, Localizator.SG.Get(2194, "System Temp", New Object() {}))
+            ScanFolder(SystemTemp, Localizer.GetString(2194, "System Temp", New Object() {}))
             ' When the system temp folder is on another drive, the usual Windows temp folder names
             ' on the scanned drive are tried instead.
             If SystemTemp(0) <> rootPath(0) Then
                 With Me
-                    .ScanFolder(rootPath(0) & ":\windows\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
-                    .ScanFolder(rootPath(0) & ":\winnt\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
-                    .ScanFolder(rootPath(0) & ":\win32\temp", Localizator.SG.Get(2194, "System Temp", New Object() {}))
+                    .ScanFolder(rootPath(0) & ":\windows\temp", Localizer.GetString(2194, "System Temp", New Object() {}))
+                    .ScanFolder(rootPath(0) & ":\winnt\temp", Localizer.GetString(2194, "System Temp", New Object() {}))
+                    .ScanFolder(rootPath(0) & ":\win32\temp", Localizer.GetString(2194, "System Temp", New Object() {}))
                 End With
             End If
         End If
         If (OptionChecker.a("RootTemp")) Then
             Dim RootTemp As String = rootPath(0) & ":\temp"
-            ScanFolder(RootTemp, Localizator.SG.Get(2195, "Root Temp", New Object() {}))
+            ScanFolder(RootTemp, Localizer.GetString(2195, "Root Temp", New Object() {}))
         End If
         If (OptionChecker.a("LocalTemp")) Then
             Dim UserTemp As String = System.Environment.GetEnvironmentVariable("TEMP")
-            ScanFolder(UserTemp, Localizator.SG.Get(2196, "Temp", New Object() {}))
+            ScanFolder(UserTemp, Localizer.GetString(2196, "Temp", New Object() {}))
         End If
         If (OptionChecker.a("InternetCookies")) Then
             Dim CookieFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Cookies", " "), String)
-            ScanFolder(CookieFiles, Localizator.SG.Get(2197, "Cookie", New Object() {}))
+            ScanFolder(CookieFiles, Localizer.GetString(2197, "Cookie", New Object() {}))
         End If
         If (OptionChecker.a("RecentFiles")) Then
             Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", " "), String)
-            ScanFolder(RecentFiles, Localizator.SG.Get(2198, "Recent", New Object() {}))
+            ScanFolder(RecentFiles, Localizer.GetString(2198, "Recent", New Object() {}))
         End If
         If (OptionChecker.a("LocalTemp")) Then
             LocalTemp = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Local AppData", " "), String)
@@ -96,7 +96,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             If LocalTemp.Length > 1 Then
                 LocalTemp &= "\Temp"
             End If
-            ScanFolder(LocalTemp, Localizator.SG.Get(2199, "Local Temp", New Object() {}))
+            ScanFolder(LocalTemp, Localizer.GetString(2199, "Local Temp", New Object() {}))
         End If
         If (OptionChecker.a("DumpFiles")) Then
             ScanDumpFiles()
@@ -112,7 +112,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Dim MemoryDumpFile As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\MEMORY.DMP"
                 Dim DumpFile As New FileInfo(MemoryDumpFile)
                 If DumpFile.Exists Then
-                    AddResult(True, MemoryDumpFile, DumpFile.Length.ToString, Localizator.SG.Get(2200, "Memory Dump", New Object() {}))
+                    AddResult(True, MemoryDumpFile, DumpFile.Length.ToString, Localizer.GetString(2200, "Memory Dump", New Object() {}))
                 End If
 
                 Dim MinidumpDirectory As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\Minidump"
@@ -126,7 +126,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                             DumpFI = DF(i)
                             SetStatus(DumpFI.FullName)
                             ThrowIfStopped()
-                            AddResult(True, DumpFI.FullName, DumpFI.Length.ToString, Localizator.SG.Get(2201, "Memory Mini Dump", New Object() {}))
+                            AddResult(True, DumpFI.FullName, DumpFI.Length.ToString, Localizer.GetString(2201, "Memory Mini Dump", New Object() {}))
                         Next
 
                     End With
@@ -136,7 +136,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
 
     End Sub
@@ -162,12 +162,12 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
                                 ' Only files directly in this folder are listed one by one. Each
                                 ' subfolder is reported once as a whole, with its total size.
-                                AddResult(True, CFI.FullName, CFI.Length.ToString, description & Localizator.SG.Get(2202, " File", New Object() {}))
+                                AddResult(True, CFI.FullName, CFI.Length.ToString, description & Localizer.GetString(2202, " File", New Object() {}))
 
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
 
                         Next
@@ -178,11 +178,11 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         For n As Int32 = 0 To TDir.Length - 1
                             CTI = TDir(n)
                             Try
-                                AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                                AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizer.GetString(2203, " Directory", New Object() {}))
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
                         Next
 
@@ -193,7 +193,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
 
 
@@ -266,7 +266,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ' Cancellation is always passed up. All other errors only cost the current item.
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         HasResult = False
     End Sub
@@ -319,7 +319,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Function
 
@@ -343,7 +343,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Function
     Private Function IsThumbsDbAllowed() As Boolean
@@ -375,7 +375,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
 
     End Function
@@ -397,13 +397,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
             Return False
         End Try
     End Function
@@ -421,13 +421,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         If ScanSettings.Options.l Then
             Try
@@ -441,7 +441,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             Catch ex As CancelledException
                 Throw
             Catch ex As Exception
-                ErrorLogger.c(ex)
+                ErrorLogger.LogError(ex)
             End Try
         End If
     End Function
@@ -459,13 +459,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Function
 
@@ -485,7 +485,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         If (MatchesCustomPattern(S)) Then
                             ' TrimStart strips the dot from the extension, so "a.tmp" gives "TMP
                             ' File", and a file with no extension gives " File".
-                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
+                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizer.GetString(2202, " File", New Object() {}))
                         ElseIf (ScanSettings.Options.g) Then
                             If (IsBrokenLink(S)) Then
                                 AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
@@ -495,7 +495,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                                 ' A zero-byte file is skipped if "sendto" appears anywhere in its
                                 ' path.
                                 If InStr(S.ToLower, "sendto") = 0 Then
-                                    AddResult(True, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2206, "0 Byte file", New Object() {}))
+                                    AddResult(True, S, Localizer.GetString(2204, Localizer.GetString(2204, Localizer.GetString(2204, Localizer.GetString(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizer.GetString(2206, "0 Byte file", New Object() {}))
                                 End If
                             End If
                         End If
@@ -505,13 +505,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             Next
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -548,7 +548,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                     End Try
                     If ScanSettings.Options.i Then
                         If IsSafeFolder(S) Then
@@ -556,13 +556,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                                 ' A folder counts as empty only when it has no files and no
                                 ' subfolders.
                                 If System.IO.Directory.GetFileSystemEntries(S).Length = 0 Then
-                                    AddResult(False, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2207, "Empty folder", New Object() {}))
+                                    AddResult(False, S, Localizer.GetString(2204, Localizer.GetString(2204, Localizer.GetString(2204, Localizer.GetString(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizer.GetString(2207, "Empty folder", New Object() {}))
                                     GoTo NextFolder
                                 End If
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
                         End If
                     End If
@@ -574,7 +574,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
 
                 End Try
 ' Skipped folders also reach this point, so cancellation is checked once per folder on every path.
@@ -586,7 +586,7 @@ NextFolder:
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
 
         End Try
     End Sub

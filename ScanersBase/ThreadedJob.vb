@@ -64,7 +64,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
             End SyncLock
             RaiseEvent StatusChanged(Me, EventArgs.Empty)
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -129,18 +129,18 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
             Title()
 
-            SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+            SetStatus(Localizer.GetString(2181, Localizer.GetString(2181, "Done")))
 
         Catch ex As CancelledException
             If ex.GetCancelled() Then
-                SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+                SetStatus(Localizer.GetString(2181, Localizer.GetString(2181, "Done")))
                 Return
             Else
-                SetStatus(Localizator.SG.Get(2182, "Interrupted"))
+                SetStatus(Localizer.GetString(2182, "Interrupted"))
                 Return
             End If
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
 
         Finally
 

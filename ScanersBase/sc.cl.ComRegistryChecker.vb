@@ -26,7 +26,7 @@ Public Class ComRegistryChecker
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         ' If a lookup threw, found is still False, so a failed lookup is reported as an
         ' unregistered ID.
@@ -65,14 +65,14 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 clsidIndex += 1
             Loop
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         Try
             Dim typeLibKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("TypeLib")
@@ -93,14 +93,14 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 typeLibIndex += 1
             Loop
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
         Try
             Dim interfaceKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("Interface")
@@ -120,14 +120,14 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
                 interfaceIndex += 1
             Loop
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -167,7 +167,7 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -196,7 +196,7 @@ Public Class ComRegistryChecker
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
                         End If
                     Else
@@ -205,7 +205,7 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -231,7 +231,7 @@ Public Class ComRegistryChecker
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
                         End If
                     Else
@@ -240,7 +240,7 @@ Public Class ComRegistryChecker
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -256,15 +256,15 @@ Public Class ComRegistryChecker
                         ' An unbraced value is never reported here; only a braced value that is
                         ' not registered is.
                         If value.StartsWith("{") AndAlso value.EndsWith("}") AndAlso IsRegisteredGuid(value) = False Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2219, "Invalid TypeLib"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2219, "Invalid TypeLib"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, Localizator.SG.Get(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, Localizer.GetString(2209, "Null TypeLib")), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -280,15 +280,15 @@ Public Class ComRegistryChecker
                     iconKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2211, "Invalid DefaultIcon"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2211, "Invalid DefaultIcon"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2210, "Null DefaultIcon"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2210, "Null DefaultIcon"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -305,12 +305,12 @@ Public Class ComRegistryChecker
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, "Invalid LocalServer32", "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2212, "Null LocalServer32"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2212, "Null LocalServer32"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -324,15 +324,15 @@ Public Class ComRegistryChecker
                     bitmapKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2214, "Invalid ToolboxBitmap32"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2214, "Invalid ToolboxBitmap32"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2213, "Null ToolboxBitmap32"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2213, "Null ToolboxBitmap32"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -347,15 +347,15 @@ Public Class ComRegistryChecker
                     handlerKey.Close()
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") AndAlso IsRegisteredGuid(value) = False Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2216, "Invalid DropHandler"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2216, "Invalid DropHandler"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2215, "Null DropHandler"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2215, "Null DropHandler"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -372,24 +372,24 @@ Public Class ComRegistryChecker
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
-                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
+                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, Localizer.GetString(2218, "Invalid InprocServer")), "key")
                             End If
                         ElseIf GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, Localizer.GetString(2218, "Invalid InprocServer")), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2217, "Null InprocServer"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2217, "Null InprocServer"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -416,7 +416,7 @@ Public Class ComRegistryChecker
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
-                        ErrorLogger.c(ex)
+                        ErrorLogger.LogError(ex)
                     End Try
                     index += 1
                 Loop
@@ -424,7 +424,7 @@ Public Class ComRegistryChecker
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -454,17 +454,17 @@ Public Class ComRegistryChecker
                                 ' when it exists under TypeLib, not under CLSID or Interface. An
                                 ' unbraced value is never reported.
                                 If Registry.ClassesRoot.OpenSubKey("TypeLib\" & value, False) Is Nothing Then
-                                    LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2219, "Invalid TypeLib"), "key")
+                                    LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2219, "Invalid TypeLib"), "key")
                                 End If
                             Catch ex As Exception
-                                ErrorLogger.c(ex)
+                                ErrorLogger.LogError(ex)
                             End Try
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, Localizator.SG.Get(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, Localizer.GetString(2209, "Null TypeLib")), "key")
                     End If
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -480,19 +480,19 @@ Public Class ComRegistryChecker
                         ' A proxy/stub reference is accepted if the ID is registered under any of
                         ' the three roots.
                         If value.StartsWith("{") AndAlso value.EndsWith("}") AndAlso IsRegisteredGuid(value) = False Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2221, "Invalid ProxyStubClsid32"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2221, "Invalid ProxyStubClsid32"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2220, "Null ProxyStubClsid32"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2220, "Null ProxyStubClsid32"), "key")
                     End If
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -519,7 +519,7 @@ Public Class ComRegistryChecker
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -545,13 +545,13 @@ Public Class ComRegistryChecker
                             value = Path.GetDirectoryName(value)
                         End If
                         If GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2223, "Invalid Win32"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2223, "Invalid Win32"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2222, "Null Win32"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2222, "Null Win32"), "key")
                     End If
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
 
@@ -565,19 +565,19 @@ Public Class ComRegistryChecker
                     helpKey.Close()
                     If value <> "" Then
                         If GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2225, "Invalid HELPDIR"), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2225, "Invalid HELPDIR"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2224, "Null HELPDIR"), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2224, "Null HELPDIR"), "key")
                     End If
                 Catch ex As Exception
-                    ErrorLogger.c(ex)
+                    ErrorLogger.LogError(ex)
                 End Try
             End If
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 
@@ -604,7 +604,7 @@ Public Class ComRegistryChecker
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
-            ErrorLogger.c(ex)
+            ErrorLogger.LogError(ex)
         End Try
     End Sub
 

@@ -20,7 +20,7 @@ Public Class DefragPageTests
 
     <Fact>
     Public Sub AnalyzeShowsTheDrivesFragmentation()
-        Dim drive As DiskDrive = DiskDriveRegistry.b().c()(0)
+        Dim drive As DiskDrive = DiskDriveRegistry.GetInstance().GetDrives()(0)
         Using form As New Form(), page As New DefragPage()
             form.Controls.Add(page)
             form.Show()
@@ -45,7 +45,7 @@ Public Class DefragPageTests
             PumpUntil(Function() started.Count > 0, 120)
             Find(Of Button)(page, "Stop").PerformClick()
             PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")), 120)
-            Assert.Equal(New String() {DiskDriveRegistry.b().c()(0).m()}, started.ToArray())
+            Assert.Equal(New String() {DiskDriveRegistry.GetInstance().GetDrives()(0).m()}, started.ToArray())
         End Using
         DefragManager.a().a(handler)
     End Sub

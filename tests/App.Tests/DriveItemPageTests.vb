@@ -11,7 +11,7 @@ Public Class DriveItemPageTests
         EmbeddedResources.Initialize(GetType(MainForm).Assembly, "HDDObserver", "HDDObserver")
         Dim record As New DriveSnapshot("WDC WD5000AAKS", "500 GB", True, 100, 40, New String() {}, 90, 95, _
                                         New HDDObserver.Implementation.SmartAttribute() {}, New Char() {}, Date.Now, "WD-1")
-        Dim logicalDrive As HDDObserver.Implementation.CS.DiskDrive = DiskDriveRegistry.b().c()(0)
+        Dim logicalDrive As HDDObserver.Implementation.CS.DiskDrive = DiskDriveRegistry.GetInstance().GetDrives()(0)
         record.GetDrives().Add(logicalDrive)
         Using page As New DriveItemPage(record)
             page.CreateControl()

@@ -48,24 +48,24 @@ Public Class OptionsTests
 
     <Fact>
     Public Sub ActivityScaleAndIntervalAreSavedAndTold()
-        AppSettings.a("ShowHddsActivity", False.ToString())
+        AppSettings.SetValue("ShowHddsActivity", False.ToString())
         Try
             Using panel As New OptionsPanel()
                 Dim events As List(Of EventKind) = Published(EventKind.HddActivityVisibilityChanged, EventKind.SettingsChanged, EventKind.TempScaleChanged)
                 Dim activity As AlertCheckBox = Field(Of AlertCheckBox)(panel, "hddActivity")
                 Assert.False(activity.Checked)
                 activity.Checked = True
-                Assert.True(AppSettings.a("ShowHddsActivity", False))
+                Assert.True(AppSettings.GetValue("ShowHddsActivity", False))
 
                 Dim scaleBox As ComboBox = Field(Of ComboBox)(Field(Of TemperatureOptionsPanel)(panel, "tempOptionsPanel1"), "scaleBox")
                 Assert.Equal(TemperatureScale.Celsius, scaleBox.SelectedItem)
                 scaleBox.SelectedItem = TemperatureScale.Fahrenheit
-                Assert.Equal(CInt(TemperatureScale.Fahrenheit), AppSettings.a("CurrentTempScale", 1))
+                Assert.Equal(CInt(TemperatureScale.Fahrenheit), AppSettings.GetValue("CurrentTempScale", 1))
                 Assert.Equal(New EventKind() {EventKind.HddActivityVisibilityChanged, EventKind.SettingsChanged, EventKind.TempScaleChanged}, events.ToArray())
 
                 ' A change told by another (the tray's Hide Icon) is shown, not told again.
                 events.Clear()
-                AppSettings.a("ShowHddsActivity", False.ToString())
+                AppSettings.SetValue("ShowHddsActivity", False.ToString())
                 EventBus.Instance().Publish(EventKind.SettingsChanged)
                 Assert.False(activity.Checked)
                 Assert.Equal(New EventKind() {EventKind.SettingsChanged}, events.ToArray())
@@ -76,13 +76,13 @@ Public Class OptionsTests
                 automatic.Checked = False
                 Assert.True(interval.Enabled)
                 interval.Value = 120
-                Assert.False(AppSettings.a("SMARTCheckAutomatic", True))
-                Assert.Equal(120, AppSettings.a("SMARTCheckInterval", 60))
+                Assert.False(AppSettings.GetValue("SMARTCheckAutomatic", True))
+                Assert.Equal(120, AppSettings.GetValue("SMARTCheckInterval", 60))
             End Using
         Finally
-            AppSettings.a("ShowHddsActivity", True.ToString())
-            AppSettings.a("CurrentTempScale", "1")
-            AppSettings.a("SMARTCheckAutomatic", True.ToString())
+            AppSettings.SetValue("ShowHddsActivity", True.ToString())
+            AppSettings.SetValue("CurrentTempScale", "1")
+            AppSettings.SetValue("SMARTCheckAutomatic", True.ToString())
         End Try
     End Sub
 

@@ -11,7 +11,7 @@ public class AppInfoTests
     [InlineData(45, 0, true)]
     public void CountsTrialDaysFromTheFirstRunDate(int daysAgo, int daysLeft, bool expired)
     {
-        AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-daysAgo).ToString("o", CultureInfo.InvariantCulture));
+        AppSettings.SetValue("FirstRunDate", DateTime.Now.AddDays(-daysAgo).ToString("o", CultureInfo.InvariantCulture));
         AppInfo.g();
         Assert.Equal(daysLeft, AppInfo.d());
         Assert.Equal(expired, AppInfo.e());
@@ -39,7 +39,7 @@ public class AppInfoTests
     [Fact]
     public void RefusedRegistrationLeavesTheProgramUnregistered()
     {
-        AppSettings.a("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
+        AppSettings.SetValue("FirstRunDate", DateTime.Now.AddDays(-40).ToString("o", CultureInfo.InvariantCulture));
         string answer;
         Assert.False(AppInfo.Register("Some User", "ABCD-EFGH-IJKL", out answer));
         AppInfo.g();
@@ -51,8 +51,8 @@ public class AppInfoTests
     [Fact]
     public void StoredKeyStillGoesThroughTheLicenceServer()
     {
-        AppSettings.a("RegistrationName", "Some User");
-        AppSettings.a("RegistrationKey", "ABCD-EFGH-IJKL");
+        AppSettings.SetValue("RegistrationName", "Some User");
+        AppSettings.SetValue("RegistrationKey", "ABCD-EFGH-IJKL");
         try
         {
             AppInfo.g();

@@ -70,7 +70,7 @@ public class DefragManagerTests : IDisposable
             Directory.CreateDirectory(folder);
             File.WriteAllText(Path.Combine(folder, "a.txt"), "a");
         }
-        AppSettings.a(TimeKey, "");
+        AppSettings.SetValue(TimeKey, "");
     }
 
     public void Dispose()
@@ -100,7 +100,7 @@ public class DefragManagerTests : IDisposable
     {
         RunBoth((s, e) => order.Add("start " + e.a.a));
         Assert.Equal(new[] { "start " + first, "end " + first, "start " + second, "end " + second }, order);
-        Assert.NotEqual(DateTime.MinValue, AppSettings.a(TimeKey, DateTime.MinValue));
+        Assert.NotEqual(DateTime.MinValue, AppSettings.GetValue(TimeKey, DateTime.MinValue));
     }
 
     [Fact]
@@ -109,6 +109,6 @@ public class DefragManagerTests : IDisposable
         RunBoth((s, e) => { order.Add("start " + e.a.a); DefragManager.a().a(false); });
         Assert.Equal(new[] { "start " + first, "end " + first }, order);
         // A stopped analysis is not recorded as done.
-        Assert.Equal(DateTime.MinValue, AppSettings.a(TimeKey, DateTime.MinValue));
+        Assert.Equal(DateTime.MinValue, AppSettings.GetValue(TimeKey, DateTime.MinValue));
     }
 }

@@ -26,16 +26,16 @@ public class SmartReaderTests
     {
         ServiceHost.Reader = new SmartReader();
         ServiceHost.RegisterService();
-        DiskDriveRegistry.a();
+        DiskDriveRegistry.Connect();
 
-        Assert.Equal(2, DiskDriveRegistry.b().a());
-        Assert.True(DiskDriveRegistry.b().a(1));
-        SmartReader reader = DiskDriveRegistry.b().b(1);
+        Assert.Equal(2, DiskDriveRegistry.GetInstance().GetDriveCount());
+        Assert.True(DiskDriveRegistry.GetInstance().IsSmart(1));
+        SmartReader reader = DiskDriveRegistry.GetInstance().GetReader(1);
         Assert.Equal("Z1D2ABCD", reader.SerialNumber);
         Assert.Equal(0f, reader.Reliability);
         // Every fixed drive of this machine is on the first stand-in drive.
-        char letter = DiskDriveRegistry.b().c()[0].m()[0];
-        Assert.Contains((sbyte)letter, DiskDriveRegistry.b().b(0).DriveLetters);
-        Assert.Same(DiskDriveRegistry.b().c()[0], DiskDriveRegistry.b().a(letter));
+        char letter = DiskDriveRegistry.GetInstance().GetDrives()[0].m()[0];
+        Assert.Contains((sbyte)letter, DiskDriveRegistry.GetInstance().GetReader(0).DriveLetters);
+        Assert.Same(DiskDriveRegistry.GetInstance().GetDrives()[0], DiskDriveRegistry.GetInstance().GetDrive(letter));
     }
 }

@@ -19,9 +19,9 @@ public class LocalizerTests
             Assert.Equal(new[] { "English", "Testish" }, LanguageService.GetLanguages());
             LanguageService.SetLanguage("Testish");
             LanguageService.Load();
-            Assert.Equal("Optionen 2", Localizer.a(900001, "Options {0}", 2));
-            Assert.Equal("Zwei\nZeilen", Localizer.a(900003, "Two lines"));
-            Assert.Equal("Not translated", Localizer.a(900002, "Not translated"));
+            Assert.Equal("Optionen 2", Localizer.GetString(900001, "Options {0}", 2));
+            Assert.Equal("Zwei\nZeilen", Localizer.GetString(900003, "Two lines"));
+            Assert.Equal("Not translated", Localizer.GetString(900002, "Not translated"));
         }
         finally
         {
@@ -29,6 +29,6 @@ public class LocalizerTests
             LanguageService.Load();
             Directory.Delete(folder, true);
         }
-        Assert.Equal("Options 2", Localizer.a(900001, "Options {0}", 2));
+        Assert.Equal("Options 2", Localizer.GetString(900001, "Options {0}", 2));
     }
 }

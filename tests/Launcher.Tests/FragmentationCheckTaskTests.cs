@@ -19,7 +19,7 @@ public class FragmentationCheckTaskTests
     {
         AlertSettings.SetEnabled("HddMOnFragmentationAlert", true);
         AlertSettings.SetThreshold("HddMOnFragmentationAlert", 20);
-        DiskDrive drive = DiskDriveRegistry.b().c()[0];
+        DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrives()[0];
         EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
         // The window and its pages are built before the analysis ends, as in the program.
         using (MainForm form = new MainForm(new DriveSnapshot[0]))

@@ -14,7 +14,7 @@ public class HealthCheckTaskTests
     {
         ServiceHost.Reader = new SmartReader();
         ServiceHost.RegisterService();
-        DiskDriveRegistry.a();
+        DiskDriveRegistry.Connect();
     }
 
     [Fact]

@@ -23,7 +23,7 @@ public class ServerChecksTests : IDisposable
         int port = ((IPEndPoint)probe.LocalEndpoint).Port;
         probe.Stop();
         string address = string.Format("http://localhost:{0}/", port);
-        AppSettings.a("ServerAddress", address);
+        AppSettings.SetValue("ServerAddress", address);
         server = new StandInServer(address, data, posts);
         server.Start();
         NoticeBoard.AddDispatcher(recorder);
@@ -94,7 +94,7 @@ public class LogDeleterTaskTests
     [InlineData(1024, true)]
     public void DeletesTheLogPastFiveMegabytes(int size, bool kept)
     {
-        Directory.CreateDirectory(LogPaths.s);
+        Directory.CreateDirectory(LogPaths.DataFolder);
         File.WriteAllBytes(LogPaths.GetLogFilePath(), new byte[size]);
         ITask task = (ITask)Activator.CreateInstance(typeof(cs).Assembly.GetType("LogDeleterTask"));
         task.Execute();

@@ -13,7 +13,7 @@ public class TrayIconManagerTests
     public void ActivityIconHidesWhenItsSettingIsOffWithoutStoppingTheTaskLoop()
     {
         EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
-        AppSettings.a("ShowHddsActivity", true.ToString());
+        AppSettings.SetValue("ShowHddsActivity", true.ToString());
         HddActivityMonitor monitor = new HddActivityMonitor();
         TrayIconManager manager = new TrayIconManager(null, monitor, true);
         try
@@ -21,13 +21,13 @@ public class TrayIconManagerTests
             Assert.True(PollOnLoopThread(monitor));
             Assert.True(manager.notifier.IsVisible());
 
-            AppSettings.a("ShowHddsActivity", false.ToString());
+            AppSettings.SetValue("ShowHddsActivity", false.ToString());
             Assert.True(PollOnLoopThread(monitor));
             Assert.False(manager.notifier.IsVisible());
         }
         finally
         {
-            AppSettings.a("ShowHddsActivity", true.ToString());
+            AppSettings.SetValue("ShowHddsActivity", true.ToString());
             manager.notifier.HideIcon();
             manager.mainForm.Dispose();
         }
