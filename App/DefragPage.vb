@@ -125,7 +125,7 @@ Public Class DefragPage
         ' The events are shown through the page's handle, which must exist before the job starts.
         If Not IsHandleCreated Then CreateHandle()
         stopAsked = False
-        DefragManager.a().a(New DefragJob() {New DefragJob(drives(index).m(), JobPriority.Normal, 0.1, 100, mode)})
+        DefragManager.a().a(New DefragJob() {New DefragJob(drives(index).DriveLetter, JobPriority.Normal, 0.1, 100, mode)})
         UpdateButtons()
     End Sub
 
@@ -136,7 +136,7 @@ Public Class DefragPage
     End Sub
 
     Private Function Find(ByVal mountPoint As String) As DiskDrive
-        Return drives.FirstOrDefault(Function(d) d.m() = mountPoint)
+        Return drives.FirstOrDefault(Function(d) d.DriveLetter = mountPoint)
     End Function
 
     Private Sub UpdateDrives()
@@ -166,8 +166,8 @@ Public Class DefragPage
                          Dim drive As DiskDrive = Find(job.a)
                          reported = False
                          If drive IsNot Nothing Then
-                             drive.a(True)
-                             drive.b(0)
+                             drive.IsAnalyzing = True
+                             drive.AnalyzingPercent = 0
                          End If
                          progress.Value = 0
                          If job.Mode = DefragWrapper.DefragmentMode Then
@@ -194,8 +194,8 @@ Public Class DefragPage
                          Dim drive As DiskDrive = Find(mountPoint)
                          If drive Is Nothing Then Return
                          reported = True
-                         drive.a(fragmentation)
-                         drive.b(percentDone)
+                         drive.FragmentationPercent = fragmentation
+                         drive.AnalyzingPercent = percentDone
                          progress.Value = percentDone
                          UpdateDrives()
                      End Sub)
@@ -206,13 +206,13 @@ Public Class DefragPage
         OnPageThread(Sub()
                          Dim drive As DiskDrive = Find(job.a)
                          If drive Is Nothing Then Return
-                         drive.a(False)
+                         drive.IsAnalyzing = False
                          If stopAsked Then
                              statusLabel.Text = "Stopped" & ": " & job.a
                          ElseIf reported Then
                              drive.IsAnalyzed = True
                              progress.Value = 100
-                             statusLabel.Text = job.a & "  " & Localizer.GetString(618, "Fragmentation") & ": " & drive.d() & " %"
+                             statusLabel.Text = job.a & "  " & Localizer.GetString(618, "Fragmentation") & ": " & drive.FragmentationPercent & " %"
                          Else
                              statusLabel.Text = String.Format("Drive {0} could not be read", job.a)
                          End If

@@ -29,7 +29,7 @@ Public Class DiskCleanerPage
         driveBox = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
         driveBox.SetBounds(8, 4, 150, 21)
         For Each drive As HDDObserver.Implementation.CS.DiskDrive In DiskDriveRegistry.GetInstance().GetDrives()
-            driveBox.Items.Add(drive.m())
+            driveBox.Items.Add(drive.DriveLetter)
         Next
         If driveBox.Items.Count > 0 Then driveBox.SelectedIndex = 0
         scanButton = New Button With {.Text = "Scan"}

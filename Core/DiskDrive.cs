@@ -6,7 +6,6 @@ namespace HDDObserver.Implementation.CS
     /// <summary>
     /// A fixed logical drive of this machine: its mount point, file system and sizes, read afresh
     /// from DriveInfo, and the fragmentation, analysis state and junk size that the tasks set.
-    /// m() is the mount point, g() the free space in percent, k() in GB, d() the fragmentation.
     /// </summary>
     public class DiskDrive
     {
@@ -45,7 +44,7 @@ namespace HDDObserver.Implementation.CS
 
         public int UsedSpacePercent
         {
-            get { return 100 - g(); }
+            get { return 100 - GetFreeSpacePercent(); }
         }
 
         public int FragmentationPercent { get; set; }
@@ -56,40 +55,10 @@ namespace HDDObserver.Implementation.CS
 
         public bool IsAnalyzed { get; set; }
 
-        public string m()
-        {
-            return DriveLetter;
-        }
-
-        public int g()
+        public int GetFreeSpacePercent()
         {
             long total = info.TotalSize;
             return total == 0 ? 0 : (int)(info.TotalFreeSpace * 100 / total);
-        }
-
-        public double k()
-        {
-            return FreeSpaceGB;
-        }
-
-        public int d()
-        {
-            return FragmentationPercent;
-        }
-
-        public void a(int fragmentation)
-        {
-            FragmentationPercent = fragmentation;
-        }
-
-        public void a(bool analyzing)
-        {
-            IsAnalyzing = analyzing;
-        }
-
-        public void b(int percentDone)
-        {
-            AnalyzingPercent = percentDone;
         }
 
         public long GetJunkSize()

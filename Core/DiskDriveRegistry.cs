@@ -68,7 +68,7 @@ public static class DiskDriveRegistry
         {
             foreach (DiskDrive drive in drives)
             {
-                if (char.ToUpperInvariant(drive.m()[0]) == char.ToUpperInvariant(letter))
+                if (char.ToUpperInvariant(drive.DriveLetter[0]) == char.ToUpperInvariant(letter))
                 {
                     return drive;
                 }

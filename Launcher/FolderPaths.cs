@@ -32,9 +32,9 @@ public static class FolderPaths
         FolderPaths.Add(list, FolderPaths.ShellFolder("Recent"), Localizer.GetString(2198, "Recent"));
         foreach (DiskDrive drive in DiskDriveRegistry.GetInstance().GetDrives())
         {
-            FolderPaths.Add(list, Path.Combine(drive.m(), "temp"), Localizer.GetString(2195, "Root Temp"));
-            FolderPaths.Add(list, Path.Combine(drive.m(), "$Recycle.Bin"), "Recycle Bin");
-            FolderPaths.Add(list, Path.Combine(drive.m(), "RECYCLER"), "Recycle Bin");
+            FolderPaths.Add(list, Path.Combine(drive.DriveLetter, "temp"), Localizer.GetString(2195, "Root Temp"));
+            FolderPaths.Add(list, Path.Combine(drive.DriveLetter, "$Recycle.Bin"), "Recycle Bin");
+            FolderPaths.Add(list, Path.Combine(drive.DriveLetter, "RECYCLER"), "Recycle Bin");
         }
         return list.ToArray();
     }

@@ -69,7 +69,7 @@ public class FragmentationCheckTask : IRunnableTask
         for (int i = 0; i < this.drives.Length; i++)
         {
             DiskDrive drive = this.drives[i];
-            char letter = drive.m()[0];
+            char letter = drive.DriveLetter[0];
             // A drive with no stored defrag time falls back to DateTime.MinValue, so it is always
             // queued.
             DateTime lastDefragTime = AppSettings.GetValue("Disk" + letter.ToString().ToUpper() + "DefragTime", DateTime.MinValue);
@@ -78,7 +78,7 @@ public class FragmentationCheckTask : IRunnableTask
             // last defrag onward.
             if (sinceLastDefrag.Days > MaxDaysSinceDefrag)
             {
-                jobs.Add(new DefragJob(drive.m(), JobPriority.Normal, 0.1, 50));
+                jobs.Add(new DefragJob(drive.DriveLetter, JobPriority.Normal, 0.1, 50));
             }
         }
         if (jobs.Count > 0)
@@ -109,16 +109,16 @@ public class FragmentationCheckTask : IRunnableTask
     private void OnAnalysisFinished(object sender, DiskEventArgs e)
     {
         DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]);
-        drive.a(false);
+        drive.IsAnalyzing = false;
         drive.IsAnalyzed = true;
         // Raising the alert returns early; otherwise any earlier alert for the same drive is
         // cleared by its key.
-        if (AlertSettings.IsEnabled("HddMOnFragmentationAlert") && drive.d() > AlertSettings.GetThreshold("HddMOnFragmentationAlert"))
+        if (AlertSettings.IsEnabled("HddMOnFragmentationAlert") && drive.FragmentationPercent > AlertSettings.GetThreshold("HddMOnFragmentationAlert"))
         {
-            NoticeBoard.Add(new ActionNotice(drive.m() + "FragmentationAlert", NoticeSeverity.Critical, Localizer.GetString(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.GetString(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.m(), drive.d()), Localizer.GetString(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
+            NoticeBoard.Add(new ActionNotice(drive.DriveLetter + "FragmentationAlert", NoticeSeverity.Critical, Localizer.GetString(1710, "Fragmentation Alert", new object[0]), string.Format(Localizer.GetString(1711, "Logical Drive {0} fragmentation is critical: {1} %!", new object[0]), drive.DriveLetter, drive.FragmentationPercent), Localizer.GetString(1712, "Go to Defragmenter", new object[0]), new MethodInvoker(this.ShowDefragmenter)));
             return;
         }
-        NoticeBoard.Remove(drive.m() + "FragmentationAlert");
+        NoticeBoard.Remove(drive.DriveLetter + "FragmentationAlert");
     }
 
     private void ShowDefragmenter()
@@ -128,7 +128,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     private void OnAnalysisStarted(object sender, DiskEventArgs e)
     {
-        DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]).a(true);
+        DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]).IsAnalyzing = true;
     }
 
     private void OnFragmentationChanged(object sender, FragmentationEventArgs e)
@@ -168,8 +168,8 @@ public class FragmentationCheckTask : IRunnableTask
             return;
         }
         DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(mountPoint[0]);
-        drive.a(fragmentation);
-        drive.b(percentDone);
+        drive.FragmentationPercent = fragmentation;
+        drive.AnalyzingPercent = percentDone;
         ErrorLogger.LogInfo(string.Format("Defrag procents done: {0}, Fragmentation: {1}", percentDone, fragmentation));
     }
 
@@ -206,7 +206,7 @@ public class FragmentationCheckTask : IRunnableTask
         DiskDrive[] allDrives = DiskDriveRegistry.GetInstance().GetDrives();
         for (int i = 0; i < allDrives.Length; i++)
         {
-            allDrives[i].a(false);
+            allDrives[i].IsAnalyzing = false;
         }
         this.isRunning = false;
         DefragManager.a().a(true);

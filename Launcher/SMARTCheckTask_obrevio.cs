@@ -328,7 +328,7 @@ public class HealthCheckTask : ITask
             for (int j = 0; j < allDrives.Length; j++)
             {
                 DiskDrive drive = allDrives[j];
-                if (drive.m()[0] == letter)
+                if (drive.DriveLetter[0] == letter)
                 {
                     record.GetDrives().Add(drive);
                 }
@@ -338,13 +338,13 @@ public class HealthCheckTask : ITask
         {
             DiskDrive drive = allDrives[i];
             // The threshold defaults to 5 when not set.
-            if (AlertSettings.IsEnabled("HddMOnFreeSpaceAlert", false) && drive.g() < AlertSettings.GetThreshold("HddMOnFreeSpaceAlert", 5))
+            if (AlertSettings.IsEnabled("HddMOnFreeSpaceAlert", false) && drive.GetFreeSpacePercent() < AlertSettings.GetThreshold("HddMOnFreeSpaceAlert", 5))
             {
-                NoticeBoard.Add(new ActionNotice(drive.m() + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.GetString(1722, "Free Space Alert", new object[0]), string.Format(Localizer.GetString(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.m(), drive.k()), Localizer.GetString(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
+                NoticeBoard.Add(new ActionNotice(drive.DriveLetter + "FreeSpaceAlert", NoticeSeverity.Critical, Localizer.GetString(1722, "Free Space Alert", new object[0]), string.Format(Localizer.GetString(1723, "Logical Drive {0} free space is critical: {1} GB!", new object[0]), drive.DriveLetter, drive.FreeSpaceGB), Localizer.GetString(1724, "Go to Disk Cleaner", new object[0]), new MethodInvoker(ShowDiskCleaner)));
             }
             else
             {
-                NoticeBoard.Remove(drive.m() + "FreeSpaceAlert");
+                NoticeBoard.Remove(drive.DriveLetter + "FreeSpaceAlert");
             }
         }
     }

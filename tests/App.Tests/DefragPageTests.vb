@@ -29,7 +29,7 @@ Public Class DefragPageTests
             PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("Fragmentation: ")), 120)
             Assert.True(drive.IsAnalyzed)
             Dim bar As Control = page.Controls.Find("fragmentationBar", True)(0)
-            Assert.Equal(drive.d() & " %", bar.Text)
+            Assert.Equal(drive.FragmentationPercent & " %", bar.Text)
         End Using
     End Sub
 
@@ -45,7 +45,7 @@ Public Class DefragPageTests
             PumpUntil(Function() started.Count > 0, 120)
             Find(Of Button)(page, "Stop").PerformClick()
             PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")), 120)
-            Assert.Equal(New String() {DiskDriveRegistry.GetInstance().GetDrives()(0).m()}, started.ToArray())
+            Assert.Equal(New String() {DiskDriveRegistry.GetInstance().GetDrives()(0).DriveLetter}, started.ToArray())
         End Using
         DefragManager.a().a(handler)
     End Sub

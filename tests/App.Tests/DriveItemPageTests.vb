@@ -20,11 +20,11 @@ Public Class DriveItemPageTests
             Assert.Equal(90, health.Value)
 
             record.g = 20
-            logicalDrive.a(True)
-            logicalDrive.b(5)
+            logicalDrive.IsAnalyzing = True
+            logicalDrive.AnalyzingPercent = 5
             EventBus.Instance().Publish(New DriveDataSnapshot(EventKind.SmartUpdated, record))
             Application.DoEvents()
-            logicalDrive.a(False)
+            logicalDrive.IsAnalyzing = False
             Assert.Equal(20, health.Value)
             Assert.Equal("Analyzing... 5% done", fragmentation.Text)
         End Using

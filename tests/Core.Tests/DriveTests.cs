@@ -34,7 +34,7 @@ public class SmartReaderTests
         Assert.Equal("Z1D2ABCD", reader.SerialNumber);
         Assert.Equal(0f, reader.Reliability);
         // Every fixed drive of this machine is on the first stand-in drive.
-        char letter = DiskDriveRegistry.GetInstance().GetDrives()[0].m()[0];
+        char letter = DiskDriveRegistry.GetInstance().GetDrives()[0].DriveLetter[0];
         Assert.Contains((sbyte)letter, DiskDriveRegistry.GetInstance().GetReader(0).DriveLetters);
         Assert.Same(DiskDriveRegistry.GetInstance().GetDrives()[0], DiskDriveRegistry.GetInstance().GetDrive(letter));
     }

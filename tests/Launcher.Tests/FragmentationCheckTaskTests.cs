@@ -24,10 +24,10 @@ public class FragmentationCheckTaskTests
         // The window and its pages are built before the analysis ends, as in the program.
         using (MainForm form = new MainForm(new DriveSnapshot[0]))
         {
-            drive.a(fragmentation);
+            drive.FragmentationPercent = fragmentation;
             typeof(FragmentationCheckTask).GetMethod("OnAnalysisFinished", BindingFlags.NonPublic | BindingFlags.Instance)
-                .Invoke(new FragmentationCheckTask(), new object[] { null, new DiskEventArgs(new DefragJob(drive.m(), JobPriority.Normal, 0.1, 50)) });
-            ActionNotice notice = Array.Find(NoticeBoard.GetNotices(), n => n.Key == drive.m() + "FragmentationAlert");
+                .Invoke(new FragmentationCheckTask(), new object[] { null, new DiskEventArgs(new DefragJob(drive.DriveLetter, JobPriority.Normal, 0.1, 50)) });
+            ActionNotice notice = Array.Find(NoticeBoard.GetNotices(), n => n.Key == drive.DriveLetter + "FragmentationAlert");
             Assert.Equal(alert, notice != null);
             if (!alert)
                 return;
