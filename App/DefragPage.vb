@@ -66,21 +66,21 @@ Public Class DefragPage
         Controls.Add(progress)
         Controls.Add(statusLabel)
 
-        Dim manager As DefragManager = DefragManager.a()
-        manager.c(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisStarted))
-        manager.a(New EventHandler(Of FragmentationEventArgs)(AddressOf FragmentationChanged))
-        manager.d(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisFinished))
-        manager.a(New EventHandler(AddressOf JobsFinished))
+        Dim manager As DefragManager = DefragManager.Instance()
+        manager.AddAnalysisStarted(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisStarted))
+        manager.AddFragmentationChanged(New EventHandler(Of FragmentationEventArgs)(AddressOf FragmentationChanged))
+        manager.AddAnalysisFinished(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisFinished))
+        manager.AddFinished(New EventHandler(AddressOf JobsFinished))
         UpdateButtons()
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
-            Dim manager As DefragManager = DefragManager.a()
-            manager.a(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisStarted))
-            manager.b(New EventHandler(Of FragmentationEventArgs)(AddressOf FragmentationChanged))
-            manager.b(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisFinished))
-            manager.b(New EventHandler(AddressOf JobsFinished))
+            Dim manager As DefragManager = DefragManager.Instance()
+            manager.RemoveAnalysisStarted(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisStarted))
+            manager.RemoveFragmentationChanged(New EventHandler(Of FragmentationEventArgs)(AddressOf FragmentationChanged))
+            manager.RemoveAnalysisFinished(New EventHandler(Of DiskEventArgs)(AddressOf AnalysisFinished))
+            manager.RemoveFinished(New EventHandler(AddressOf JobsFinished))
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -125,13 +125,13 @@ Public Class DefragPage
         ' The events are shown through the page's handle, which must exist before the job starts.
         If Not IsHandleCreated Then CreateHandle()
         stopAsked = False
-        DefragManager.a().a(New DefragJob() {New DefragJob(drives(index).DriveLetter, JobPriority.Normal, 0.1, 100, mode)})
+        DefragManager.Instance().AddJobs(New DefragJob() {New DefragJob(drives(index).DriveLetter, JobPriority.Normal, 0.1, 100, mode)})
         UpdateButtons()
     End Sub
 
     Private Sub StopClick(ByVal sender As Object, ByVal e As EventArgs)
         stopAsked = True
-        DefragManager.a().a(False)
+        DefragManager.Instance().Stop(False)
         statusLabel.Text = "Stopped"
     End Sub
 
@@ -146,7 +146,7 @@ Public Class DefragPage
     End Sub
 
     Private Sub UpdateButtons()
-        Dim busy As Boolean = DefragManager.a().b()
+        Dim busy As Boolean = DefragManager.Instance().IsBusy()
         analyzeButton.Enabled = Not busy AndAlso choices.Count > 0
         defragButton.Enabled = analyzeButton.Enabled
         stopButton.Enabled = busy
@@ -161,9 +161,9 @@ Public Class DefragPage
     End Sub
 
     Private Sub AnalysisStarted(ByVal sender As Object, ByVal e As DiskEventArgs)
-        Dim job As DefragJob = e.a
+        Dim job As DefragJob = e.Job
         OnPageThread(Sub()
-                         Dim drive As DiskDrive = Find(job.a)
+                         Dim drive As DiskDrive = Find(job.Drive)
                          reported = False
                          If drive IsNot Nothing Then
                              drive.IsAnalyzing = True
@@ -171,9 +171,9 @@ Public Class DefragPage
                          End If
                          progress.Value = 0
                          If job.Mode = DefragWrapper.DefragmentMode Then
-                             statusLabel.Text = "Defragmenting" & " " & job.a & "..."
+                             statusLabel.Text = "Defragmenting" & " " & job.Drive & "..."
                          Else
-                             statusLabel.Text = Localizer.GetString(620, "Analyzing") & " " & job.a & "..."
+                             statusLabel.Text = Localizer.GetString(620, "Analyzing") & " " & job.Drive & "..."
                          End If
                          UpdateDrives()
                          UpdateButtons()
@@ -182,7 +182,7 @@ Public Class DefragPage
 
     Private Sub FragmentationChanged(ByVal sender As Object, ByVal e As FragmentationEventArgs)
         ' The figures are read here: the engine's block changes once this thread goes on.
-        Dim data As DefragData = e.a
+        Dim data As DefragData = e.Data
         Dim mountPoint As String = data.MountPoint
         ' StepTodo + 1 keeps the division off zero; 100 % shows only when the job has ended.
         Dim percentDone As Integer = CInt(Math.Min(99UL, data.StepDone * 100UL / (data.StepTodo + 1UL)))
@@ -202,19 +202,19 @@ Public Class DefragPage
     End Sub
 
     Private Sub AnalysisFinished(ByVal sender As Object, ByVal e As DiskEventArgs)
-        Dim job As DefragJob = e.a
+        Dim job As DefragJob = e.Job
         OnPageThread(Sub()
-                         Dim drive As DiskDrive = Find(job.a)
+                         Dim drive As DiskDrive = Find(job.Drive)
                          If drive Is Nothing Then Return
                          drive.IsAnalyzing = False
                          If stopAsked Then
-                             statusLabel.Text = "Stopped" & ": " & job.a
+                             statusLabel.Text = "Stopped" & ": " & job.Drive
                          ElseIf reported Then
                              drive.IsAnalyzed = True
                              progress.Value = 100
-                             statusLabel.Text = job.a & "  " & Localizer.GetString(618, "Fragmentation") & ": " & drive.FragmentationPercent & " %"
+                             statusLabel.Text = job.Drive & "  " & Localizer.GetString(618, "Fragmentation") & ": " & drive.FragmentationPercent & " %"
                          Else
-                             statusLabel.Text = String.Format("Drive {0} could not be read", job.a)
+                             statusLabel.Text = String.Format("Drive {0} could not be read", job.Drive)
                          End If
                          UpdateDrives()
                      End Sub)

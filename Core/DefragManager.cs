@@ -18,12 +18,12 @@ namespace HDDObserver.Implementation.DF
     }
 
     /// <summary>
-    /// A drive to analyse (a), the priority of its thread, the free space the engine keeps and its speed, in percent,
+    /// A drive to analyse, the priority of its thread, the free space the engine keeps and its speed, in percent,
     /// and the engine's mode (DefragWrapper.AnalyzeMode unless given).
     /// </summary>
     public class DefragJob
     {
-        public readonly string a;
+        public readonly string Drive;
         public readonly JobPriority Priority;
         public readonly double FreeSpace;
         public readonly int Speed;
@@ -36,7 +36,7 @@ namespace HDDObserver.Implementation.DF
 
         public DefragJob(string drive, JobPriority priority, double freeSpace, int speed, int mode)
         {
-            this.a = drive;
+            this.Drive = drive;
             this.Priority = priority;
             this.FreeSpace = freeSpace;
             this.Speed = speed;
@@ -46,21 +46,21 @@ namespace HDDObserver.Implementation.DF
 
     public class DiskEventArgs : EventArgs
     {
-        public readonly DefragJob a;
+        public readonly DefragJob Job;
 
         public DiskEventArgs(DefragJob job)
         {
-            this.a = job;
+            this.Job = job;
         }
     }
 
     public class FragmentationEventArgs : EventArgs
     {
-        public readonly DefragData a;
+        public readonly DefragData Data;
 
         public FragmentationEventArgs(DefragData data)
         {
-            this.a = data;
+            this.Data = data;
         }
     }
 
@@ -89,24 +89,24 @@ namespace HDDObserver.Implementation.DF
             *this.wrapper.running = 2;
         }
 
-        public static DefragManager a()
+        public static DefragManager Instance()
         {
             return instance;
         }
 
-        public void a(EventHandler handler) { this.finished += handler; }
-        public void b(EventHandler handler) { this.finished -= handler; }
-        public void a(EventHandler<FragmentationEventArgs> handler) { this.fragmentationChanged += handler; }
-        public void b(EventHandler<FragmentationEventArgs> handler) { this.fragmentationChanged -= handler; }
-        public void c(EventHandler<DiskEventArgs> handler) { this.analysisStarted += handler; }
-        public void a(EventHandler<DiskEventArgs> handler) { this.analysisStarted -= handler; }
-        public void d(EventHandler<DiskEventArgs> handler) { this.analysisFinished += handler; }
-        public void b(EventHandler<DiskEventArgs> handler) { this.analysisFinished -= handler; }
+        public void AddFinished(EventHandler handler) { this.finished += handler; }
+        public void RemoveFinished(EventHandler handler) { this.finished -= handler; }
+        public void AddFragmentationChanged(EventHandler<FragmentationEventArgs> handler) { this.fragmentationChanged += handler; }
+        public void RemoveFragmentationChanged(EventHandler<FragmentationEventArgs> handler) { this.fragmentationChanged -= handler; }
+        public void AddAnalysisStarted(EventHandler<DiskEventArgs> handler) { this.analysisStarted += handler; }
+        public void RemoveAnalysisStarted(EventHandler<DiskEventArgs> handler) { this.analysisStarted -= handler; }
+        public void AddAnalysisFinished(EventHandler<DiskEventArgs> handler) { this.analysisFinished += handler; }
+        public void RemoveAnalysisFinished(EventHandler<DiskEventArgs> handler) { this.analysisFinished -= handler; }
 
         /// <summary>
         /// True from the queuing of jobs until the last one has ended.
         /// </summary>
-        public bool b()
+        public bool IsBusy()
         {
             return this.busy;
         }
@@ -114,12 +114,12 @@ namespace HDDObserver.Implementation.DF
         /// <summary>
         /// The running job's figures, null before its engine first reports.
         /// </summary>
-        public DefragData c()
+        public DefragData GetData()
         {
             return this.data;
         }
 
-        public void a(DefragJob[] newJobs)
+        public void AddJobs(DefragJob[] newJobs)
         {
             lock (this.jobs)
             {
@@ -137,7 +137,7 @@ namespace HDDObserver.Implementation.DF
         /// <summary>
         /// Drops the queued jobs and stops the running one; with wait, returns once its engine has stopped.
         /// </summary>
-        public void a(bool wait)
+        public void Stop(bool wait)
         {
             lock (this.jobs)
             {
@@ -170,12 +170,12 @@ namespace HDDObserver.Implementation.DF
                 {
                     Thread.CurrentThread.Priority = (ThreadPriority) job.Priority;
                     Raise(this.analysisStarted, new DiskEventArgs(job));
-                    if (this.wrapper.Run(job.a, job.Mode, job.Speed, job.FreeSpace) == 0)
-                        AppSettings.SetValue("Disk" + job.a[0].ToString().ToUpper() + "DefragTime", DateTime.Now.ToString("o", CultureInfo.InvariantCulture));
+                    if (this.wrapper.Run(job.Drive, job.Mode, job.Speed, job.FreeSpace) == 0)
+                        AppSettings.SetValue("Disk" + job.Drive[0].ToString().ToUpper() + "DefragTime", DateTime.Now.ToString("o", CultureInfo.InvariantCulture));
                 }
                 catch (Exception ex)
                 {
-                    ErrorLogger.LogError("Analysis of " + job.a + " failed: ", ex);
+                    ErrorLogger.LogError("Analysis of " + job.Drive + " failed: ", ex);
                 }
                 Raise(this.analysisFinished, new DiskEventArgs(job));
             }

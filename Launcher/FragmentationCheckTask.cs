@@ -38,7 +38,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     /// <summary>
     /// Returns without doing anything when the fragmentation alert is off, when this task is
-    /// already running, or when DefragManager.a().b() reports true.
+    /// already running, or when DefragManager.Instance().IsBusy() reports true.
     /// </summary>
     public void Run2()
     {
@@ -50,7 +50,7 @@ public class FragmentationCheckTask : IRunnableTask
         {
             return;
         }
-        if (DefragManager.a().b())
+        if (DefragManager.Instance().IsBusy())
         {
             return;
         }
@@ -58,10 +58,10 @@ public class FragmentationCheckTask : IRunnableTask
         // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
         // below spins until one of them does.
         this.isRunning = true;
-        DefragManager.a().a(new EventHandler(this.OnDefragFinished));
-        DefragManager.a().a(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
-        DefragManager.a().c(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
-        DefragManager.a().d(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
+        DefragManager.Instance().AddFinished(new EventHandler(this.OnDefragFinished));
+        DefragManager.Instance().AddFragmentationChanged(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
+        DefragManager.Instance().AddAnalysisStarted(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
+        DefragManager.Instance().AddAnalysisFinished(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
         // The drive list is captured once per run, so drives added later are not checked until the
         // next run.
         this.drives = DiskDriveRegistry.GetInstance().GetDrives();
@@ -83,22 +83,22 @@ public class FragmentationCheckTask : IRunnableTask
         }
         if (jobs.Count > 0)
         {
-            DefragManager.a().a(jobs.ToArray());
+            DefragManager.Instance().AddJobs(jobs.ToArray());
             // Blocks this thread until the finished event fires, reporting progress once per
             // second; if no job is queued, the loop is skipped.
             while (this.isRunning)
             {
-                this.ReportProgress(DefragManager.a().c());
+                this.ReportProgress(DefragManager.Instance().GetData());
                 Thread.Sleep(1000);
             }
             ErrorLogger.LogInfo("Finished fragmentation check.");
         }
         // Handlers are detached on every path past the guards, so repeated runs do not stack
         // duplicate subscriptions.
-        DefragManager.a().b(new EventHandler(this.OnDefragFinished));
-        DefragManager.a().b(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
-        DefragManager.a().a(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
-        DefragManager.a().b(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
+        DefragManager.Instance().RemoveFinished(new EventHandler(this.OnDefragFinished));
+        DefragManager.Instance().RemoveFragmentationChanged(new EventHandler<FragmentationEventArgs>(this.OnFragmentationChanged));
+        DefragManager.Instance().RemoveAnalysisStarted(new EventHandler<DiskEventArgs>(this.OnAnalysisStarted));
+        DefragManager.Instance().RemoveAnalysisFinished(new EventHandler<DiskEventArgs>(this.OnAnalysisFinished));
     }
 
     void ITask.Execute()
@@ -108,7 +108,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     private void OnAnalysisFinished(object sender, DiskEventArgs e)
     {
-        DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]);
+        DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(e.Job.Drive[0]);
         drive.IsAnalyzing = false;
         drive.IsAnalyzed = true;
         // Raising the alert returns early; otherwise any earlier alert for the same drive is
@@ -128,12 +128,12 @@ public class FragmentationCheckTask : IRunnableTask
 
     private void OnAnalysisStarted(object sender, DiskEventArgs e)
     {
-        DiskDriveRegistry.GetInstance().GetDrive(e.a.a[0]).IsAnalyzing = true;
+        DiskDriveRegistry.GetInstance().GetDrive(e.Job.Drive[0]).IsAnalyzing = true;
     }
 
     private void OnFragmentationChanged(object sender, FragmentationEventArgs e)
     {
-        this.ReportProgress(DefragManager.a().c());
+        this.ReportProgress(DefragManager.Instance().GetData());
     }
 
     private void ReportProgress(DefragData data)
@@ -209,7 +209,7 @@ public class FragmentationCheckTask : IRunnableTask
             allDrives[i].IsAnalyzing = false;
         }
         this.isRunning = false;
-        DefragManager.a().a(true);
+        DefragManager.Instance().Stop(true);
     }
 
     public bool IsDue()

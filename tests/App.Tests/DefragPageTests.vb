@@ -25,7 +25,7 @@ Public Class DefragPageTests
             form.Controls.Add(page)
             form.Show()
             Find(Of Button)(page, "Analyze").PerformClick()
-            PumpUntil(Function() Not DefragManager.a().b(), 120)
+            PumpUntil(Function() Not DefragManager.Instance().IsBusy(), 120)
             PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.Contains("Fragmentation: ")), 120)
             Assert.True(drive.IsAnalyzed)
             Dim bar As Control = page.Controls.Find("fragmentationBar", True)(0)
@@ -36,8 +36,8 @@ Public Class DefragPageTests
     <Fact>
     Public Sub AnalyzeSwitchStartsOnTheFirstDriveAndStopEndsIt()
         Dim started As New Concurrent.ConcurrentQueue(Of String)
-        Dim handler As New EventHandler(Of DiskEventArgs)(Sub(s, e) started.Enqueue(e.a.a))
-        DefragManager.a().c(handler)
+        Dim handler As New EventHandler(Of DiskEventArgs)(Sub(s, e) started.Enqueue(e.Job.Drive))
+        DefragManager.Instance().AddAnalysisStarted(handler)
         Using form As New MainForm(New DriveSnapshot() {})
             form.EnsureHandle()
             MainForm.NotifyNodesOfType(GetType(DefragPage), True, "analyze")
@@ -47,6 +47,6 @@ Public Class DefragPageTests
             PumpUntil(Function() page.Controls.OfType(Of Label)().Any(Function(l) l.Text.StartsWith("Stopped: ")), 120)
             Assert.Equal(New String() {DiskDriveRegistry.GetInstance().GetDrives()(0).DriveLetter}, started.ToArray())
         End Using
-        DefragManager.a().a(handler)
+        DefragManager.Instance().RemoveAnalysisStarted(handler)
     End Sub
 End Class

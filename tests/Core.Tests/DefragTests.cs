@@ -81,24 +81,24 @@ public class DefragManagerTests : IDisposable
 
     private void RunBoth(EventHandler<DiskEventArgs> started)
     {
-        EventHandler<DiskEventArgs> finished = (s, e) => order.Add("end " + e.a.a);
+        EventHandler<DiskEventArgs> finished = (s, e) => order.Add("end " + e.Job.Drive);
         EventHandler allDone = (s, e) => done.Set();
-        DefragManager manager = DefragManager.a();
-        manager.c(started);
-        manager.d(finished);
-        manager.a(allDone);
-        manager.a(new[] { new DefragJob(first, JobPriority.Normal, 0.1, 50), new DefragJob(second, JobPriority.Normal, 0.1, 50) });
+        DefragManager manager = DefragManager.Instance();
+        manager.AddAnalysisStarted(started);
+        manager.AddAnalysisFinished(finished);
+        manager.AddFinished(allDone);
+        manager.AddJobs(new[] { new DefragJob(first, JobPriority.Normal, 0.1, 50), new DefragJob(second, JobPriority.Normal, 0.1, 50) });
         Assert.True(done.WaitOne(30000));
-        manager.a(started);
-        manager.b(finished);
-        manager.b(allDone);
-        Assert.False(manager.b());
+        manager.RemoveAnalysisStarted(started);
+        manager.RemoveAnalysisFinished(finished);
+        manager.RemoveFinished(allDone);
+        Assert.False(manager.IsBusy());
     }
 
     [Fact]
     public void RunsQueuedJobsOneAfterAnother()
     {
-        RunBoth((s, e) => order.Add("start " + e.a.a));
+        RunBoth((s, e) => order.Add("start " + e.Job.Drive));
         Assert.Equal(new[] { "start " + first, "end " + first, "start " + second, "end " + second }, order);
         Assert.NotEqual(DateTime.MinValue, AppSettings.GetValue(TimeKey, DateTime.MinValue));
     }
@@ -106,7 +106,7 @@ public class DefragManagerTests : IDisposable
     [Fact]
     public void StopDropsTheQueueAndStopsTheRunningAnalysis()
     {
-        RunBoth((s, e) => { order.Add("start " + e.a.a); DefragManager.a().a(false); });
+        RunBoth((s, e) => { order.Add("start " + e.Job.Drive); DefragManager.Instance().Stop(false); });
         Assert.Equal(new[] { "start " + first, "end " + first }, order);
         // A stopped analysis is not recorded as done.
         Assert.Equal(DateTime.MinValue, AppSettings.GetValue(TimeKey, DateTime.MinValue));
