@@ -11,7 +11,7 @@ Public Class GeneralStatusPanel
         Me.panel1.BackgroundImage = EmbeddedResources.LoadImage("HDDO.general.png")
         MyBase.Icon = EmbeddedResources.LoadIcon("big_icos.general.ico")
         Me.HasBorder = False
-        AddHandler MeasurementTracker.ValueChanged, AddressOf Me.OnActivityChanged
+        AddHandler MeasurementTracker.ActivityChanged, AddressOf Me.OnActivityChanged
         ' Temperature scale and alert rule changes are included because both alter text that
         ' UpdateDriveInfo renders.
         EventBus.Instance().Subscribe(New EventCallback(AddressOf Me.RefreshFromData), New EventKind() {EventKind.SmartUpdated, EventKind.DrivesChanged, EventKind.TempScaleChanged, EventKind.AlertRulesChanged})
@@ -40,13 +40,13 @@ Public Class GeneralStatusPanel
 
     Private Sub OnActivityChanged(sender As Object, e As EventArgs)
         ' A negative reading hides the graph and its label, and nothing here shows them again.
-        If MeasurementTracker.Value < 0F Then
+        If MeasurementTracker.Activity < 0F Then
             Me.activityTracker.Visible = False
             Me.activityLabel.Visible = False
             Return
         End If
         ' Fix truncates toward zero, so 37.9 is plotted as 37.
-        Me.activityTracker.SetSampleValue(CInt(Fix(MeasurementTracker.Value)))
+        Me.activityTracker.SetSampleValue(CInt(Fix(MeasurementTracker.Activity)))
     End Sub
 
     Private Sub OnStatusValueChanged(sender As Object, e As EventArgs)
@@ -77,32 +77,32 @@ Public Class GeneralStatusPanel
 
     Public Sub UpdateDriveInfo()
         ' A count of one takes the singular word, and zero or less shows "no drives".
-        If MeasurementTracker.FirstCounter > 0 Then
-            If MeasurementTracker.FirstCounter > 1 Then
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(403, "drives", New Object(-1) {})))
+        If MeasurementTracker.DriveCount > 0 Then
+            If MeasurementTracker.DriveCount > 1 Then
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
             Me.totalDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
-        If MeasurementTracker.SecondCounter > 0 Then
-            If MeasurementTracker.SecondCounter > 1 Then
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(403, "drives", New Object(-1) {})))
+        If MeasurementTracker.SmartDriveCount > 0 Then
+            If MeasurementTracker.SmartDriveCount > 1 Then
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
             Me.totalSmartDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
-        If MeasurementTracker.SecondCounter > 0 Then
+        If MeasurementTracker.SmartDriveCount > 0 Then
             Dim scale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
-            Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) & " " & TemperatureConverter.GetUnitSymbol(scale))
-            Me.minPerf.b(MeasurementTracker.FifthCounter & " %")
-            Me.minHealth.b(MeasurementTracker.FourthCounter & " %")
-            Me.generalStatusControl.Value = MeasurementTracker.ComputeAverage()
+            Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) & " " & TemperatureConverter.GetUnitSymbol(scale))
+            Me.minPerf.b(MeasurementTracker.MinPerformance & " %")
+            Me.minHealth.b(MeasurementTracker.MinHealth & " %")
+            Me.generalStatusControl.Value = MeasurementTracker.ComputeAverageHealth()
         Else
             Me.maxTemp.b("...")
             Me.minPerf.b("...")

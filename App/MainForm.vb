@@ -535,11 +535,11 @@ Public NotInheritable Class MainForm
         ' Events can arrive before the handle exists; captions are filled later by
         ' MainFormHandleCreated.
         If Not Me.IsHandleCreated Then Return
-        totalDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(301, "Total drives"), MeasurementTracker.FirstCounter)
-        smartDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(302, "S.M.A.R.T. capable drives"), MeasurementTracker.SecondCounter)
+        totalDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(301, "Total drives"), MeasurementTracker.DriveCount)
+        smartDrivesStaticItem.Caption = String.Format("{0}: {1}", Localizer.a(302, "S.M.A.R.T. capable drives"), MeasurementTracker.SmartDriveCount)
         ' One decimal place with a leading zero, for example 7 gives "7.0%" and 0.5 gives "0.5%".
         hddActivityStaticItem.Caption = String.Format("{0}: {1}%", Localizer.a(303, "Drives activity"), _
-                                                      FormatNumber(MeasurementTracker.Value, 1, TriState.True))
+                                                      FormatNumber(MeasurementTracker.Activity, 1, TriState.True))
     End Sub
 
     Private Sub closeButton_Click(ByVal sender As Object, ByVal e As EventArgs)

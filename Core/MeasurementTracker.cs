@@ -2,34 +2,34 @@ using System;
 using System.Collections;
 
 public static class MeasurementTracker {
-	public static int FirstCounter;
-	public static int SecondCounter;
-	public static int ThirdCounter;
-	public static int FourthCounter;
-	public static int FifthCounter;
+	public static int DriveCount;
+	public static int SmartDriveCount;
+	public static int MaxTemperature;
+	public static int MinHealth;
+	public static int MinPerformance;
 	public static float ActivityFactor = 1f;
 
-	private static float _Value;
-	public static float Value {
-		get { return _Value; }
+	private static float _Activity;
+	public static float Activity {
+		get { return _Activity; }
 		set {
-			_Value = value;
-			if (OnValueChanged != null)
-				OnValueChanged(null, EventArgs.Empty);
+			_Activity = value;
+			if (OnActivityChanged != null)
+				OnActivityChanged(null, EventArgs.Empty);
 		}
 	}
 
-	public static void StoreValue(string aKey, int aTemprature) {
-		lock (SmartTable) {
-			SmartTable[aKey] = aTemprature;
+	public static void StoreHealth(string aKey, int aHealth) {
+		lock (HealthTable) {
+			HealthTable[aKey] = aHealth;
 		}
 	}
 
-	public static int ComputeAverage() {
-		lock (SmartTable) {
+	public static int ComputeAverageHealth() {
+		lock (HealthTable) {
 			int count = 0;
 			int sum = 0;
-			foreach (DictionaryEntry entry in SmartTable) {
+			foreach (DictionaryEntry entry in HealthTable) {
 				sum += (int)entry.Value;
 				++count;
 			}
@@ -38,14 +38,14 @@ public static class MeasurementTracker {
 		}
 	}
 
-	private static Hashtable SmartTable = new Hashtable();
+	private static Hashtable HealthTable = new Hashtable();
 
-	private static event EventHandler OnValueChanged;
+	private static event EventHandler OnActivityChanged;
 
 	#region Events
-	public static event EventHandler ValueChanged {
-		add { OnValueChanged += value; }
-		remove { OnValueChanged -= value; }
+	public static event EventHandler ActivityChanged {
+		add { OnActivityChanged += value; }
+		remove { OnActivityChanged -= value; }
 	}
 	#endregion
 }

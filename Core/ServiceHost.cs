@@ -28,7 +28,7 @@ public static class ServiceHost {
 
 	public static string GetEveryoneAccountName() {
 		var everyone = new SecurityIdentifier(WellKnownSidType.WorldSid, null);
-		var nta = everyone.Translate(typeof(NTAccount)) as NTAccount;
-		return nta == null ? "Everyone" : nta.Value;
+		var account = everyone.Translate(typeof(NTAccount)) as NTAccount;
+		return account == null ? "Everyone" : account.Value;
 	}
 }

@@ -22,8 +22,8 @@ public static class TemperatureConverter {
 		}
 	}
 
-	public static double ConvertToCelsius(TemperatureScale aTargetScale, double aValue) {
-		switch (aTargetScale) {
+	public static double ConvertToCelsius(TemperatureScale aTemperatureScale, double aValue) {
+		switch (aTemperatureScale) {
 			case TemperatureScale.Celsius :
 				return aValue;
 			case TemperatureScale.Delisle :
@@ -41,7 +41,7 @@ public static class TemperatureConverter {
 			case TemperatureScale.Romer :
 				return (aValue - 7.5) * 40.0/21.0;
 			default :
-				throw new System.ArgumentException("Unsupported scale - " + aTargetScale);
+				throw new System.ArgumentException("Unsupported scale - " + aTemperatureScale);
 		}
 	}
 

@@ -76,7 +76,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 			{
 				// -1 marks the activity as unavailable when the counter cannot be created, so it
 				// stays distinct from a real 0% load.
-				MeasurementTracker.Value = -1f;
+				MeasurementTracker.Activity = -1f;
 				return;
 			}
 		}
@@ -102,7 +102,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 			load = 100f;
 		}
 		this.SetLoad(load);
-		MeasurementTracker.Value = load;
+		MeasurementTracker.Activity = load;
 		EventBus.Instance().Publish(EventKind.ActivityUpdated);
 	}
 

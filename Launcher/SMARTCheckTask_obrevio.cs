@@ -153,9 +153,9 @@ public class HealthCheckTask : ITask
         {
             // The minimum fields start at 101, above any percentage, so the first drive always
             // replaces them; temperature starts at 0 as a maximum.
-            MeasurementTracker.ThirdCounter = 0;
-            MeasurementTracker.FourthCounter = 101;
-            MeasurementTracker.FifthCounter = 101;
+            MeasurementTracker.MaxTemperature = 0;
+            MeasurementTracker.MinHealth = 101;
+            MeasurementTracker.MinPerformance = 101;
             int smartDriveCount = 0;
             bool recordAdded = false;
             int driveCount = DiskDriveRegistry.b().a();
@@ -221,18 +221,18 @@ public class HealthCheckTask : ITask
                 }
                 EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.SmartUpdated, this.currentRecord));
                 // Each drive's health under its name: General Status shows their average.
-                MeasurementTracker.StoreValue(this.currentRecord.GetName(), (int)reliability);
-                if (MeasurementTracker.FourthCounter > reliability)
+                MeasurementTracker.StoreHealth(this.currentRecord.GetName(), (int)reliability);
+                if (MeasurementTracker.MinHealth > reliability)
                 {
-                    MeasurementTracker.FourthCounter = (int)reliability;
+                    MeasurementTracker.MinHealth = (int)reliability;
                 }
-                if (MeasurementTracker.FifthCounter > performance)
+                if (MeasurementTracker.MinPerformance > performance)
                 {
-                    MeasurementTracker.FifthCounter = (int)performance;
+                    MeasurementTracker.MinPerformance = (int)performance;
                 }
-                if (MeasurementTracker.ThirdCounter < temperature)
+                if (MeasurementTracker.MaxTemperature < temperature)
                 {
-                    MeasurementTracker.ThirdCounter = temperature;
+                    MeasurementTracker.MaxTemperature = temperature;
                 }
             }
             // Subscribers are notified only when a drive is new or the number of readable drives
@@ -243,16 +243,16 @@ public class HealthCheckTask : ITask
                 this.lastSmartDriveCount = smartDriveCount;
                 EventBus.Instance().Publish(EventKind.SmartUpdated);
             }
-            MeasurementTracker.SecondCounter = smartDriveCount;
-            MeasurementTracker.FirstCounter = DiskDriveRegistry.b().a();
+            MeasurementTracker.SmartDriveCount = smartDriveCount;
+            MeasurementTracker.DriveCount = DiskDriveRegistry.b().a();
             EventBus.Instance().Publish(EventKind.DrivesChanged);
             UpdateDriveCountNotice(smartDriveCount);
             // Still 101 means no drive was read, so both minimums are reported as 0 instead of
             // 101.
-            if (MeasurementTracker.FourthCounter == 101)
+            if (MeasurementTracker.MinHealth == 101)
             {
-                MeasurementTracker.FourthCounter = 0;
-                MeasurementTracker.FifthCounter = 0;
+                MeasurementTracker.MinHealth = 0;
+                MeasurementTracker.MinPerformance = 0;
             }
         }
     }

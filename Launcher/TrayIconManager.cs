@@ -87,16 +87,16 @@ public class TrayIconManager
             {
                 // The full tooltip is used only when status data exist; otherwise a short activity
                 // line or a plain title is shown.
-                if (MeasurementTracker.SecondCounter > 0 || MeasurementTracker.ThirdCounter > 0)
+                if (MeasurementTracker.SmartDriveCount > 0 || MeasurementTracker.MaxTemperature > 0)
                 {
                     TemperatureScale scale = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
-                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.ThirdCounter) + " " + TemperatureConverter.GetUnitSymbol(scale);
+                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.MaxTemperature) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
                     this.notifier.SetTrayText(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
                                             Localizer.a(629, "Perf", new object[0]) + ": {2}%\r\n" +
                                             Localizer.a(630, "Health", new object[0]) + ": {1}%\r\n" +
                                             Localizer.a(631, "Temp", new object[0]) + ": {0}",
-                        temperature, MeasurementTracker.FourthCounter, MeasurementTracker.FifthCounter,
+                        temperature, MeasurementTracker.MinHealth, MeasurementTracker.MinPerformance,
                         Strings.Format(this.activityMonitor.GetLoad(), "0.0")));
                 }
                 else if (AppSettings.a("ShowHddsActivity", true))

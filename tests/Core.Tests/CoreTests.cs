@@ -59,9 +59,9 @@ public class MeasurementTrackerTests
     [Fact]
     public void AveragesTheLastValueOfEachKey()
     {
-        MeasurementTracker.StoreValue("disk0", 30);
-        MeasurementTracker.StoreValue("disk1", 41);
-        MeasurementTracker.StoreValue("disk0", 40);
-        Assert.Equal(40, MeasurementTracker.ComputeAverage());
+        MeasurementTracker.StoreHealth("disk0", 30);
+        MeasurementTracker.StoreHealth("disk1", 41);
+        MeasurementTracker.StoreHealth("disk0", 40);
+        Assert.Equal(40, MeasurementTracker.ComputeAverageHealth());
     }
 }

@@ -28,12 +28,12 @@ public class HealthCheckTaskTests
         DriveSnapshot[] records = task.Records();
         Assert.Equal(new[] { "WD-WCC2E1234567", "Z1D2ABCD" }, Array.ConvertAll(records, r => r.m));
         Assert.Equal("ST1000DM003-1CH162", records[1].GetName());
-        Assert.Equal(2, MeasurementTracker.FirstCounter);
-        Assert.Equal(2, MeasurementTracker.SecondCounter);
-        Assert.Equal(44, MeasurementTracker.ThirdCounter);
-        Assert.Equal(0, MeasurementTracker.FourthCounter);
-        Assert.Equal((int)Math.Min(records[0].h, records[1].h), MeasurementTracker.FifthCounter);
-        Assert.Equal((int)records[0].g / 2, MeasurementTracker.ComputeAverage());
+        Assert.Equal(2, MeasurementTracker.DriveCount);
+        Assert.Equal(2, MeasurementTracker.SmartDriveCount);
+        Assert.Equal(44, MeasurementTracker.MaxTemperature);
+        Assert.Equal(0, MeasurementTracker.MinHealth);
+        Assert.Equal((int)Math.Min(records[0].h, records[1].h), MeasurementTracker.MinPerformance);
+        Assert.Equal((int)records[0].g / 2, MeasurementTracker.ComputeAverageHealth());
         ActionNotice alert = Array.Find(NoticeBoard.GetNotices(), n => n.Key == "ST1000DM003-1CH162HealthAlert");
         Assert.NotNull(alert);
         Assert.DoesNotContain(NoticeBoard.GetNotices(), n => n.Key == "WDC WD5000AAKX-00ERMA0HealthAlert");
