@@ -31,7 +31,7 @@ namespace HDDObserver.Implementation.DF
 		public void* nativeList = null;
 		public FragmentList(FragmentListStruct* list)
 		{
-			nativeList = (void*) list;
+			nativeList = list;
 		}
 
 		public ulong Lcn
@@ -54,16 +54,16 @@ namespace HDDObserver.Implementation.DF
 		void* nativeStruct = null;
 		public DefragItem(ItemStruct* item)
 		{
-			nativeStruct = (void*) item;
+			nativeStruct = item;
 		}
 	}
 
 	public unsafe class DefragData
 	{
 		private void* nativeStruct = null;
-		public DefragData(DefragDataStruct* str)
+		public DefragData(DefragDataStruct* data)
 		{
-			nativeStruct = (void*) str;
+			nativeStruct = data;
 		}
 
 		public int Step
