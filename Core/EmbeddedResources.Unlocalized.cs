@@ -103,7 +103,7 @@ public static class EmbeddedResources
             }
             hue /= 60.0;
             int sector = (int)hue;
-            double fraction = hue - (double)sector;
+            double fraction = hue - sector;
             double p = value * (1.0 - saturation);
             double q = value * (1.0 - saturation * fraction);
             double t = value * (1.0 - saturation * (1.0 - fraction));
