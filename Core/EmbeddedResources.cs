@@ -75,8 +75,8 @@ public static class EmbeddedResources
 			    else
 			    {
 				    string key = $"{imageNamespace}.{name}";
-				    Image image2;
-				    if (!images.TryGetValue(key, out image2))
+				    Image cachedImage;
+				    if (!images.TryGetValue(key, out cachedImage))
 				    {
 					    var manifestResourceStream = resourceAssembly.GetManifestResourceStream(key);
 					    if (manifestResourceStream == null)
@@ -86,12 +86,12 @@ public static class EmbeddedResources
 					    // A bitmap reads its stream as long as it lives: it gets a copy of its own.
 					    var imageStream = new System.IO.MemoryStream();
 					    manifestResourceStream.CopyTo(imageStream);
-					    image2 = new Bitmap(imageStream);
+					    cachedImage = new Bitmap(imageStream);
 					    manifestResourceStream.Close();
-					    images[key] = image2;
+					    images[key] = cachedImage;
 	
 				    }
-				    image = image2;
+				    image = cachedImage;
 	
 			    }
 			    return image;
@@ -111,17 +111,17 @@ public static class EmbeddedResources
 	    /// </summary>
 	    public static Color HsvToColor(double hue, double saturation, double value)
 	    {
-		    double num = 0.0;
-		    double num2 = 0.0;
-		    double num3 = 0.0;
-		    double num4;
-		    double num5;
-		    double num6;
+		    double red = 0.0;
+		    double green = 0.0;
+		    double blue = 0.0;
+		    double p;
+		    double q;
+		    double t;
 		    if (saturation == 0.0)
 		    {
-			    num = value;
-			    num2 = value;
-			    num3 = value;
+			    red = value;
+			    green = value;
+			    blue = value;
 
 		    }
 		    else
@@ -133,51 +133,51 @@ public static class EmbeddedResources
 
 			    }
 			    hue /= 60.0;
-			    int num7 = (int)hue;
-			    double num8 = hue - (double)num7;
-			    num4 = value * (1.0 - saturation);
-			    num5 = value * (1.0 - saturation * num8);
-			    num6 = value * (1.0 - saturation * (1.0 - num8));
-			    switch (num7)
+			    int sector = (int)hue;
+			    double fraction = hue - sector;
+			    p = value * (1.0 - saturation);
+			    q = value * (1.0 - saturation * fraction);
+			    t = value * (1.0 - saturation * (1.0 - fraction));
+			    switch (sector)
 			    {
 			    case 0:
-				    num = value;
-				    num2 = num6;
-				    num3 = num4;
+				    red = value;
+				    green = t;
+				    blue = p;
 
 				    break;
 			    case 1:
-				    num = num5;
-				    num2 = value;
-				    num3 = num4;
+				    red = q;
+				    green = value;
+				    blue = p;
 
 				    break;
 			    case 2:
-				    num = num4;
-				    num2 = value;
-				    num3 = num6;
+				    red = p;
+				    green = value;
+				    blue = t;
 
 				    break;
 			    case 3:
-				    num = num4;
-				    num2 = num5;
-				    num3 = value;
+				    red = p;
+				    green = q;
+				    blue = value;
 
 				    break;
 			    case 4:
-				    num = num6;
-				    num2 = num4;
-				    num3 = value;
+				    red = t;
+				    green = p;
+				    blue = value;
 
 				    break;
 			    case 5:
-				    num = value;
-				    num2 = num4;
-				    num3 = num5;
+				    red = value;
+				    green = p;
+				    blue = q;
 
 				    break;
 			    }
 		    }
-		    return Color.FromArgb((int)num, (int)num2, (int)num3);
+		    return Color.FromArgb((int)red, (int)green, (int)blue);
 	    }
 }
