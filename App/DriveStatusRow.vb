@@ -1,6 +1,6 @@
 ''' <summary>
-''' A row of the General Status page: a caption (a) in a column of width a, its value (b) in a
-''' bold column of width b after it.
+''' A row of the General Status page: a caption (SetCaption) in a column of width SetCaptionWidth,
+''' its value (SetValue) in a bold column of width SetValueWidth after it.
 ''' </summary>
 Public Class DriveStatusRow
     Inherits UserControl
@@ -16,20 +16,20 @@ Public Class DriveStatusRow
         Controls.Add(valueLabel)
     End Sub
 
-    Public Sub a(ByVal caption As String)
+    Public Sub SetCaption(ByVal caption As String)
         captionLabel.Text = caption
     End Sub
 
-    Public Sub a(ByVal width As Integer)
+    Public Sub SetCaptionWidth(ByVal width As Integer)
         captionLabel.Width = width
         valueLabel.Left = width
     End Sub
 
-    Public Sub b(ByVal value As String)
+    Public Sub SetValue(ByVal value As String)
         valueLabel.Text = value
     End Sub
 
-    Public Sub b(ByVal width As Integer)
+    Public Sub SetValueWidth(ByVal width As Integer)
         valueLabel.Width = width
     End Sub
 End Class

@@ -74,68 +74,68 @@ Partial Public Class GeneralStatusPanel
         Me.panel2.Visible = False
         Me.totalDrives.Location = New Point(3, 125)
         Me.totalDrives.Name = "totalDrives"
-        Me.totalDrives.a("Total drives detected")
+        Me.totalDrives.SetCaption("Total drives detected")
         Me.totalDrives.Size = New Size(520, 14)
         Me.totalDrives.TabIndex = 37
-        Me.totalDrives.b(75)
-        Me.totalDrives.a(432)
-        Me.totalDrives.b("...")
+        Me.totalDrives.SetValueWidth(75)
+        Me.totalDrives.SetCaptionWidth(432)
+        Me.totalDrives.SetValue("...")
         Me.totalSmartDrives.Location = New Point(3, 142)
         Me.totalSmartDrives.Name = "totalSmartDrives"
-        Me.totalSmartDrives.a("Total SMART capable drives")
+        Me.totalSmartDrives.SetCaption("Total SMART capable drives")
         Me.totalSmartDrives.Size = New Size(520, 14)
         Me.totalSmartDrives.TabIndex = 38
-        Me.totalSmartDrives.b(75)
-        Me.totalSmartDrives.a(432)
-        Me.totalSmartDrives.b("...")
+        Me.totalSmartDrives.SetValueWidth(75)
+        Me.totalSmartDrives.SetCaptionWidth(432)
+        Me.totalSmartDrives.SetValue("...")
         Me.maxTemp.Location = New Point(3, 169)
         Me.maxTemp.Name = "maxTemp"
-        Me.maxTemp.a("Maximal Temperature detected")
+        Me.maxTemp.SetCaption("Maximal Temperature detected")
         Me.maxTemp.Size = New Size(520, 14)
         Me.maxTemp.TabIndex = 39
-        Me.maxTemp.b(75)
-        Me.maxTemp.a(432)
-        Me.maxTemp.b("...")
+        Me.maxTemp.SetValueWidth(75)
+        Me.maxTemp.SetCaptionWidth(432)
+        Me.maxTemp.SetValue("...")
         Me.minHealth.Location = New Point(3, 189)
         Me.minHealth.Name = "minHealth"
-        Me.minHealth.a("Minimal HDD Health detected")
+        Me.minHealth.SetCaption("Minimal HDD Health detected")
         Me.minHealth.Size = New Size(520, 14)
         Me.minHealth.TabIndex = 40
-        Me.minHealth.b(75)
-        Me.minHealth.a(432)
-        Me.minHealth.b("...")
+        Me.minHealth.SetValueWidth(75)
+        Me.minHealth.SetCaptionWidth(432)
+        Me.minHealth.SetValue("...")
         Me.minPerf.Location = New Point(3, 209)
         Me.minPerf.Name = "minPerf"
-        Me.minPerf.a("Minimal HDD Performance detected")
+        Me.minPerf.SetCaption("Minimal HDD Performance detected")
         Me.minPerf.Size = New Size(520, 14)
         Me.minPerf.TabIndex = 41
-        Me.minPerf.b(75)
-        Me.minPerf.a(432)
-        Me.minPerf.b("...")
+        Me.minPerf.SetValueWidth(75)
+        Me.minPerf.SetCaptionWidth(432)
+        Me.minPerf.SetValue("...")
         Me.tempWarning.Location = New Point(3, 234)
         Me.tempWarning.Name = "tempWarning"
-        Me.tempWarning.a("HDD Temperature warning")
+        Me.tempWarning.SetCaption("HDD Temperature warning")
         Me.tempWarning.Size = New Size(520, 14)
         Me.tempWarning.TabIndex = 42
-        Me.tempWarning.b(75)
-        Me.tempWarning.a(432)
-        Me.tempWarning.b("...")
+        Me.tempWarning.SetValueWidth(75)
+        Me.tempWarning.SetCaptionWidth(432)
+        Me.tempWarning.SetValue("...")
         Me.healthWarning.Location = New Point(3, 254)
         Me.healthWarning.Name = "healthWarning"
-        Me.healthWarning.a("HDD Health warning")
+        Me.healthWarning.SetCaption("HDD Health warning")
         Me.healthWarning.Size = New Size(520, 14)
         Me.healthWarning.TabIndex = 43
-        Me.healthWarning.b(75)
-        Me.healthWarning.a(432)
-        Me.healthWarning.b("...")
+        Me.healthWarning.SetValueWidth(75)
+        Me.healthWarning.SetCaptionWidth(432)
+        Me.healthWarning.SetValue("...")
         Me.perfWarning.Location = New Point(3, 272)
         Me.perfWarning.Name = "perfWarning"
-        Me.perfWarning.a("HDD Performance warning")
+        Me.perfWarning.SetCaption("HDD Performance warning")
         Me.perfWarning.Size = New Size(520, 14)
         Me.perfWarning.TabIndex = 44
-        Me.perfWarning.b(75)
-        Me.perfWarning.a(432)
-        Me.perfWarning.b("...")
+        Me.perfWarning.SetValueWidth(75)
+        Me.perfWarning.SetCaptionWidth(432)
+        Me.perfWarning.SetValue("...")
         Me.activityLabel.Location = New Point(15, 297)
         Me.activityLabel.Name = "activityLabel"
         Me.activityLabel.Size = New Size(106, 13)
@@ -143,8 +143,8 @@ Partial Public Class GeneralStatusPanel
         Me.activityLabel.Text = "Drives activity"
         Me.activityTracker.BackColor = Color.AliceBlue
         Me.activityTracker.SetGridSpacing(6)
-        Me.activityTracker.SetLineColor(Color.Silver)
-        Me.activityTracker.SetFillColor(Color.Blue)
+        Me.activityTracker.SetGridColor(Color.Silver)
+        Me.activityTracker.SetGraphColor(Color.Blue)
         Me.activityTracker.Location = New Point(12, 313)
         Me.activityTracker.SetHighLimit(104)
         Me.activityTracker.SetThreshold(-7)

@@ -22,14 +22,14 @@ Public Class GeneralStatusPanel
     Private Sub ApplyLocalization()
         Me.header.Text = Localizer.a(207, "General Status", New Object(-1) {})
         Me.label10.Text = String.Format("{0}:", Localizer.a(413, "Overall system status", New Object(-1) {}))
-        Me.totalDrives.a(Localizer.a(401, "Total drives detected", New Object(-1) {}))
-        Me.totalSmartDrives.a(Localizer.a(405, "Total SMART capable drives", New Object(-1) {}))
-        Me.maxTemp.a(Localizer.a(406, "Maximal Temperature detected", New Object(-1) {}))
-        Me.minHealth.a(Localizer.a(407, "Minimal HDD Health detected", New Object(-1) {}))
-        Me.minPerf.a(Localizer.a(408, "Minimal HDD Performance detected", New Object(-1) {}))
-        Me.tempWarning.a(Localizer.a(409, "HDD Temperature warning", New Object(-1) {}))
-        Me.healthWarning.a(Localizer.a(410, "HDD Health warning", New Object(-1) {}))
-        Me.perfWarning.a(Localizer.a(411, "HDD Performance warning", New Object(-1) {}))
+        Me.totalDrives.SetCaption(Localizer.a(401, "Total drives detected", New Object(-1) {}))
+        Me.totalSmartDrives.SetCaption(Localizer.a(405, "Total SMART capable drives", New Object(-1) {}))
+        Me.maxTemp.SetCaption(Localizer.a(406, "Maximal Temperature detected", New Object(-1) {}))
+        Me.minHealth.SetCaption(Localizer.a(407, "Minimal HDD Health detected", New Object(-1) {}))
+        Me.minPerf.SetCaption(Localizer.a(408, "Minimal HDD Performance detected", New Object(-1) {}))
+        Me.tempWarning.SetCaption(Localizer.a(409, "HDD Temperature warning", New Object(-1) {}))
+        Me.healthWarning.SetCaption(Localizer.a(410, "HDD Health warning", New Object(-1) {}))
+        Me.perfWarning.SetCaption(Localizer.a(411, "HDD Performance warning", New Object(-1) {}))
         Me.activityLabel.Text = Localizer.a(412, "Drives activity", New Object(-1) {})
         MyBase.Caption = Localizer.a(207, "General Status", New Object(-1) {})
     End Sub
@@ -79,43 +79,43 @@ Public Class GeneralStatusPanel
         ' A count of one takes the singular word, and zero or less shows "no drives".
         If MeasurementTracker.FirstCounter > 0 Then
             If MeasurementTracker.FirstCounter > 1 Then
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(403, "drives", New Object(-1) {})))
+                Me.totalDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.FirstCounter, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
+            Me.totalDrives.SetValue(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
         If MeasurementTracker.SecondCounter > 0 Then
             If MeasurementTracker.SecondCounter > 1 Then
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(403, "drives", New Object(-1) {})))
+                Me.totalSmartDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(403, "drives", New Object(-1) {})))
             Else
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(402, "drive", New Object(-1) {})))
+                Me.totalSmartDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.SecondCounter, Localizer.a(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalSmartDrives.b(Localizer.a(404, "no drives", New Object(-1) {}))
+            Me.totalSmartDrives.SetValue(Localizer.a(404, "no drives", New Object(-1) {}))
         End If
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
         If MeasurementTracker.SecondCounter > 0 Then
             Dim scale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
-            Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) & " " & TemperatureConverter.GetUnitSymbol(scale))
-            Me.minPerf.b(MeasurementTracker.FifthCounter & " %")
-            Me.minHealth.b(MeasurementTracker.FourthCounter & " %")
+            Me.maxTemp.SetValue(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) & " " & TemperatureConverter.GetUnitSymbol(scale))
+            Me.minPerf.SetValue(MeasurementTracker.FifthCounter & " %")
+            Me.minHealth.SetValue(MeasurementTracker.FourthCounter & " %")
             Me.generalStatusControl.Value = MeasurementTracker.ComputeAverage()
         Else
-            Me.maxTemp.b("...")
-            Me.minPerf.b("...")
-            Me.minHealth.b("...")
+            Me.maxTemp.SetValue("...")
+            Me.minPerf.SetValue("...")
+            Me.minHealth.SetValue("...")
             Me.generalStatusControl.Value = 100
         End If
         ' Alert limits show even with no drives, in the same current scale as the temperature
         ' reading.
         Dim alertScale As TemperatureScale = CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale)
         Dim tempLimit As String = TemperatureConverter.ConvertFromCelsius(alertScale, AlertSettings.GetThreshold("HddMOnTempAlert")) & " " & TemperatureConverter.GetUnitSymbol(alertScale)
-        Me.tempWarning.b("> " & tempLimit)
-        Me.healthWarning.b("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")
-        Me.perfWarning.b("< " & AlertSettings.GetThreshold("HddMOnPerfAlert") & " %")
+        Me.tempWarning.SetValue("> " & tempLimit)
+        Me.healthWarning.SetValue("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")
+        Me.perfWarning.SetValue("< " & AlertSettings.GetThreshold("HddMOnPerfAlert") & " %")
     End Sub
 
     Public Sub RefreshFromData(snapshot As DriveDataSnapshot) Implements IDriveDataListener.RefreshFromData

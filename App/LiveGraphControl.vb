@@ -21,8 +21,8 @@ Public Class LiveGraphControl
 
     Private _threadStart As ThreadStart
     Private _samples As List(Of Int32)
-    Private _lineColor As Color
-    Private _fillColor As Color
+    Private _gridColor As Color
+    Private _graphColor As Color
 
     Public Sub New()
         Me._threadStart = New ThreadStart(AddressOf SampleLoop)
@@ -66,11 +66,11 @@ Public Class LiveGraphControl
                 Else
                     ' When full, shifts every sample one place left and puts the new value last, so
                     ' the count stays the same.
-                    Dim iLastStored As Integer = Me._samples.Count - 2
-                    Dim iIdx As Integer = 0
-                    Do While iIdx <= iLastStored
-                        Me._samples(iIdx) = Me._samples(iIdx + 1)
-                        iIdx += 1
+                    Dim lastIndex As Integer = Me._samples.Count - 2
+                    Dim index As Integer = 0
+                    Do While index <= lastIndex
+                        Me._samples(index) = Me._samples(index + 1)
+                        index += 1
                     Loop
                     Me._samples(Me._samples.Count - 1) = Me._sampleValue
                 End If
@@ -89,40 +89,40 @@ Public Class LiveGraphControl
         MyBase.OnPaint(e)
         e.Graphics.InterpolationMode = InterpolationMode.HighQualityBicubic
         e.Graphics.SmoothingMode = SmoothingMode.HighQuality
-        Dim pHl As New Pen(Me.GetLineColor())
-        Dim pW As New Pen(Me.GetFillColor())
+        Dim gridPen As New Pen(Me.GetGridColor())
+        Dim graphPen As New Pen(Me.GetGraphColor())
         ' Number of horizontal lines. For height 100 and spacing 6, CInt(16.67) gives 17.
-        Dim iStep As Integer = CInt(Me.Height / Me._gridSpacing)
+        Dim rowCount As Integer = CInt(Me.Height / Me._gridSpacing)
         Dim n As Integer
-        For n = 1 To iStep
-            e.Graphics.DrawLine(pHl, 0, n * Me._gridSpacing, Me.Width, n * Me._gridSpacing)
+        For n = 1 To rowCount
+            e.Graphics.DrawLine(gridPen, 0, n * Me._gridSpacing, Me.Width, n * Me._gridSpacing)
         Next n
-        Dim iStep2 As Integer = CInt(Me.Width / Me._gridSpacing)
-        For n = 1 To iStep2
-            e.Graphics.DrawLine(pHl, n * Me._gridSpacing - Me._gridOffset, 0, n * Me._gridSpacing - Me._gridOffset, Me.Height)
+        Dim columnCount As Integer = CInt(Me.Width / Me._gridSpacing)
+        For n = 1 To columnCount
+            e.Graphics.DrawLine(gridPen, n * Me._gridSpacing - Me._gridOffset, 0, n * Me._gridSpacing - Me._gridOffset, Me.Height)
         Next n
         n = 1
         ' Starts at 1 because each segment joins sample n-1 to sample n. The newest sample sits at
         ' Width - 2.
         SyncLock Me._samples
             Do While n < Me._samples.Count
-                If CInt(Me._samples(n)) > Me.GetMidLimit() Or CInt(Me._samples(n)) < Me.GetLowLimit() Then
+                If Me._samples(n) > Me.GetMidLimit() Or Me._samples(n) < Me.GetLowLimit() Then
                     ' HighLimit maps to y 0 and Threshold maps to Height. For height 100, limits 100/0
                     ' and value 25, y is 75. The divisor is at least 50, because High never drops
                     ' below 75 and Threshold never rises above 25.
-                    e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
+                    e.Graphics.DrawLine(graphPen, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - Me._samples(n))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - Me._samples(n - 1))) / (Me.GetHighLimit() - Me.GetThreshold())))
                 Else
-                    e.Graphics.DrawLine(pW, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n)))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - CInt(Me._samples(n - 1)))) / (Me.GetHighLimit() - Me.GetThreshold())))
+                    e.Graphics.DrawLine(graphPen, Me.Width - (2 * (Me._samples.Count - n)), CInt((Me.Height * (Me.GetHighLimit() - Me._samples(n))) / (Me.GetHighLimit() - Me.GetThreshold())), Me.Width - (2 * ((Me._samples.Count - n) + 1)), CInt((Me.Height * (Me.GetHighLimit() - Me._samples(n - 1))) / (Me.GetHighLimit() - Me.GetThreshold())))
                 End If
                 n += 1
             Loop
         End SyncLock
-        Using textBrush As Brush = pW.Brush
+        Using textBrush As Brush = graphPen.Brush
             e.Graphics.DrawString("100%", Me.Font, textBrush, 0.0!, 0.0!)
-            e.Graphics.DrawString("0", Me.Font, textBrush, 0.0!, CSng((Me.Height - 15)))
+            e.Graphics.DrawString("0", Me.Font, textBrush, 0.0!, Me.Height - 15)
         End Using
-        pHl.Dispose()
-        pW.Dispose()
+        gridPen.Dispose()
+        graphPen.Dispose()
         ControlPaint.DrawBorder3D(e.Graphics, 0, 0, Me.Width, Me.Height, Border3DStyle.Flat)
     End Sub
 
@@ -200,20 +200,20 @@ Public Class LiveGraphControl
         End If
     End Sub
 
-    Public Function GetLineColor() As Color
-        Return Me._lineColor
+    Public Function GetGridColor() As Color
+        Return Me._gridColor
     End Function
 
-    Public Sub SetLineColor(ByVal value As Color)
-        Me._lineColor = value
+    Public Sub SetGridColor(ByVal value As Color)
+        Me._gridColor = value
     End Sub
 
-    Public Function GetFillColor() As Color
-        Return Me._fillColor
+    Public Function GetGraphColor() As Color
+        Return Me._graphColor
     End Function
 
-    Public Sub SetFillColor(ByVal value As Color)
-        Me._fillColor = value
+    Public Sub SetGraphColor(ByVal value As Color)
+        Me._graphColor = value
     End Sub
 
     Public Enum RefreshInterval
