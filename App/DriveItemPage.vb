@@ -47,7 +47,7 @@ Public Class DriveItemPage
         performance.Value = CInt(Drive.h)
         health.Value = CInt(Drive.g)
         ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
-        temperature.ValueToPixel(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), Drive.e)))
+        temperature.SetTrayValue(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.a("CurrentTempScale", 1), TemperatureScale), Drive.e)))
         temperature.Value = Drive.e
         For Each box As DiskDriveControl In logicalDrives
             box.UpdateDisplay()
@@ -69,7 +69,7 @@ Public Class DriveItemPage
     ''' Whether any of the drive's indicators shows its tray icon.
     ''' </summary>
     Public Function ShowsTrayIcon() As Boolean
-        Return performance.Available OrElse health.Available OrElse temperature.Available
+        Return performance.TrayIconVisible OrElse health.TrayIconVisible OrElse temperature.TrayIconVisible
     End Function
 
     Public Sub SaveState()

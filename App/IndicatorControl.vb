@@ -10,7 +10,7 @@ Public Class IndicatorControl
     Protected _currentValue, _criticalValue As Integer
     Protected _pressed As Boolean
     Private _highLight As Boolean
-    Protected _controller As TrayIcon
+    Protected _trayIcon As TrayIcon
     Private _displayNameKey As String
 
     ''' <summary>
@@ -27,9 +27,9 @@ Public Class IndicatorControl
         DoubleBuffered = True
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer Or ControlStyles.UserPaint, True)
         AddHandler Paint, AddressOf PaintIndicator
-        AddHandler MouseMove, AddressOf ActivityControl_MouseMove
-        AddHandler MouseDown, AddressOf ActivityControl_MouseDown
-        AddHandler MouseUp, AddressOf ActivityControl_MouseUp
+        AddHandler MouseMove, AddressOf IndicatorControl_MouseMove
+        AddHandler MouseDown, AddressOf IndicatorControl_MouseDown
+        AddHandler MouseUp, AddressOf IndicatorControl_MouseUp
         AddHandler colorLink.MouseEnter, AddressOf colorLink_MouseEnter
         AddHandler colorLink.MouseLeave, AddressOf colorLink_MouseLeave
         showInTrayBox.FlatStyle = Windows.Forms.FlatStyle.Flat
@@ -43,7 +43,7 @@ Public Class IndicatorControl
     End Sub
 
     Private Sub colorLink_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        colorLink.LinkColor = _controller.GetTextColor()
+        colorLink.LinkColor = _trayIcon.GetTextColor()
     End Sub
 
     Private Sub colorLink_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
@@ -51,17 +51,17 @@ Public Class IndicatorControl
     End Sub
 
     ''' <summary>
-    ''' Run this before the color link, tray box, ShowDetails or Available are used, since they call
-    ''' _controller without a check.
+    ''' Run this before the color link, tray box, HideTrayIcon or TrayIconVisible are used, since they call
+    ''' _trayIcon without a check.
     ''' </summary>
     Public Sub Initialize(ByVal name As String, ByVal iconColor As Color)
         _displayNameKey = name
         ' The controller must exist before PushValue so the first value and alarm state reach the
         ' tray icon.
-        _controller = New TrayIcon()
+        _trayIcon = New TrayIcon()
         ' Hidden at exit like the program's own tray icon: under Mono the finalizer of a tray icon
         ' still shown never ends, and the process with it.
-        AddHandler Application.ApplicationExit, Sub(sender As Object, e As EventArgs) _controller.HideIcon()
+        AddHandler Application.ApplicationExit, Sub(sender As Object, e As EventArgs) _trayIcon.HideIcon()
         PushValue()
         ' The saved color is keyed by name plus "Color", and iconColor applies only when nothing
         ' is saved.
@@ -163,7 +163,7 @@ Public Class IndicatorControl
     End Function
 
 #Region "MouseHandlers"
-    Private Sub ActivityControl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         ' Selected fires only when the press began on the threshold handle.
         Dim wasPressed As Boolean = _pressed
         _pressed = False
@@ -173,16 +173,16 @@ Public Class IndicatorControl
         Refresh()
     End Sub
 
-    Private Sub ActivityControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         Select Case True
             Case IsOverHandle(e.X, e.Y)
                 _pressed = True
         End Select
     End Sub
 
-    Private Sub ActivityControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         ' The previous state is kept so a repaint is requested only when the highlight flips.
-        Dim hl = _highLight
+        Dim wasHighlighted = _highLight
         _highLight = IsOverHandle(e.X, e.Y)
 
         If _pressed Then
@@ -206,9 +206,9 @@ Public Class IndicatorControl
             Cursor = Cursors.Default
         End If
 
-        If hl <> _highLight Then
-            Dim k = 40
-            Invalidate(New Rectangle(e.X - k, e.Y - k, e.X + k, e.Y + k))
+        If wasHighlighted <> _highLight Then
+            Dim margin = 40
+            Invalidate(New Rectangle(e.X - margin, e.Y - margin, e.X + margin, e.Y + margin))
         End If
     End Sub
 
@@ -264,8 +264,8 @@ Public Class IndicatorControl
 
     Protected Overridable Sub PushValue()
         ' This is Nothing until Initialize, so earlier values only repaint.
-        If _controller IsNot Nothing Then
-            _controller.SetPercent(_currentValue)
+        If _trayIcon IsNot Nothing Then
+            _trayIcon.SetPercent(_currentValue)
             UpdateAlarm()
         End If
     End Sub
@@ -274,15 +274,15 @@ Public Class IndicatorControl
         ' With the alarm enabled the icon blinks below the threshold and otherwise above it, while
         ' an equal value never blinks.
         If (_alarmEnabled AndAlso _currentValue < _criticalValue) OrElse (Not _alarmEnabled AndAlso _currentValue > _criticalValue) Then
-            _controller.SetBlinking(True)
+            _trayIcon.SetBlinking(True)
         Else
-            _controller.SetBlinking(False)
+            _trayIcon.SetBlinking(False)
         End If
     End Sub
 
     Private Sub colorLink_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs)
         Dim dlg As ColorDialog = New ColorDialog
-        dlg.Color = _controller.GetTextColor()
+        dlg.Color = _trayIcon.GetTextColor()
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Saved under the same key Initialize reads.
             AppSettings.a(_displayNameKey & "Color", dlg.Color.ToArgb().ToString())
@@ -292,29 +292,29 @@ Public Class IndicatorControl
 
     Private Sub SetIconColor(ByVal c As Color)
         colorLink.LinkColor = c
-        _controller.SetTextColor(c)
+        _trayIcon.SetTextColor(c)
     End Sub
 
     Private Sub showInTrayBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim cn As ContextMenuStrip
+        Dim menu As ContextMenuStrip
         If showInTrayBox.Checked Then
             ' A new menu is built each time the box is checked.
-            cn = New ContextMenuStrip()
-            cn.Items.Add(New ToolStripMenuItem(Localizer.a(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
-            cn.Items.AddRange(MainForm.BuildTrayMenuItems())
-            _controller.Show(cn)
+            menu = New ContextMenuStrip()
+            menu.Items.Add(New ToolStripMenuItem(Localizer.a(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
+            menu.Items.AddRange(MainForm.BuildTrayMenuItems())
+            _trayIcon.Show(menu)
         Else
-            _controller.HideIcon()
+            _trayIcon.HideIcon()
         End If
     End Sub
 
-    Public Sub ShowDetails()
-        _controller.HideIcon()
+    Public Sub HideTrayIcon()
+        _trayIcon.HideIcon()
     End Sub
 
-    Public ReadOnly Property Available() As Boolean
+    Public ReadOnly Property TrayIconVisible() As Boolean
         Get
-            Return _controller.IsVisible()
+            Return _trayIcon.IsVisible()
         End Get
     End Property
 
@@ -323,13 +323,13 @@ Public Class IndicatorControl
     End Sub
 
     Private Sub showInTrayBox_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        colorLink.LinkColor = _controller.GetTextColor()
+        colorLink.LinkColor = _trayIcon.GetTextColor()
     End Sub
 
-    Public Sub SetSettingsKey(ByVal val As String)
-        If _controller IsNot Nothing Then
+    Public Sub SetTrayText(ByVal text As String)
+        If _trayIcon IsNot Nothing Then
             ' Names of 64 characters or more are replaced by the fixed text.
-            _controller.SetTrayText(If(val.Length < 64, val, "HDD Observer"))
+            _trayIcon.SetTrayText(If(text.Length < 64, text, "HDD Observer"))
         End If
     End Sub
 

@@ -1,11 +1,11 @@
 Partial Class PerformanceIndicator
     Inherits IndicatorControl
 
-    Private com As System.ComponentModel.IContainer
+    Private components As System.ComponentModel.IContainer
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        If disposing AndAlso (Not com Is Nothing) Then
-            com.Dispose()
+        If disposing AndAlso (Not components Is Nothing) Then
+            components.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub
