@@ -17,14 +17,14 @@ Partial Public Class DiskDriveControl
     End Sub
 
     Public Sub UpdateDisplay()
-        Dim addStr As String = ""
+        Dim nameSuffix As String = ""
 
         Select Case True
             Case Drive.Name IsNot Nothing AndAlso Drive.Name.Trim().Length > 0
-                addStr = "[" & Drive.Name & "]"
+                nameSuffix = "[" & Drive.Name & "]"
         End Select
 
-        letterLabel.Text = Drive.DriveLetter & addStr
+        letterLabel.Text = Drive.DriveLetter & nameSuffix
         Me.infoLabel.Text = Drive.FileSystem & "  " & Drive.TotalGB & " GB"
 
         Me.freeSpaceBar.Value = 100 - Drive.UsedSpacePercent
