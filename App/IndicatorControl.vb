@@ -14,10 +14,10 @@ Public Class IndicatorControl
     Private _displayNameKey As String
 
     ''' <summary>
-    ''' One 18x18 bitmap is shared by every RenderIcon call, so each returned image is redrawn by
+    ''' One 18x18 bitmap is shared by every RenderMarker call, so each returned image is redrawn by
     ''' the next call.
     ''' </summary>
-    Private ReadOnly picture As Bitmap
+    Private ReadOnly markerBitmap As Bitmap
 
     Protected _alarmEnabled As Boolean = True
 
@@ -33,7 +33,7 @@ Public Class IndicatorControl
         AddHandler colorLink.MouseEnter, AddressOf colorLink_MouseEnter
         AddHandler colorLink.MouseLeave, AddressOf colorLink_MouseLeave
         showInTrayBox.FlatStyle = Windows.Forms.FlatStyle.Flat
-        picture = New Bitmap(18, 18)
+        markerBitmap = New Bitmap(18, 18)
         ApplyStrings()
     End Sub
 
@@ -78,7 +78,7 @@ Public Class IndicatorControl
     Protected Overridable Sub PaintIndicator(ByVal sender As Object, ByVal e As PaintEventArgs)
         DrawScale(e.Graphics)
         ' The marker color depends on how far the value exceeds the threshold.
-        Dim marker As Image = RenderIcon(_currentValue - _criticalValue)
+        Dim marker As Image = RenderMarker(_currentValue - _criticalValue)
         ' Centres the marker on the value, so an 18-pixel marker at value 50 is drawn at 137 - 9 =
         ' 128.
         Dim x As Integer = CInt(Fix(ValueToPixel(_currentValue) - marker.Width / 2.0F))
@@ -119,23 +119,23 @@ Public Class IndicatorControl
     End Sub
 
     ''' <summary>
-    ''' A val at or below zero gives level 0, and a positive val is capped at 35 and scaled to
+    ''' An excess at or below zero gives level 0, and a positive excess is capped at 35 and scaled to
     ''' 35..145, e.g. 7 gives 110*7\35+35 = 57.
     ''' </summary>
-    Protected Overridable Function RenderIcon(ByVal val As Integer) As Image
+    Protected Overridable Function RenderMarker(ByVal excess As Integer) As Image
         Dim limit As Integer = 35, level As Integer
-        If val > limit Then
-            val = limit
+        If excess > limit Then
+            excess = limit
         End If
-        If val > 0 Then
-            level = (145 - limit) * val \ limit + limit
+        If excess > 0 Then
+            level = (145 - limit) * excess \ limit + limit
         Else
             level = 0
         End If
         Dim iconColor As Color = EmbeddedResources.HsvToColor(level, 1, 230)
-        Dim color0 As Color = Color.Transparent
-        Using gr As Graphics = Graphics.FromImage(picture)
-            gr.Clear(color0)
+        Dim transparent As Color = Color.Transparent
+        Using gr As Graphics = Graphics.FromImage(markerBitmap)
+            gr.Clear(transparent)
             Dim pen As Pen = New Pen(iconColor), points(3) As Point
             points(0) = New Point(0, 14)
             points(1) = New Point(14, 14)
@@ -154,8 +154,8 @@ Public Class IndicatorControl
             gr.DrawLine(pen, 15, 15, 9, 0)
             pen.Dispose()
         End Using
-        picture.MakeTransparent(color0)
-        Return picture
+        markerBitmap.MakeTransparent(transparent)
+        Return markerBitmap
     End Function
 
     Protected Overridable Function LoadBackgroundImage() As Image
