@@ -70,18 +70,18 @@ Public Partial Class DriveInfoForm
         Me.txtLastAlert.Value = Me.disk_.LastAlert.ToLongTimeString
         'Refresca las particiones
         Dim needRecreatePartitions As Boolean = False
-        Dim cnt As Integer = 0
+        Dim index As Integer = 0
         ' Panels are rebuilt when the partition count changes or any entry is a different object.
         ' Matching is by reference and by position, not by content.
         If parts_ Is Nothing OrElse parts_.Count <> Me.disk_.Partitions.Count Then
             needRecreatePartitions = True
         Else
             For Each part As Partition In parts_
-                If part.Entry IsNot Me.disk_.Partitions.Item(cnt) Then
+                If part.Entry IsNot Me.disk_.Partitions.Item(index) Then
                     needRecreatePartitions = True
                     Exit For
                 End If
-                cnt += 1
+                index += 1
             Next
         End If
 
@@ -105,32 +105,32 @@ Public Partial Class DriveInfoForm
     End Sub
 
     Private Sub UpdateUsedSize()
-        Dim Size As Long = 0
+        Dim usedBytes As Long = 0
         For Each c As Char In Me.disk_.Drives
             Dim drive = AppState.DriveEntry.GetDrive(c)
-            Size += drive.TotalSize - drive.FreeSpace
+            usedBytes += drive.TotalSize - drive.FreeSpace
         Next
-        Me.txtUsedSize.Value = String.Concat(Size \ 1024 \ 1024, " Mb")
+        Me.txtUsedSize.Value = String.Concat(usedBytes \ 1024 \ 1024, " Mb")
     End Sub
 
     Private Sub UpdateHealth()
-        Dim hParcial As Integer()
-        ReDim hParcial(2)
+        Dim partialScores As Integer()
+        ReDim partialScores(2)
 
-        hParcial(0) = (Me.meterHits.Value)
-        hParcial(1) = (Me.meterTrans.Value)
+        partialScores(0) = (Me.meterHits.Value)
+        partialScores(1) = (Me.meterTrans.Value)
         ' The time meter counts for a third against 100, with integer division. For example, a
         ' value of 60 gives 100 - 20 = 80, and 61 also gives 80.
-        hParcial(2) = 100 - (Me.meterTime.Value \ 3)
+        partialScores(2) = 100 - (Me.meterTime.Value \ 3)
 
         ' Health is the weakest of the three partial scores. With the designer values (hits 45,
         ' transfers 95, time 60) it is min(45, 95, 80) = 45.
-        Dim Health As Integer = MinimumOf(hParcial)
+        Dim healthScore As Integer = MinimumOf(partialScores)
         ' Setting Value raises ValueChanged, which the designer wires to AlertLevelChanged, so the
         ' alert text and advice follow from this assignment.
-        Me.meterHealth.Value = Health
+        Me.meterHealth.Value = healthScore
 
-        AppState.HistoryLog.HealthChanged(Me.disk_.Name, Health)
+        AppState.HistoryLog.HealthChanged(Me.disk_.Name, healthScore)
     End Sub
 
     Private Sub ObserverOnRefreshed(ByVal sender As Object, ByVal e As EventArgs)
@@ -159,15 +159,15 @@ Public Partial Class DriveInfoForm
         End If
 
 
-        Dim Text As String
+        Dim advice As String
         ' The cut at 30 matches the upper edge of the high band, so critical and high share the
         ' first advice format.
         If Me.meterHealth.Value < 30 Then
-            Text = String.Format(Labels.SituationForDisk, Me.meterHealth.Text)
+            advice = String.Format(Labels.SituationForDisk, Me.meterHealth.Text)
         Else
-            Text = String.Format(Labels.SituationForDisk2, Me.meterHealth.Text)
+            advice = String.Format(Labels.SituationForDisk2, Me.meterHealth.Text)
         End If
-        Me.txtAdviceLabel.Text = Text
+        Me.txtAdviceLabel.Text = advice
     End Sub
 
     Private Function MinimumOf(ByVal ParamArray values As Integer()) As Integer
@@ -192,7 +192,7 @@ Public Partial Class DriveInfoForm
 
                 ' vbCrLf is passed as the last argument so the format can place line breaks by
                 ' index.
-                Dim Content = String.Format(format, disk_.Name, _
+                Dim report = String.Format(format, disk_.Name, _
                                             Me.txtHitsMin.Value, _
                                             Me.txtTransMin.Value, _
                                             Me.txtTimeMin.Value, _
@@ -205,21 +205,21 @@ Public Partial Class DriveInfoForm
 
                 'añade el resultado de cada prueba
                 For Each helpItem As String In Me.disk_.Descriptions
-                    Content = String.Concat(Content, helpItem, vbCrLf)
+                    report = String.Concat(report, helpItem, vbCrLf)
                 Next
 
                 'Ahora añadimos información de rendimiento
-                Content += vbCrLf & "Información de rendimiento" & vbCrLf & "Hits      | Transfers      | Time      | Size" & vbCrLf
-                For Each vHdd As HDDLib.HealthRecord In disk_.PerformanceValues
+                report += vbCrLf & "Información de rendimiento" & vbCrLf & "Hits      | Transfers      | Time      | Size" & vbCrLf
+                For Each record As HDDLib.HealthRecord In disk_.PerformanceValues
                     ' Records with no name or a blank name are left out of the report.
-                    If (vHdd.Name Is Nothing = False) AndAlso vHdd.Name.Trim.Length > 0 Then
-                        Content = String.Concat(Content, _
-                                                String.Format("Driver[{0}] - {1} -| {2} | {3}  | {4}  | {5}", vHdd.Name, _
-                                                              vHdd.Recorded, _
-                                                              vHdd.Hits, _
-                                                              vHdd.Transfers, _
-                                                              vHdd.Time, _
-                                                              vHdd.Size))
+                    If (record.Name Is Nothing = False) AndAlso record.Name.Trim.Length > 0 Then
+                        report = String.Concat(report, _
+                                                String.Format("Driver[{0}] - {1} -| {2} | {3}  | {4}  | {5}", record.Name, _
+                                                              record.Recorded, _
+                                                              record.Hits, _
+                                                              record.Transfers, _
+                                                              record.Time, _
+                                                              record.Size))
                     End If
                 Next
                 Dim fileName As String
@@ -227,8 +227,8 @@ Public Partial Class DriveInfoForm
                 fileName = String.Concat(AppSettings.HelpFilesRoot, Labels.TempFileName)
 
                 ' False overwrites any earlier report at the same path.
-                Using TempFile As System.IO.StreamWriter = New System.IO.StreamWriter(fileName, False)
-                    TempFile.Write(Content)
+                Using writer As System.IO.StreamWriter = New System.IO.StreamWriter(fileName, False)
+                    writer.Write(report)
                 End Using
 
                 ' Starting a file path opens it with the program associated with its type.

@@ -23,7 +23,7 @@ Namespace App.Status
         Private lblWrittenInTotal As ValueRow
         Private lblS_M_A_R_T_Attributes As System.Windows.Forms.Label
         Private pbDriveCondition As LevelBar
-        Private mSymbol As Gauge
+        Private activityGraph As Gauge
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing AndAlso components IsNot Nothing Then
@@ -48,7 +48,7 @@ Namespace App.Status
             Me.lblWrittenInTotal = New ValueRow()
             Me.lblS_M_A_R_T_Attributes = New System.Windows.Forms.Label()
             Me.pbDriveCondition = New LevelBar()
-            Me.mSymbol = New Gauge()
+            Me.activityGraph = New Gauge()
             Me.SuspendLayout()
             '
             'xGh
@@ -204,25 +204,25 @@ Namespace App.Status
             Me.pbDriveCondition.Wp(0)
             Me.pbDriveCondition.vO(New System.EventHandler(AddressOf Me.pbDriveCondition_ValueChanged))
             '
-            'mSymbol
+            'activityGraph
             '
-            Me.mSymbol.BackColor = System.Drawing.SystemColors.WindowText
-            Me.mSymbol.NW(6)
-            Me.mSymbol.Location = New System.Drawing.Point(12, 313)
-            Me.mSymbol.NU(104)
-            Me.mSymbol.NV(-7)
-            Me.mSymbol.Name = Labels.Ұ()
-            Me.mSymbol.NN(Gauge.wb8.kbd)
-            Me.mSymbol.Size = New System.Drawing.Size(500, 50)
-            Me.mSymbol.TabIndex = 45
-            Me.mSymbol.Wp(100)
+            Me.activityGraph.BackColor = System.Drawing.SystemColors.WindowText
+            Me.activityGraph.NW(6)
+            Me.activityGraph.Location = New System.Drawing.Point(12, 313)
+            Me.activityGraph.NU(104)
+            Me.activityGraph.NV(-7)
+            Me.activityGraph.Name = Labels.Ұ()
+            Me.activityGraph.NN(Gauge.wb8.kbd)
+            Me.activityGraph.Size = New System.Drawing.Size(500, 50)
+            Me.activityGraph.TabIndex = 45
+            Me.activityGraph.Wp(100)
             '
             'StatusPanel
             '
             Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
             MyBase.i(Labels.Θ())
             Me.Controls.Add(Me.lblS_M_A_R_T_Attributes)
-            Me.Controls.Add(Me.mSymbol)
+            Me.Controls.Add(Me.activityGraph)
             Me.Controls.Add(Me.lblWrittenInTotal)
             Me.Controls.Add(Me.lblDiskWritingRate)
             Me.Controls.Add(Me.lblDiskReadingRate)
@@ -253,7 +253,7 @@ Namespace App.Status
             Me.Controls.SetChildIndex(Me.lblDiskReadingRate, 0)
             Me.Controls.SetChildIndex(Me.lblDiskWritingRate, 0)
             Me.Controls.SetChildIndex(Me.lblWrittenInTotal, 0)
-            Me.Controls.SetChildIndex(Me.mSymbol, 0)
+            Me.Controls.SetChildIndex(Me.activityGraph, 0)
             Me.Controls.SetChildIndex(Me.lblS_M_A_R_T_Attributes, 0)
             Me.Controls.SetChildIndex(Me.xGh, 0)
             Me.ResumeLayout(False)

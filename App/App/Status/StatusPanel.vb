@@ -15,12 +15,12 @@ Namespace App.Status
             xG3 = False
 
 
-            AppState.HistoryLog.qX(New EventHandler(AddressOf m_refresh_Tick))
+            AppState.HistoryLog.qX(New EventHandler(AddressOf OnActivityChanged))
 
         End Sub
 
-        Private Sub m_refresh_Tick(ByVal sender As Object, ByVal e As EventArgs)
-            mSymbol.Wp(CInt(AppState.HistoryLog.qz()))
+        Private Sub OnActivityChanged(ByVal sender As Object, ByVal e As EventArgs)
+            activityGraph.Wp(CInt(AppState.HistoryLog.qz()))
         End Sub
 
 
