@@ -22,14 +22,14 @@ Public Class GeneralStatusPanel
     Private Sub ApplyLocalization()
         Me.header.Text = Localizer.GetString(207, "General Status", New Object(-1) {})
         Me.label10.Text = String.Format("{0}:", Localizer.GetString(413, "Overall system status", New Object(-1) {}))
-        Me.totalDrives.a(Localizer.GetString(401, "Total drives detected", New Object(-1) {}))
-        Me.totalSmartDrives.a(Localizer.GetString(405, "Total SMART capable drives", New Object(-1) {}))
-        Me.maxTemp.a(Localizer.GetString(406, "Maximal Temperature detected", New Object(-1) {}))
-        Me.minHealth.a(Localizer.GetString(407, "Minimal HDD Health detected", New Object(-1) {}))
-        Me.minPerf.a(Localizer.GetString(408, "Minimal HDD Performance detected", New Object(-1) {}))
-        Me.tempWarning.a(Localizer.GetString(409, "HDD Temperature warning", New Object(-1) {}))
-        Me.healthWarning.a(Localizer.GetString(410, "HDD Health warning", New Object(-1) {}))
-        Me.perfWarning.a(Localizer.GetString(411, "HDD Performance warning", New Object(-1) {}))
+        Me.totalDrives.SetCaption(Localizer.GetString(401, "Total drives detected", New Object(-1) {}))
+        Me.totalSmartDrives.SetCaption(Localizer.GetString(405, "Total SMART capable drives", New Object(-1) {}))
+        Me.maxTemp.SetCaption(Localizer.GetString(406, "Maximal Temperature detected", New Object(-1) {}))
+        Me.minHealth.SetCaption(Localizer.GetString(407, "Minimal HDD Health detected", New Object(-1) {}))
+        Me.minPerf.SetCaption(Localizer.GetString(408, "Minimal HDD Performance detected", New Object(-1) {}))
+        Me.tempWarning.SetCaption(Localizer.GetString(409, "HDD Temperature warning", New Object(-1) {}))
+        Me.healthWarning.SetCaption(Localizer.GetString(410, "HDD Health warning", New Object(-1) {}))
+        Me.perfWarning.SetCaption(Localizer.GetString(411, "HDD Performance warning", New Object(-1) {}))
         Me.activityLabel.Text = Localizer.GetString(412, "Drives activity", New Object(-1) {})
         MyBase.Caption = Localizer.GetString(207, "General Status", New Object(-1) {})
     End Sub
@@ -79,43 +79,43 @@ Public Class GeneralStatusPanel
         ' A count of one takes the singular word, and zero or less shows "no drives".
         If MeasurementTracker.DriveCount > 0 Then
             If MeasurementTracker.DriveCount > 1 Then
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.GetString(403, "drives", New Object(-1) {})))
+                Me.totalDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.GetString(403, "drives", New Object(-1) {})))
             Else
-                Me.totalDrives.b(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.GetString(402, "drive", New Object(-1) {})))
+                Me.totalDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.DriveCount, Localizer.GetString(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalDrives.b(Localizer.GetString(404, "no drives", New Object(-1) {}))
+            Me.totalDrives.SetValue(Localizer.GetString(404, "no drives", New Object(-1) {}))
         End If
         If MeasurementTracker.SmartDriveCount > 0 Then
             If MeasurementTracker.SmartDriveCount > 1 Then
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.GetString(403, "drives", New Object(-1) {})))
+                Me.totalSmartDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.GetString(403, "drives", New Object(-1) {})))
             Else
-                Me.totalSmartDrives.b(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.GetString(402, "drive", New Object(-1) {})))
+                Me.totalSmartDrives.SetValue(String.Format("{0} {1}", MeasurementTracker.SmartDriveCount, Localizer.GetString(402, "drive", New Object(-1) {})))
             End If
         Else
-            Me.totalSmartDrives.b(Localizer.GetString(404, "no drives", New Object(-1) {}))
+            Me.totalSmartDrives.SetValue(Localizer.GetString(404, "no drives", New Object(-1) {}))
         End If
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
         If MeasurementTracker.SmartDriveCount > 0 Then
             Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
-            Me.maxTemp.b(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) & " " & TemperatureConverter.GetUnitSymbol(scale))
-            Me.minPerf.b(MeasurementTracker.MinPerformance & " %")
-            Me.minHealth.b(MeasurementTracker.MinHealth & " %")
+            Me.maxTemp.SetValue(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) & " " & TemperatureConverter.GetUnitSymbol(scale))
+            Me.minPerf.SetValue(MeasurementTracker.MinPerformance & " %")
+            Me.minHealth.SetValue(MeasurementTracker.MinHealth & " %")
             Me.generalStatusControl.Value = MeasurementTracker.ComputeAverageHealth()
         Else
-            Me.maxTemp.b("...")
-            Me.minPerf.b("...")
-            Me.minHealth.b("...")
+            Me.maxTemp.SetValue("...")
+            Me.minPerf.SetValue("...")
+            Me.minHealth.SetValue("...")
             Me.generalStatusControl.Value = 100
         End If
         ' Alert limits show even with no drives, in the same current scale as the temperature
         ' reading.
         Dim alertScale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
         Dim tempLimit As String = TemperatureConverter.ConvertFromCelsius(alertScale, AlertSettings.GetThreshold("HddMOnTempAlert")) & " " & TemperatureConverter.GetUnitSymbol(alertScale)
-        Me.tempWarning.b("> " & tempLimit)
-        Me.healthWarning.b("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")
-        Me.perfWarning.b("< " & AlertSettings.GetThreshold("HddMOnPerfAlert") & " %")
+        Me.tempWarning.SetValue("> " & tempLimit)
+        Me.healthWarning.SetValue("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")
+        Me.perfWarning.SetValue("< " & AlertSettings.GetThreshold("HddMOnPerfAlert") & " %")
     End Sub
 
     Public Sub RefreshFromData(snapshot As DriveDataSnapshot) Implements IDriveDataListener.RefreshFromData

@@ -10,14 +10,14 @@ Public Class IndicatorControl
     Protected _currentValue, _criticalValue As Integer
     Protected _pressed As Boolean
     Private _highLight As Boolean
-    Protected _controller As TrayIcon
+    Protected _trayIcon As TrayIcon
     Private _displayNameKey As String
 
     ''' <summary>
-    ''' One 18x18 bitmap is shared by every RenderIcon call, so each returned image is redrawn by
+    ''' One 18x18 bitmap is shared by every RenderMarker call, so each returned image is redrawn by
     ''' the next call.
     ''' </summary>
-    Private ReadOnly picture As Bitmap
+    Private ReadOnly markerBitmap As Bitmap
 
     Protected _alarmEnabled As Boolean = True
 
@@ -27,13 +27,13 @@ Public Class IndicatorControl
         DoubleBuffered = True
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer Or ControlStyles.UserPaint, True)
         AddHandler Paint, AddressOf PaintIndicator
-        AddHandler MouseMove, AddressOf ActivityControl_MouseMove
-        AddHandler MouseDown, AddressOf ActivityControl_MouseDown
-        AddHandler MouseUp, AddressOf ActivityControl_MouseUp
+        AddHandler MouseMove, AddressOf IndicatorControl_MouseMove
+        AddHandler MouseDown, AddressOf IndicatorControl_MouseDown
+        AddHandler MouseUp, AddressOf IndicatorControl_MouseUp
         AddHandler colorLink.MouseEnter, AddressOf colorLink_MouseEnter
         AddHandler colorLink.MouseLeave, AddressOf colorLink_MouseLeave
         showInTrayBox.FlatStyle = Windows.Forms.FlatStyle.Flat
-        picture = New Bitmap(18, 18)
+        markerBitmap = New Bitmap(18, 18)
         ApplyStrings()
     End Sub
 
@@ -43,7 +43,7 @@ Public Class IndicatorControl
     End Sub
 
     Private Sub colorLink_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        colorLink.LinkColor = _controller.GetTextColor()
+        colorLink.LinkColor = _trayIcon.GetTextColor()
     End Sub
 
     Private Sub colorLink_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
@@ -51,17 +51,17 @@ Public Class IndicatorControl
     End Sub
 
     ''' <summary>
-    ''' Run this before the color link, tray box, ShowDetails or Available are used, since they call
-    ''' _controller without a check.
+    ''' Run this before the color link, tray box, HideTrayIcon or TrayIconVisible are used, since they call
+    ''' _trayIcon without a check.
     ''' </summary>
     Public Sub Initialize(ByVal name As String, ByVal iconColor As Color)
         _displayNameKey = name
         ' The controller must exist before PushValue so the first value and alarm state reach the
         ' tray icon.
-        _controller = New TrayIcon()
+        _trayIcon = New TrayIcon()
         ' Hidden at exit like the program's own tray icon: under Mono the finalizer of a tray icon
         ' still shown never ends, and the process with it.
-        AddHandler Application.ApplicationExit, Sub(sender As Object, e As EventArgs) _controller.HideIcon()
+        AddHandler Application.ApplicationExit, Sub(sender As Object, e As EventArgs) _trayIcon.HideIcon()
         PushValue()
         ' The saved color is keyed by name plus "Color", and iconColor applies only when nothing
         ' is saved.
@@ -78,7 +78,7 @@ Public Class IndicatorControl
     Protected Overridable Sub PaintIndicator(ByVal sender As Object, ByVal e As PaintEventArgs)
         DrawScale(e.Graphics)
         ' The marker color depends on how far the value exceeds the threshold.
-        Dim marker As Image = RenderIcon(_currentValue - _criticalValue)
+        Dim marker As Image = RenderMarker(_currentValue - _criticalValue)
         ' Centres the marker on the value, so an 18-pixel marker at value 50 is drawn at 137 - 9 =
         ' 128.
         Dim x As Integer = CInt(Fix(ValueToPixel(_currentValue) - marker.Width / 2.0F))
@@ -119,23 +119,23 @@ Public Class IndicatorControl
     End Sub
 
     ''' <summary>
-    ''' A val at or below zero gives level 0, and a positive val is capped at 35 and scaled to
+    ''' An excess at or below zero gives level 0, and a positive excess is capped at 35 and scaled to
     ''' 35..145, e.g. 7 gives 110*7\35+35 = 57.
     ''' </summary>
-    Protected Overridable Function RenderIcon(ByVal val As Integer) As Image
+    Protected Overridable Function RenderMarker(ByVal excess As Integer) As Image
         Dim limit As Integer = 35, level As Integer
-        If val > limit Then
-            val = limit
+        If excess > limit Then
+            excess = limit
         End If
-        If val > 0 Then
-            level = (145 - limit) * val \ limit + limit
+        If excess > 0 Then
+            level = (145 - limit) * excess \ limit + limit
         Else
             level = 0
         End If
         Dim iconColor As Color = EmbeddedResources.HsvToColor(level, 1, 230)
-        Dim color0 As Color = Color.Transparent
-        Using gr As Graphics = Graphics.FromImage(picture)
-            gr.Clear(color0)
+        Dim transparent As Color = Color.Transparent
+        Using gr As Graphics = Graphics.FromImage(markerBitmap)
+            gr.Clear(transparent)
             Dim pen As Pen = New Pen(iconColor), points(3) As Point
             points(0) = New Point(0, 14)
             points(1) = New Point(14, 14)
@@ -154,8 +154,8 @@ Public Class IndicatorControl
             gr.DrawLine(pen, 15, 15, 9, 0)
             pen.Dispose()
         End Using
-        picture.MakeTransparent(color0)
-        Return picture
+        markerBitmap.MakeTransparent(transparent)
+        Return markerBitmap
     End Function
 
     Protected Overridable Function LoadBackgroundImage() As Image
@@ -163,7 +163,7 @@ Public Class IndicatorControl
     End Function
 
 #Region "MouseHandlers"
-    Private Sub ActivityControl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         ' Selected fires only when the press began on the threshold handle.
         Dim wasPressed As Boolean = _pressed
         _pressed = False
@@ -173,16 +173,16 @@ Public Class IndicatorControl
         Refresh()
     End Sub
 
-    Private Sub ActivityControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         Select Case True
             Case IsOverHandle(e.X, e.Y)
                 _pressed = True
         End Select
     End Sub
 
-    Private Sub ActivityControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub IndicatorControl_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         ' The previous state is kept so a repaint is requested only when the highlight flips.
-        Dim hl = _highLight
+        Dim wasHighlighted = _highLight
         _highLight = IsOverHandle(e.X, e.Y)
 
         If _pressed Then
@@ -206,9 +206,9 @@ Public Class IndicatorControl
             Cursor = Cursors.Default
         End If
 
-        If hl <> _highLight Then
-            Dim k = 40
-            Invalidate(New Rectangle(e.X - k, e.Y - k, e.X + k, e.Y + k))
+        If wasHighlighted <> _highLight Then
+            Dim margin = 40
+            Invalidate(New Rectangle(e.X - margin, e.Y - margin, e.X + margin, e.Y + margin))
         End If
     End Sub
 
@@ -264,8 +264,8 @@ Public Class IndicatorControl
 
     Protected Overridable Sub PushValue()
         ' This is Nothing until Initialize, so earlier values only repaint.
-        If _controller IsNot Nothing Then
-            _controller.SetPercent(_currentValue)
+        If _trayIcon IsNot Nothing Then
+            _trayIcon.SetPercent(_currentValue)
             UpdateAlarm()
         End If
     End Sub
@@ -274,15 +274,15 @@ Public Class IndicatorControl
         ' With the alarm enabled the icon blinks below the threshold and otherwise above it, while
         ' an equal value never blinks.
         If (_alarmEnabled AndAlso _currentValue < _criticalValue) OrElse (Not _alarmEnabled AndAlso _currentValue > _criticalValue) Then
-            _controller.SetBlinking(True)
+            _trayIcon.SetBlinking(True)
         Else
-            _controller.SetBlinking(False)
+            _trayIcon.SetBlinking(False)
         End If
     End Sub
 
     Private Sub colorLink_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs)
         Dim dlg As ColorDialog = New ColorDialog
-        dlg.Color = _controller.GetTextColor()
+        dlg.Color = _trayIcon.GetTextColor()
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Saved under the same key Initialize reads.
             AppSettings.SetValue(_displayNameKey & "Color", dlg.Color.ToArgb().ToString())
@@ -292,29 +292,29 @@ Public Class IndicatorControl
 
     Private Sub SetIconColor(ByVal c As Color)
         colorLink.LinkColor = c
-        _controller.SetTextColor(c)
+        _trayIcon.SetTextColor(c)
     End Sub
 
     Private Sub showInTrayBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
-        Dim cn As ContextMenuStrip
+        Dim menu As ContextMenuStrip
         If showInTrayBox.Checked Then
             ' A new menu is built each time the box is checked.
-            cn = New ContextMenuStrip()
-            cn.Items.Add(New ToolStripMenuItem(Localizer.GetString(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
-            cn.Items.AddRange(MainForm.BuildTrayMenuItems())
-            _controller.Show(cn)
+            menu = New ContextMenuStrip()
+            menu.Items.Add(New ToolStripMenuItem(Localizer.GetString(1803, "Hide Icon", New Object() {}), Nothing, AddressOf closeMenuItem_Click))
+            menu.Items.AddRange(MainForm.BuildTrayMenuItems())
+            _trayIcon.Show(menu)
         Else
-            _controller.HideIcon()
+            _trayIcon.HideIcon()
         End If
     End Sub
 
-    Public Sub ShowDetails()
-        _controller.HideIcon()
+    Public Sub HideTrayIcon()
+        _trayIcon.HideIcon()
     End Sub
 
-    Public ReadOnly Property Available() As Boolean
+    Public ReadOnly Property TrayIconVisible() As Boolean
         Get
-            Return _controller.IsVisible()
+            Return _trayIcon.IsVisible()
         End Get
     End Property
 
@@ -323,13 +323,13 @@ Public Class IndicatorControl
     End Sub
 
     Private Sub showInTrayBox_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
-        colorLink.LinkColor = _controller.GetTextColor()
+        colorLink.LinkColor = _trayIcon.GetTextColor()
     End Sub
 
-    Public Sub SetSettingsKey(ByVal val As String)
-        If _controller IsNot Nothing Then
+    Public Sub SetTrayText(ByVal text As String)
+        If _trayIcon IsNot Nothing Then
             ' Names of 64 characters or more are replaced by the fixed text.
-            _controller.SetTrayText(If(val.Length < 64, val, "HDD Observer"))
+            _trayIcon.SetTrayText(If(text.Length < 64, text, "HDD Observer"))
         End If
     End Sub
 
