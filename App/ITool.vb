@@ -1,7 +1,7 @@
 ''' <summary>
-''' A tool of the Windows Disk Tools page; d is its icon. Tools are NamedItems, which give name,
+''' A tool of the Windows Disk Tools page; GetIcon gives its icon. Tools are NamedItems, which give name,
 ''' description and the run.
 ''' </summary>
 Public Interface ITool
-    Function d() As Icon
+    Function GetIcon() As Icon
 End Interface

@@ -40,11 +40,11 @@ Friend Class SystemTool
     Return Me.toolIcon
   End Function
 
-  Private Function ITool_d() As Icon Implements ITool.d
+  Private Function ITool_GetIcon() As Icon Implements ITool.GetIcon
     Return Me.GetIcon()
   End Function
 
-  Public Overrides Function a() As String
+  Public Overrides Function Title() As String
     Return Me.GetName()
   End Function
 

@@ -17,7 +17,7 @@ Public Class ToolItemPage
                                       .HeaderStyle = ColumnHeaderStyle.None, .MultiSelect = False, .SmallImageList = images}
         toolList.Columns.Add("", 480)
         For Each item As ListViewItem In items
-            Dim toolIcon As Icon = DirectCast(item.Tag, ITool).d()
+            Dim toolIcon As Icon = DirectCast(item.Tag, ITool).GetIcon()
             If toolIcon IsNot Nothing Then
                 images.Images.Add(toolIcon)
                 item.ImageIndex = images.Images.Count - 1

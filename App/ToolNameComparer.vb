@@ -8,7 +8,7 @@ Friend Class ToolNameComparer
   Implements IComparer(Of ITool)
 
   Public Function Compare(ByVal x As ITool, ByVal y As ITool) As Integer Implements IComparer(Of ITool).Compare
-    Return StringComparer.Create(CultureInfo.CurrentCulture, True).Compare(DirectCast(x, NamedItem).a(), DirectCast(y, NamedItem).a())
+    Return StringComparer.Create(CultureInfo.CurrentCulture, True).Compare(DirectCast(x, NamedItem).Title(), DirectCast(y, NamedItem).Title())
   End Function
 
 End Class

@@ -6,7 +6,7 @@ Public Module ToolProvider
     Public Function CreateTools(ByVal tools As ITool()) As ListViewItem()
         Dim items As New List(Of ListViewItem)
         For Each tool As ITool In tools
-            Dim item As New ListViewItem(DirectCast(tool, NamedItem).a())
+            Dim item As New ListViewItem(DirectCast(tool, NamedItem).Title())
             item.Tag = tool
             items.Add(item)
         Next

@@ -124,11 +124,11 @@ Public Class OptionsTests
             Me.icon = icon
         End Sub
 
-        Public Function d() As Icon Implements ITool.d
+        Public Function GetIcon() As Icon Implements ITool.GetIcon
             Return icon
         End Function
 
-        Public Overrides Function a() As String
+        Public Overrides Function Title() As String
             Return name
         End Function
 
