@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Public Class OptionsPanel
     Inherits PanelBase
 
-    Private dualItems() As AlertMonitorRule
+    Private alertRules() As AlertMonitorRule
     Private applyingSettings As Boolean
 
     Public Sub New()
@@ -12,7 +12,7 @@ Public Class OptionsPanel
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        dualItems = New AlertMonitorRule() { _
+        alertRules = New AlertMonitorRule() { _
          New AlertMonitorRule(perfBox, perfUpDown, "HddMOnPerfAlert", 0, 100, 30), _
          New AlertMonitorRule(healthBox, healthUpDown, "HddMOnHealthAlert", 0, 100, 30), _
          New AlertMonitorRule(freeSpaceBox, freeSpaceUpDown, "HddMOnFreeSpaceAlert", 0, 100, 5, False), _

@@ -2,23 +2,23 @@ Public Class TrayIcon
 
     Implements IDisposable
 
-    Private amountOfDirtySectors As Integer
+    Private shownValue As Integer
 
     Private trayNotifyIcon As System.Windows.Forms.NotifyIcon
 
-    Private showDetailedError As Boolean
+    Private blinking As Boolean
 
     <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="DestroyIcon", CharSet:=System.Runtime.InteropServices.CharSet.Auto)> _
     Private Shared Function DestroyIcon(ByVal handle As IntPtr) As Boolean
     End Function
 
-    Private hasDirtySectors As Boolean = True
+    Private monitoringEnabled As Boolean = True
 
     Private textColor As Color = System.Drawing.Color.GreenYellow
 
     Private iconBackgroundColor As Color = Color.Empty
 
-    Private amountOfDirtySectorsIsVisible As Boolean = True
+    Private valueVisible As Boolean = True
 
     Private iconBackground As Image
 
@@ -67,26 +67,26 @@ Public Class TrayIcon
                     Using graph As Drawing.Graphics = Drawing.Graphics.FromImage(background), textPen As New Pen(textColor), textBrush As Brush = textPen.Brush, _
                           crossPen As New Pen(System.Drawing.Color.Red, 2), font8 As New Drawing.Font(Drawing.FontFamily.GenericMonospace, 8), font6 As New Drawing.Font(Drawing.FontFamily.GenericMonospace, 6)
 
-                        If amountOfDirtySectorsIsVisible Then
+                        If valueVisible Then
 
-                            If amountOfDirtySectors > -10 And amountOfDirtySectors < 10 Then
+                            If shownValue > -10 And shownValue < 10 Then
 
 
-                                graph.DrawString(amountOfDirtySectors.ToString, font8, textBrush, 2, 0)
+                                graph.DrawString(shownValue.ToString, font8, textBrush, 2, 0)
 
-                            ElseIf amountOfDirtySectors > -10 And amountOfDirtySectors < 100 Then
+                            ElseIf shownValue > -10 And shownValue < 100 Then
 
-                                graph.DrawString(amountOfDirtySectors.ToString, font8, textBrush, -1, 0)
+                                graph.DrawString(shownValue.ToString, font8, textBrush, -1, 0)
 
                             Else
-                                graph.DrawString(amountOfDirtySectors.ToString, font6, textBrush, -1, 3)
+                                graph.DrawString(shownValue.ToString, font6, textBrush, -1, 3)
                             End If
 
                         End If
 
                         graph.DrawRectangle(textPen, 0, 0, 15, 15)
 
-                        If Not hasDirtySectors Then
+                        If Not monitoringEnabled Then
                             graph.DrawLine(crossPen, 2, 2, 13, 13)
                             graph.DrawLine(crossPen, 2, 13, 13, 2)
                         End If
@@ -130,15 +130,15 @@ Public Class TrayIcon
     End Sub
 
     Public Sub SetBlinking(ByVal value As Boolean)
-        Dim wasBlinking As Boolean = Me.showDetailedError
-        Me.showDetailedError = value
+        Dim wasBlinking As Boolean = Me.blinking
+        Me.blinking = value
         If Not wasBlinking Then
-            If Me.showDetailedError Then
-                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf ReinstallUninstallShowDetailedError)
+            If Me.blinking Then
+                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf BlinkValue)
             End If
         End If
-        If Not Me.showDetailedError Then
-            Me.amountOfDirtySectorsIsVisible = True
+        If Not Me.blinking Then
+            Me.valueVisible = True
             Me.UpdateIcon()
         End If
     End Sub
@@ -148,11 +148,11 @@ Public Class TrayIcon
     End Function
 
 
-    Private Sub ReinstallUninstallShowDetailedError(ByVal arg As Object)
+    Private Sub BlinkValue(ByVal arg As Object)
         Try
             While True
-                If Me.showDetailedError Then
-                    Me.amountOfDirtySectorsIsVisible = Not Me.amountOfDirtySectorsIsVisible
+                If Me.blinking Then
+                    Me.valueVisible = Not Me.valueVisible
                     Me.UpdateIcon()
                     System.Threading.Thread.Sleep(500)
                 Else
@@ -160,12 +160,12 @@ Public Class TrayIcon
                 End If
             End While
         Finally
-            Me.amountOfDirtySectorsIsVisible = True
+            Me.valueVisible = True
         End Try
     End Sub
 
     Public Sub SetPercent(ByVal value As Integer)
-        Me.amountOfDirtySectors = value
+        Me.shownValue = value
 
         Me.UpdateIcon()
     End Sub
@@ -197,7 +197,7 @@ Public Class TrayIcon
 
     Public Sub OnMonitoringToggled(ByVal data As DriveDataSnapshot)
         If data.Kind = EventKind.MonitoringToggled Then
-            Me.hasDirtySectors = CBool(data.Value)
+            Me.monitoringEnabled = CBool(data.Value)
             Me.UpdateIcon()
         End If
     End Sub
