@@ -38,7 +38,7 @@ Public Class OptionsPanel
         ' write happens then.
         smartCheckEdit.Value = AppSettings.a("SMARTCheckInterval", 60)
 
-        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnStatusChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
+        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnSettingsChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
 
         InitLocalization()
 
@@ -155,7 +155,7 @@ Public Class OptionsPanel
         AppSettings.a("SMARTCheckInterval", smartCheckEdit.Value.ToString())
     End Sub
 
-    Public Sub OnStatusChanged(ByVal snapshot As DriveDataSnapshot)
+    Public Sub OnSettingsChanged(ByVal snapshot As DriveDataSnapshot)
         ' SettingsLoaded events also reach this method but cause no action.
         Select Case snapshot.Kind
             Case EventKind.SettingsChanged
