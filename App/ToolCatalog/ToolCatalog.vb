@@ -10,11 +10,11 @@ Namespace ToolCatalog
         Implements IToolEntry
 
         Public Sub New(ByVal name As String, ByVal description As String, ByVal path As String, ByVal arguments As String, ByVal useLauncher As Boolean)
-            Me.Nms = name
-            Me.Nmz = description
-            Me.NmW = path
-            Me.NmN = arguments
-            Me.Nmf = useLauncher
+            Me.toolName = name
+            Me.toolDescription = description
+            Me.toolPath = path
+            Me.toolArguments = arguments
+            Me.useLauncher = useLauncher
         End Sub
 
         ''' <summary>
@@ -23,7 +23,7 @@ Namespace ToolCatalog
         ''' </summary>
         Public Shadows ReadOnly Property Name() As String Implements IToolEntry.Name
             Get
-                Return Nms
+                Return toolName
             End Get
         End Property
 
@@ -34,10 +34,10 @@ Namespace ToolCatalog
         ''' </summary>
         Public Sub Launch() Implements IToolEntry.Launch
             Try
-                If Not Nmf Then
-                    System.Diagnostics.Process.Start(NmW, NmN)
+                If Not useLauncher Then
+                    System.Diagnostics.Process.Start(toolPath, toolArguments)
                 Else
-                    System.Diagnostics.Process.Start(Resources.jt(), NmN)
+                    System.Diagnostics.Process.Start(Resources.jt(), toolArguments)
                 End If
             Catch ex As Exception
                 ErrorLogger.WH(ex)
@@ -46,13 +46,13 @@ Namespace ToolCatalog
 
         Public Shadows ReadOnly Property Description() As String Implements IToolEntry.Description
             Get
-                Return Nmz
+                Return toolDescription
             End Get
         End Property
 
         Public Shadows ReadOnly Property Icon() As System.Drawing.Icon Implements IToolEntry.Icon
             Get
-                Return NmG
+                Return toolIcon
             End Get
         End Property
 
@@ -95,7 +95,7 @@ Namespace ToolCatalog
         Private Shared Function CreateEntry(ByVal path As String, ByVal name As String, ByVal arguments As String, ByVal description As String, ByVal useLauncher As Boolean) As IToolEntry
             If File.Exists(path) Then
                 Dim entry As New ToolEntry(name, description, path, arguments, useLauncher)
-                entry.NmG = s.zs6(path, s.Gms.Nmz, Nothing)
+                entry.toolIcon = s.zs6(path, s.Gms.Nmz, Nothing)
                 Return entry
             End If
             Return Nothing

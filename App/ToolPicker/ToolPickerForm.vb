@@ -7,94 +7,94 @@ Namespace ToolPicker
         Inherits FormBase
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing AndAlso Not Nms Is Nothing Then
-                Nms.Dispose()
+            If disposing AndAlso Not components Is Nothing Then
+                components.Dispose()
             End If
             MyBase.Dispose(disposing)
         End Sub
 
         Private Sub InitializeComponent()
-            Me.Nmz = New System.Windows.Forms.ListView()
-            Me.NmW = New System.Windows.Forms.Label()
-            Me.NmN = New System.Windows.Forms.Label()
-            Me.Nmf = New DevExpress.XtraEditors.MemoEdit()
-            Me.NmG = New DevExpress.XtraEditors.SimpleButton()
-            CType(Me.Nmf.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
+            Me.toolList = New System.Windows.Forms.ListView()
+            Me.toolsLabel = New System.Windows.Forms.Label()
+            Me.descriptionLabel = New System.Windows.Forms.Label()
+            Me.descriptionMemo = New DevExpress.XtraEditors.MemoEdit()
+            Me.closeButton = New DevExpress.XtraEditors.SimpleButton()
+            CType(Me.descriptionMemo.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
             Me.SuspendLayout()
             '
-            'Nmz
+            'toolList
             '
-            Me.Nmz.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Me.toolList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                         Or System.Windows.Forms.AnchorStyles.Left) _
                         Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.Nmz.FullRowSelect = True
-            Me.Nmz.GridLines = True
-            Me.Nmz.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
-            Me.Nmz.HideSelection = False
-            Me.Nmz.Location = New System.Drawing.Point(2, 28)
-            Me.Nmz.Name = Resources.ь()
-            Me.Nmz.Size = New System.Drawing.Size(562, 297)
-            Me.Nmz.TabIndex = 0
-            Me.Nmz.UseCompatibleStateImageBehavior = False
-            Me.Nmz.View = System.Windows.Forms.View.Details
-            AddHandler Me.Nmz.SelectedIndexChanged, New System.EventHandler(AddressOf Me.ToolList_SelectedIndexChanged)
+            Me.toolList.FullRowSelect = True
+            Me.toolList.GridLines = True
+            Me.toolList.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
+            Me.toolList.HideSelection = False
+            Me.toolList.Location = New System.Drawing.Point(2, 28)
+            Me.toolList.Name = Resources.ь()
+            Me.toolList.Size = New System.Drawing.Size(562, 297)
+            Me.toolList.TabIndex = 0
+            Me.toolList.UseCompatibleStateImageBehavior = False
+            Me.toolList.View = System.Windows.Forms.View.Details
+            AddHandler Me.toolList.SelectedIndexChanged, New System.EventHandler(AddressOf Me.ToolList_SelectedIndexChanged)
             '
-            'NmW
+            'toolsLabel
             '
-            Me.NmW.AutoSize = True
-            Me.NmW.Location = New System.Drawing.Point(12, 9)
-            Me.NmW.Name = Resources.af()
-            Me.NmW.Size = New System.Drawing.Size(55, 13)
-            Me.NmW.TabIndex = 3
-            Me.NmW.Text = Resources.э()
+            Me.toolsLabel.AutoSize = True
+            Me.toolsLabel.Location = New System.Drawing.Point(12, 9)
+            Me.toolsLabel.Name = Resources.af()
+            Me.toolsLabel.Size = New System.Drawing.Size(55, 13)
+            Me.toolsLabel.TabIndex = 3
+            Me.toolsLabel.Text = Resources.э()
             '
-            'NmN
+            'descriptionLabel
             '
-            Me.NmN.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-            Me.NmN.AutoSize = True
-            Me.NmN.Location = New System.Drawing.Point(12, 338)
-            Me.NmN.Name = Resources.ah()
-            Me.NmN.Size = New System.Drawing.Size(60, 13)
-            Me.NmN.TabIndex = 4
-            Me.NmN.Text = Resources.ю()
+            Me.descriptionLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+            Me.descriptionLabel.AutoSize = True
+            Me.descriptionLabel.Location = New System.Drawing.Point(12, 338)
+            Me.descriptionLabel.Name = Resources.ah()
+            Me.descriptionLabel.Size = New System.Drawing.Size(60, 13)
+            Me.descriptionLabel.TabIndex = 4
+            Me.descriptionLabel.Text = Resources.ю()
             '
-            'Nmf
+            'descriptionMemo
             '
-            Me.Nmf.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+            Me.descriptionMemo.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                         Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.Nmf.Location = New System.Drawing.Point(2, 354)
-            Me.Nmf.Name = Resources.я()
-            Me.Nmf.Properties.ReadOnly = True
-            Me.Nmf.Properties.ScrollBars = System.Windows.Forms.ScrollBars.None
-            Me.Nmf.Size = New System.Drawing.Size(562, 93)
-            Me.Nmf.TabIndex = 5
+            Me.descriptionMemo.Location = New System.Drawing.Point(2, 354)
+            Me.descriptionMemo.Name = Resources.я()
+            Me.descriptionMemo.Properties.ReadOnly = True
+            Me.descriptionMemo.Properties.ScrollBars = System.Windows.Forms.ScrollBars.None
+            Me.descriptionMemo.Size = New System.Drawing.Size(562, 93)
+            Me.descriptionMemo.TabIndex = 5
             '
-            'NmG
+            'closeButton
             '
-            Me.NmG.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.NmG.DialogResult = System.Windows.Forms.DialogResult.Cancel
-            Me.NmG.Location = New System.Drawing.Point(467, 461)
-            Me.NmG.Name = Resources.cv()
-            Me.NmG.Size = New System.Drawing.Size(93, 23)
-            Me.NmG.TabIndex = 6
-            Me.NmG.Text = Resources.cw()
-            AddHandler Me.NmG.Click, New System.EventHandler(AddressOf Me.CloseButton_Click)
+            Me.closeButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.closeButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.closeButton.Location = New System.Drawing.Point(467, 461)
+            Me.closeButton.Name = Resources.cv()
+            Me.closeButton.Size = New System.Drawing.Size(93, 23)
+            Me.closeButton.TabIndex = 6
+            Me.closeButton.Text = Resources.cw()
+            AddHandler Me.closeButton.Click, New System.EventHandler(AddressOf Me.CloseButton_Click)
             '
             'ToolPickerForm
             '
             Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-            Me.CancelButton = Me.NmG
+            Me.CancelButton = Me.closeButton
             Me.ClientSize = New System.Drawing.Size(567, 492)
-            Me.Controls.Add(Me.NmG)
-            Me.Controls.Add(Me.Nmf)
-            Me.Controls.Add(Me.NmN)
-            Me.Controls.Add(Me.NmW)
-            Me.Controls.Add(Me.Nmz)
+            Me.Controls.Add(Me.closeButton)
+            Me.Controls.Add(Me.descriptionMemo)
+            Me.Controls.Add(Me.descriptionLabel)
+            Me.Controls.Add(Me.toolsLabel)
+            Me.Controls.Add(Me.toolList)
             Me.MinimizeBox = False
             Me.Name = Resources.ё()
             Me.ShowInTaskbar = False
             Me.Text = Resources.ђ()
-            CType(Me.Nmf.Properties, System.ComponentModel.ISupportInitialize).EndInit()
+            CType(Me.descriptionMemo.Properties, System.ComponentModel.ISupportInitialize).EndInit()
             Me.ResumeLayout(False)
             Me.PerformLayout()
 
@@ -102,7 +102,7 @@ Namespace ToolPicker
 
         Public Sub New(ByVal observer As ListingSource)
             InitializeComponent()
-            Nmu = observer
+            listingSource = observer
             wr()
         End Sub
 
@@ -113,13 +113,13 @@ Namespace ToolPicker
         Private Sub ToolList_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
             ' Only the first selected item is shown, and its Tag must be a String. An empty
             ' selection leaves the previous text in place.
-            If Nmz.SelectedItems.Count > 0 Then Nmf.Text = DirectCast(Nmz.SelectedItems(0).Tag, String)
+            If toolList.SelectedItems.Count > 0 Then descriptionMemo.Text = DirectCast(toolList.SelectedItems(0).Tag, String)
         End Sub
 
         ''' <summary>
         ''' Returns the name at the position of the first matching id, or Nothing if no id matches.
         ''' </summary>
-        Private Shared Function wb(ByVal code As Integer) As String
+        Private Shared Function GetCodeName(ByVal code As Integer) As String
             Dim index As Integer = 0
             For Each id As Integer In codeIds
                 If id = code Then Return codeNames(index)
