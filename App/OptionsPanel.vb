@@ -46,42 +46,42 @@ Public Class OptionsPanel
 
     Private Sub InitLocalization()
 
-        header.Text = Localizer.a(208, "Options", New Object() {})
-        perfBox.Properties.Caption = Localizer.a(911, "Show Performance Alerts", New Object() {})
-        label1.Text = Localizer.a(918, "Critical Performance", New Object() {})
+        header.Text = Localizer.a(208, "Options")
+        perfBox.Properties.Caption = Localizer.a(911, "Show Performance Alerts")
+        label1.Text = Localizer.a(918, "Critical Performance")
 
-        healthBox.Properties.Caption = Localizer.a(912, "Show Health Alerts", New Object() {})
-        label2.Text = Localizer.a(919, "Critical Health", New Object() {})
+        healthBox.Properties.Caption = Localizer.a(912, "Show Health Alerts")
+        label2.Text = Localizer.a(919, "Critical Health")
 
-        freeSpaceBox.Properties.Caption = Localizer.a(913, "Show Free Space Alerts", New Object() {})
-        label8.Text = Localizer.a(920, "Critical Free Space", New Object() {})
+        freeSpaceBox.Properties.Caption = Localizer.a(913, "Show Free Space Alerts")
+        label8.Text = Localizer.a(920, "Critical Free Space")
 
-        junkFilesBox.Properties.Caption = Localizer.a(914, "Show Junk Files Alerts", New Object() {})
-        label10.Text = Localizer.a(921, "Critical Junk Files", New Object() {})
+        junkFilesBox.Properties.Caption = Localizer.a(914, "Show Junk Files Alerts")
+        label10.Text = Localizer.a(921, "Critical Junk Files")
 
-        fragmentationBox.Properties.Caption = Localizer.a(915, "Show Fragmentation Alerts", New Object() {})
-        label12.Text = Localizer.a(922, "Critical Fragmentation", New Object() {})
+        fragmentationBox.Properties.Caption = Localizer.a(915, "Show Fragmentation Alerts")
+        label12.Text = Localizer.a(922, "Critical Fragmentation")
 
-        hddActivity.Properties.Caption = Localizer.a(902, "Show Hard Drives Activity in Tray", New Object() {})
+        hddActivity.Properties.Caption = Localizer.a(902, "Show Hard Drives Activity in Tray")
 
-        autorunBox.Properties.Caption = Localizer.a(901, "Start on Windows Logon", New Object() {})
+        autorunBox.Properties.Caption = Localizer.a(901, "Start on Windows Logon")
 
-        alertTimeoutBox.Properties.Caption = Localizer.a(916, "Play Sound on Alert", New Object() {})
+        alertTimeoutBox.Properties.Caption = Localizer.a(916, "Play Sound on Alert")
 
-        label13.Text = Localizer.a(906, "seconds", New Object() {})
-        label14.Text = Localizer.a(923, "Timeout", New Object() {})
+        label13.Text = Localizer.a(906, "seconds")
+        label14.Text = Localizer.a(923, "Timeout")
 
-        checkFrequencyBox.Properties.Caption = Localizer.a(904, "Automatic (dynamic)", New Object() {})
+        checkFrequencyBox.Properties.Caption = Localizer.a(904, "Automatic (dynamic)")
 
-        freqCheckGroupBox.Text = Localizer.a(903, "Performance, Health and Temperature check frequency", New Object() {})
+        freqCheckGroupBox.Text = Localizer.a(903, "Performance, Health and Temperature check frequency")
 
-        label17.Text = Localizer.a(905, "Fixed frequency", New Object() {})
-        smartCheckLabel.Text = Localizer.a(906, "seconds", New Object() {})
+        label17.Text = Localizer.a(905, "Fixed frequency")
+        smartCheckLabel.Text = Localizer.a(906, "seconds")
 
-        label15.Text = Localizer.a(925, "hours", New Object() {})
-        label16.Text = Localizer.a(924, "Check interval", New Object() {})
+        label15.Text = Localizer.a(925, "hours")
+        label16.Text = Localizer.a(924, "Check interval")
 
-        newsCheckBox.Properties.Caption = Localizer.a(917, "Check for news and new versions in internet", New Object() {})
+        newsCheckBox.Properties.Caption = Localizer.a(917, "Check for news and new versions in internet")
 
     End Sub
 
