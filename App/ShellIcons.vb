@@ -54,21 +54,21 @@ Public Module ShellIcons
     Private Function DestroyIcon(ByVal handle As IntPtr) As Boolean
     End Function
 
-    Public Function GetShellIcon(ByVal name As String, ByVal size As IconSize, Optional ByVal savePath As String = "") As System.Drawing.Icon
+    Public Function GetShellIcon(ByVal path As String, ByVal size As IconSize, Optional ByVal savePath As String = "") As System.Drawing.Icon
         Try
             Dim info As FileInfo = New FileInfo(True)
             Dim cbFileInfo As Integer = Marshal.SizeOf(info)
             Dim flags As ShellIconFlags = ShellIconFlags.IconFlag Or ShellIconFlags.UseFileAttributesFlag
 
             flags = flags + size
-            SHGetFileInfo(name, 256, info, cbFileInfo, flags)
+            SHGetFileInfo(path, 256, info, cbFileInfo, flags)
             Dim fileIcon = CType(System.Drawing.Icon.FromHandle(info.IconHandle).Clone(), System.Drawing.Icon)
             DestroyIcon(info.IconHandle)
 
             If (savePath <> Nothing) AndAlso (savePath <> "") Then
-                Dim fs As IO.FileStream = New IO.FileStream(savePath, IO.FileMode.Create)
-                fileIcon.Save(fs)
-                fs.Close()
+                Dim stream As IO.FileStream = New IO.FileStream(savePath, IO.FileMode.Create)
+                fileIcon.Save(stream)
+                stream.Close()
             End If
 
             Return fileIcon

@@ -48,8 +48,8 @@ Public Class TrayIcon
         End SyncLock
     End Sub
 
-    Private Shared Sub TrayIconMouseClick(ByVal sender As Object, ByVal arguments As System.Windows.Forms.MouseEventArgs)
-        If arguments.Button = Windows.Forms.MouseButtons.Left Then
+    Private Shared Sub TrayIconMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button = Windows.Forms.MouseButtons.Left Then
             MainForm.ToggleVisibility()
         End If
     End Sub
