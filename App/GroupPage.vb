@@ -7,21 +7,21 @@ Public Class GroupPage
 
     Public Event NodeSelected As EventHandler(Of NodeSelectedArgs)
 
-    Private ReadOnly nodes As TreeView
+    Private ReadOnly tree As TreeView
     Private ReadOnly images As ImageList
     Private groups As NavigationGroup() = New NavigationGroup() {}
     Private _collapsed As Boolean
 
     Public Sub New()
         images = New ImageList With {.ImageSize = New Size(16, 16), .ColorDepth = ColorDepth.Depth32Bit}
-        nodes = New TreeView With {.ShowLines = False, .ShowRootLines = False, .ShowPlusMinus = False, _
+        tree = New TreeView With {.ShowLines = False, .ShowRootLines = False, .ShowPlusMinus = False, _
                                    .FullRowSelect = True, .HideSelection = False, .BorderStyle = BorderStyle.None, _
                                    .ItemHeight = 20, .ImageList = images}
-        nodes.SetBounds(1, header.Bottom + 1, Width - 2, Height - header.Bottom - 2)
-        nodes.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
-        Controls.Add(nodes)
-        AddHandler nodes.AfterSelect, AddressOf NodeAfterSelect
-        AddHandler nodes.NodeMouseClick, AddressOf NodeClick
+        tree.SetBounds(1, header.Bottom + 1, Width - 2, Height - header.Bottom - 2)
+        tree.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
+        Controls.Add(tree)
+        AddHandler tree.AfterSelect, AddressOf NodeAfterSelect
+        AddHandler tree.NodeMouseClick, AddressOf NodeClick
         AddHandler header.Click, AddressOf HeaderClick
     End Sub
 
@@ -42,8 +42,8 @@ Public Class GroupPage
     ''' </summary>
     Public Sub SetGroups(ByVal groups As NavigationGroup())
         Me.groups = groups
-        nodes.BeginUpdate()
-        nodes.Nodes.Clear()
+        tree.BeginUpdate()
+        tree.Nodes.Clear()
         images.Images.Clear()
         For Each navGroup As NavigationGroup In groups
             Dim image As Image = navGroup.GetPages()(0).GetImage()
@@ -53,9 +53,9 @@ Public Class GroupPage
                 node.ImageIndex = images.Images.Count - 1
                 node.SelectedImageIndex = node.ImageIndex
             End If
-            nodes.Nodes.Add(node)
+            tree.Nodes.Add(node)
         Next
-        nodes.EndUpdate()
+        tree.EndUpdate()
     End Sub
 
     Public Function ContainsGroup(ByVal navGroup As NavigationGroup) As Boolean
@@ -63,8 +63,8 @@ Public Class GroupPage
     End Function
 
     Public Function GetSelectedGroup() As NavigationGroup
-        If nodes.SelectedNode Is Nothing Then Return Nothing
-        Return CType(nodes.SelectedNode.Tag, NavigationGroup)
+        If tree.SelectedNode Is Nothing Then Return Nothing
+        Return CType(tree.SelectedNode.Tag, NavigationGroup)
     End Function
 
     Public ReadOnly Property Collapsed() As Boolean
@@ -79,7 +79,7 @@ Public Class GroupPage
 
     Private Sub SetCollapsed(ByVal value As Boolean)
         _collapsed = value
-        nodes.Visible = Not value
+        tree.Visible = Not value
         If Parent IsNot Nothing Then Parent.PerformLayout()
     End Sub
 
@@ -91,7 +91,7 @@ Public Class GroupPage
     ''' A click on the node already selected shows its group again.
     ''' </summary>
     Private Sub NodeClick(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs)
-        If e.Node Is nodes.SelectedNode Then
+        If e.Node Is tree.SelectedNode Then
             RaiseEvent NodeSelected(Me, New NodeSelectedArgs(CType(e.Node.Tag, NavigationGroup)))
         End If
     End Sub
