@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Public Class OptionsPanel
     Inherits PanelBase
 
-    Private dualItems() As AlertMonitorRule
+    Private alertRules() As AlertMonitorRule
     Private applyingSettings As Boolean
 
     Public Sub New()
@@ -12,7 +12,7 @@ Public Class OptionsPanel
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        dualItems = New AlertMonitorRule() { _
+        alertRules = New AlertMonitorRule() { _
          New AlertMonitorRule(perfBox, perfUpDown, "HddMOnPerfAlert", 0, 100, 30), _
          New AlertMonitorRule(healthBox, healthUpDown, "HddMOnHealthAlert", 0, 100, 30), _
          New AlertMonitorRule(freeSpaceBox, freeSpaceUpDown, "HddMOnFreeSpaceAlert", 0, 100, 5, False), _
@@ -38,7 +38,7 @@ Public Class OptionsPanel
         ' write happens then.
         smartCheckEdit.Value = AppSettings.GetValue("SMARTCheckInterval", 60)
 
-        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnStatusChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
+        EventBus.Instance().Subscribe(New EventCallback(AddressOf OnSettingsChanged), New EventKind() {EventKind.SettingsChanged, EventKind.SettingsLoaded})
 
         InitLocalization()
 
@@ -46,42 +46,42 @@ Public Class OptionsPanel
 
     Private Sub InitLocalization()
 
-        header.Text = Localizer.GetString(208, "Options", New Object() {})
-        perfBox.Properties.Caption = Localizer.GetString(911, "Show Performance Alerts", New Object() {})
-        label1.Text = Localizer.GetString(918, "Critical Performance", New Object() {})
+        header.Text = Localizer.GetString(208, "Options")
+        perfBox.Properties.Caption = Localizer.GetString(911, "Show Performance Alerts")
+        label1.Text = Localizer.GetString(918, "Critical Performance")
 
-        healthBox.Properties.Caption = Localizer.GetString(912, "Show Health Alerts", New Object() {})
-        label2.Text = Localizer.GetString(919, "Critical Health", New Object() {})
+        healthBox.Properties.Caption = Localizer.GetString(912, "Show Health Alerts")
+        label2.Text = Localizer.GetString(919, "Critical Health")
 
-        freeSpaceBox.Properties.Caption = Localizer.GetString(913, "Show Free Space Alerts", New Object() {})
-        label8.Text = Localizer.GetString(920, "Critical Free Space", New Object() {})
+        freeSpaceBox.Properties.Caption = Localizer.GetString(913, "Show Free Space Alerts")
+        label8.Text = Localizer.GetString(920, "Critical Free Space")
 
-        junkFilesBox.Properties.Caption = Localizer.GetString(914, "Show Junk Files Alerts", New Object() {})
-        label10.Text = Localizer.GetString(921, "Critical Junk Files", New Object() {})
+        junkFilesBox.Properties.Caption = Localizer.GetString(914, "Show Junk Files Alerts")
+        label10.Text = Localizer.GetString(921, "Critical Junk Files")
 
-        fragmentationBox.Properties.Caption = Localizer.GetString(915, "Show Fragmentation Alerts", New Object() {})
-        label12.Text = Localizer.GetString(922, "Critical Fragmentation", New Object() {})
+        fragmentationBox.Properties.Caption = Localizer.GetString(915, "Show Fragmentation Alerts")
+        label12.Text = Localizer.GetString(922, "Critical Fragmentation")
 
-        hddActivity.Properties.Caption = Localizer.GetString(902, "Show Hard Drives Activity in Tray", New Object() {})
+        hddActivity.Properties.Caption = Localizer.GetString(902, "Show Hard Drives Activity in Tray")
 
-        autorunBox.Properties.Caption = Localizer.GetString(901, "Start on Windows Logon", New Object() {})
+        autorunBox.Properties.Caption = Localizer.GetString(901, "Start on Windows Logon")
 
-        alertTimeoutBox.Properties.Caption = Localizer.GetString(916, "Play Sound on Alert", New Object() {})
+        alertTimeoutBox.Properties.Caption = Localizer.GetString(916, "Play Sound on Alert")
 
-        label13.Text = Localizer.GetString(906, "seconds", New Object() {})
-        label14.Text = Localizer.GetString(923, "Timeout", New Object() {})
+        label13.Text = Localizer.GetString(906, "seconds")
+        label14.Text = Localizer.GetString(923, "Timeout")
 
-        checkFrequencyBox.Properties.Caption = Localizer.GetString(904, "Automatic (dynamic)", New Object() {})
+        checkFrequencyBox.Properties.Caption = Localizer.GetString(904, "Automatic (dynamic)")
 
-        freqCheckGroupBox.Text = Localizer.GetString(903, "Performance, Health and Temperature check frequency", New Object() {})
+        freqCheckGroupBox.Text = Localizer.GetString(903, "Performance, Health and Temperature check frequency")
 
-        label17.Text = Localizer.GetString(905, "Fixed frequency", New Object() {})
-        smartCheckLabel.Text = Localizer.GetString(906, "seconds", New Object() {})
+        label17.Text = Localizer.GetString(905, "Fixed frequency")
+        smartCheckLabel.Text = Localizer.GetString(906, "seconds")
 
-        label15.Text = Localizer.GetString(925, "hours", New Object() {})
-        label16.Text = Localizer.GetString(924, "Check interval", New Object() {})
+        label15.Text = Localizer.GetString(925, "hours")
+        label16.Text = Localizer.GetString(924, "Check interval")
 
-        newsCheckBox.Properties.Caption = Localizer.GetString(917, "Check for news and new versions in internet", New Object() {})
+        newsCheckBox.Properties.Caption = Localizer.GetString(917, "Check for news and new versions in internet")
 
     End Sub
 
@@ -155,7 +155,7 @@ Public Class OptionsPanel
         AppSettings.SetValue("SMARTCheckInterval", smartCheckEdit.Value.ToString())
     End Sub
 
-    Public Sub OnStatusChanged(ByVal snapshot As DriveDataSnapshot)
+    Public Sub OnSettingsChanged(ByVal snapshot As DriveDataSnapshot)
         ' SettingsLoaded events also reach this method but cause no action.
         Select Case snapshot.Kind
             Case EventKind.SettingsChanged

@@ -40,11 +40,11 @@ Friend Class SystemTool
     Return Me.toolIcon
   End Function
 
-  Private Function ITool_d() As Icon Implements ITool.d
+  Private Function ITool_GetIcon() As Icon Implements ITool.GetIcon
     Return Me.GetIcon()
   End Function
 
-  Public Overrides Function a() As String
+  Public Overrides Function Title() As String
     Return Me.GetName()
   End Function
 
@@ -64,28 +64,28 @@ Friend Class SystemTool
     Dim toolList As List(Of ITool)
     ' The upper bound 19 gives 20 slots; a new entry needs a larger bound.
     Dim tools(19) As ITool
-    tools(0) = CreateTool(systemDirectory & "\dfrgui.exe", Localizer.GetString(&H641, "Disk Defragmenter", New Object() {}), "", Localizer.GetString(&H642, "Defragments your disks so that your computer runs faster and more efficiently.", New Object() {}), False)
-    tools(1) = CreateTool(systemDirectory & "\diskmgmt.msc", Localizer.GetString(&H643, "Disk Management", New Object() {}), "", Localizer.GetString(&H644, "Disk Management is a system utility for managing hard disks and the volumes or" & ControlChars.CrLf & "partitions that they contain.", New Object() {}), False)
-    tools(2) = CreateTool(systemDirectory & "\cleanmgr.exe", Localizer.GetString(&H645, "Disk Cleanup", New Object() {}), "", Localizer.GetString(&H646, "Enables you to clear your disk of unnecessary files.", New Object() {}), False)
+    tools(0) = CreateTool(systemDirectory & "\dfrgui.exe", Localizer.GetString(1601, "Disk Defragmenter"), "", Localizer.GetString(1602, "Defragments your disks so that your computer runs faster and more efficiently."), False)
+    tools(1) = CreateTool(systemDirectory & "\diskmgmt.msc", Localizer.GetString(1603, "Disk Management"), "", Localizer.GetString(1604, "Disk Management is a system utility for managing hard disks and the volumes or" & ControlChars.CrLf & "partitions that they contain."), False)
+    tools(2) = CreateTool(systemDirectory & "\cleanmgr.exe", Localizer.GetString(1605, "Disk Cleanup"), "", Localizer.GetString(1606, "Enables you to clear your disk of unnecessary files."), False)
     ' For shell tools the existence check uses path, even though cmd.exe is what runs.
-    tools(3) = CreateTool(systemDirectory & "\chkdsk.exe", Localizer.GetString(&H647, "Disk Check", New Object() {}), "/k chkdsk.exe", "", True)
-    tools(4) = CreateTool(systemDirectory & "\diskpart.exe", Localizer.GetString(&H648, "Disk Partition Utility", New Object() {}), "/k diskpart.exe", "", True)
-    tools(5) = CreateTool(systemDirectory & "\migwiz\migwiz.exe", Localizer.GetString(&H649, "Windows Easy Transfer", New Object() {}), "", Localizer.GetString(&H64A, "Migrates files and settings from one computer to another.", New Object() {}), False)
-    tools(6) = CreateTool(systemDirectory & "\sfc.exe", Localizer.GetString(&H64B, "Windows File Protection", New Object() {}), "/k sfc.exe/scannow", "", True)
-    tools(7) = CreateTool(systemDirectory & "\sigverif.exe", Localizer.GetString(&H64C, "File Signature Verification", New Object() {}), "", Localizer.GetString(&H64D, "Using File Signature Verification, you can identify unsigned files on" & ControlChars.CrLf & "your computer and view the information about them.", New Object() {}), False)
-    tools(8) = CreateTool(systemDirectory & "\convert.exe", Localizer.GetString(&H64E, "FAT To NTFS Converter", New Object() {}), "/k convert.exe/?", Localizer.GetString(&H64F, "Converts your FAT partitions into NTFS preserving all folders and files", New Object() {}), True)
+    tools(3) = CreateTool(systemDirectory & "\chkdsk.exe", Localizer.GetString(1607, "Disk Check"), "/k chkdsk.exe", "", True)
+    tools(4) = CreateTool(systemDirectory & "\diskpart.exe", Localizer.GetString(1608, "Disk Partition Utility"), "/k diskpart.exe", "", True)
+    tools(5) = CreateTool(systemDirectory & "\migwiz\migwiz.exe", Localizer.GetString(1609, "Windows Easy Transfer"), "", Localizer.GetString(1610, "Migrates files and settings from one computer to another."), False)
+    tools(6) = CreateTool(systemDirectory & "\sfc.exe", Localizer.GetString(1611, "Windows File Protection"), "/k sfc.exe/scannow", "", True)
+    tools(7) = CreateTool(systemDirectory & "\sigverif.exe", Localizer.GetString(1612, "File Signature Verification"), "", Localizer.GetString(1613, "Using File Signature Verification, you can identify unsigned files on" & ControlChars.CrLf & "your computer and view the information about them."), False)
+    tools(8) = CreateTool(systemDirectory & "\convert.exe", Localizer.GetString(1614, "FAT To NTFS Converter"), "/k convert.exe/?", Localizer.GetString(1615, "Converts your FAT partitions into NTFS preserving all folders and files"), True)
     ' This name is passed as is, not through Localizer.
     tools(9) = CreateTool(systemDirectory & "\Icacls.exe", "Icacls", "/k Icacls.exe", "", True)
-    tools(10) = CreateTool(systemDirectory & "\fc.exe", Localizer.GetString(&H661, "File Compare", New Object() {}), "/k fc.exe/?", "", True)
-    tools(11) = CreateTool(systemDirectory & "\makecab.exe", Localizer.GetString(&H651, "Make Cab File", New Object() {}), "/k makecab.exe", "", True)
-    tools(12) = CreateTool(systemDirectory & "\cmd.exe", Localizer.GetString(&H652, "Command Prompt", New Object() {}), "", "", True)
-    tools(13) = CreateTool(systemDirectory & "\iexpress.exe", Localizer.GetString(&H653, "Create self-extracting package", New Object() {}), "", Localizer.GetString(&H654, "Helps you create a self-extracting/self-installing package.", New Object() {}), False)
-    tools(14) = CreateTool(systemDirectory & "\sdclt.exe", Localizer.GetString(&H655, "Backup Status and Configuration", New Object() {}), "", Localizer.GetString(&H656, "Configures backup and shows the status of the last backup.", New Object() {}), False)
-    tools(15) = CreateTool(systemDirectory & "\rekeywiz.exe", Localizer.GetString(&H657, "Encrypting File System", New Object() {}), "", Localizer.GetString(&H658, "Encrypting File System (EFS) is a feature of Windows that allows you to store" & ControlChars.CrLf & "folders and files on your hard disk in an encrypted format.", New Object() {}), False)
-    tools(16) = CreateTool(systemDirectory & "\mrt.exe", Localizer.GetString(&H659, "Malicious Software Removal Tool", New Object() {}), "", Localizer.GetString(&H65A, "This tool scans for and automatically removes prevalent malicious software.", New Object() {}), False)
-    tools(17) = CreateTool(systemDirectory & "\rstrui.exe", Localizer.GetString(&H65B, "System Restore", New Object() {}), "", Localizer.GetString(&H65C, "Restore system to a chosen restore point.", New Object() {}), False)
-    tools(18) = CreateTool(systemDirectory & "\shrpubw.exe", Localizer.GetString(&H65D, "Create Shared Folder", New Object() {}), "", Localizer.GetString(&H65E, "Helps you share a computer folder so that it can be accessed" & ControlChars.CrLf & "by people on other computers in your network.", New Object() {}), False)
-    tools(19) = CreateTool(systemDirectory & "\fsmgmt.msc", Localizer.GetString(&H65F, "Shared Folders", New Object() {}), "", Localizer.GetString(&H660, "Displays shared folders, current sessions, and open files.", New Object() {}), False)
+    tools(10) = CreateTool(systemDirectory & "\fc.exe", Localizer.GetString(1633, "File Compare"), "/k fc.exe/?", "", True)
+    tools(11) = CreateTool(systemDirectory & "\makecab.exe", Localizer.GetString(1617, "Make Cab File"), "/k makecab.exe", "", True)
+    tools(12) = CreateTool(systemDirectory & "\cmd.exe", Localizer.GetString(1618, "Command Prompt"), "", "", True)
+    tools(13) = CreateTool(systemDirectory & "\iexpress.exe", Localizer.GetString(1619, "Create self-extracting package"), "", Localizer.GetString(1620, "Helps you create a self-extracting/self-installing package."), False)
+    tools(14) = CreateTool(systemDirectory & "\sdclt.exe", Localizer.GetString(1621, "Backup Status and Configuration"), "", Localizer.GetString(1622, "Configures backup and shows the status of the last backup."), False)
+    tools(15) = CreateTool(systemDirectory & "\rekeywiz.exe", Localizer.GetString(1623, "Encrypting File System"), "", Localizer.GetString(1624, "Encrypting File System (EFS) is a feature of Windows that allows you to store" & ControlChars.CrLf & "folders and files on your hard disk in an encrypted format."), False)
+    tools(16) = CreateTool(systemDirectory & "\mrt.exe", Localizer.GetString(1625, "Malicious Software Removal Tool"), "", Localizer.GetString(1626, "This tool scans for and automatically removes prevalent malicious software."), False)
+    tools(17) = CreateTool(systemDirectory & "\rstrui.exe", Localizer.GetString(1627, "System Restore"), "", Localizer.GetString(1628, "Restore system to a chosen restore point."), False)
+    tools(18) = CreateTool(systemDirectory & "\shrpubw.exe", Localizer.GetString(1629, "Create Shared Folder"), "", Localizer.GetString(1630, "Helps you share a computer folder so that it can be accessed" & ControlChars.CrLf & "by people on other computers in your network."), False)
+    tools(19) = CreateTool(systemDirectory & "\fsmgmt.msc", Localizer.GetString(1631, "Shared Folders"), "", Localizer.GetString(1632, "Displays shared folders, current sessions, and open files."), False)
     toolList = New List(Of ITool)(tools)
     RemoveMissingAndSort(toolList)
     Return toolList.ToArray()
