@@ -357,7 +357,7 @@ Public NotInheritable Class MainForm
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs)
         Activate()
-        Monitor2.Start()
+        AlertSoundMonitor.Start()
     End Sub
 
     Public Shared Sub RestoreWindow()

@@ -6,7 +6,7 @@ using System.Threading;
 /// Started once the main window has loaded: while a critical notice is on the board and the
 /// "Play Sound on Alert" option (AlertSoundTimeout) is on, sounds the alert every timeout seconds.
 /// </summary>
-public static class Monitor2
+public static class AlertSoundMonitor
 {
     private const string SoundKey = "AlertSoundTimeout";
     private static Timer timer;
