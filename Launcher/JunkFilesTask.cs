@@ -1,167 +1,138 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
 using HDDObserver.Implementation.CS;
 
-
-	public class JunkFilesTask : TaskBase
+public class JunkFilesTask : ScheduledTaskBase
+{
+	public override string GetName()
 	{
-		public override string GetTaskName()
-		{
-			return "JunkFilesTask";
-		}
-
-
-		public override double GetInterval()
-		{
-			return 600.0;
-		}
-
-
-		public override void Execute()
-		{
-			if (!AppSettings.GetBool("HddMOnJunkFilesAlert"))
-			{
-				return;
-			}
-			CheckForJunkData();
-		}
-
-		private static void CheckForJunkData()
-		{
-			try
-			{
-				foreach (DiskDrive obj in DiskDriveHelper.GetDrives())
-				{
-					// Per-drive clutter totals are zeroed first because both loops below add to
-					// them, not overwrite them.
-					obj.SetLastClutterSize(0L);
-				}
-
-				long maxDiskClutter = 0L;
-				string[] recycleBinFolders = FileLocator.GetRecycleBinFolders();
-
-				int num = 0;
-				while (num < recycleBinFolders.Length)
-				{
-					long num2 = JunkFilesTask.MeasureDirectory(new DirectoryInfo(recycleBinFolders[num]));
-					maxDiskClutter += num2;
-					// The drive is looked up by the path's first character, so a path must begin
-					// with its drive letter.
-					DiskDrive driveInfoForLogicalDrive2 = DiskDriveHelper.GetDriveInfoForLogicalDrive(recycleBinFolders[num][0]);
-					if (driveInfoForLogicalDrive2 != null)
-					{
-						driveInfoForLogicalDrive2.SetLastClutterSize(driveInfoForLogicalDrive2.GetLastClutterSize() + num2);
-					}
-					// The locator gives pairs of a path and its label: the paths stand at even
-					// indices.
-					num += 2;
-				}
-
-				string[] unknownFilesPaths = FileLocator.GetUnknownFilesPaths();
-
-				num = 0;
-				while (num < unknownFilesPaths.Length)
-				{
-					if (File.Exists(unknownFilesPaths[num]))
-					{
-						FileInfo fileInfo = new FileInfo(unknownFilesPaths[num]);
-						maxDiskClutter += fileInfo.Length;
-						DiskDrive driveInfoForLogicalDrive = DiskDriveHelper.GetDriveInfoForLogicalDrive(unknownFilesPaths[num][0]);
-						if (driveInfoForLogicalDrive != null)
-						{
-							driveInfoForLogicalDrive.SetLastClutterSize(driveInfoForLogicalDrive.GetLastClutterSize() + fileInfo.Length);
-						}
-						Thread.Sleep(0);
-					}
-					// Like the recycle-bin loop, this steps over each path's label.
-					num += 2;
-				}
-
-				// Bytes are converted to whole megabytes and rounded down before comparison, so
-				// 1,572,864 bytes counts as 1 MB.
-				maxDiskClutter /= 1048576L;
-				// The megabyte threshold is kept beside the on/off flag that Execute reads.
-				if (maxDiskClutter >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
-				{
-					SetAlert(maxDiskClutter);
-				}
-				else
-				{
-					// Clearing the alert when the total is below the threshold stops a stale
-					// warning from lingering.
-					AlertManager.Remove("LastDiskCleaningClutter");
-				}
-
-				ServiceHub.GetInstance().Send(new UiRequest(RequestKind.RefreshAlerts));
-			}
-			catch (Exception e_)
-			{
-				ErrorLogger.Error(e_);
-			}
-		}
-
-		/// <summary>
-		/// Sums file sizes recursively; an unreadable or missing directory contributes 0 and only
-		/// its own subtree is lost.
-		/// </summary>
-		public static long MeasureDirectory(DirectoryInfo di)
-		{
-			long result;
-			try
-			{
-				if (!di.Exists)
-				{
-					result = 0L;
-				}
-				else
-				{
-					long num = 0L;
-					FileInfo[] files = di.GetFiles();
-					for (int i = 0; i < files.Length; i++)
-					{
-						FileInfo fileInfo = files[i];
-						num += fileInfo.Length;
-						Thread.Sleep(0);
-					}
-					DirectoryInfo[] directories = di.GetDirectories();
-					for (int i = 0; i < directories.Length; i++)
-					{
-						DirectoryInfo directoryInfo = directories[i];
-						num += JunkFilesTask.MeasureDirectory(directoryInfo);
-					}
-					result = num;
-				}
-			}
-			catch (Exception e_)
-			{
-				ErrorLogger.Error(e_);
-				result = 0L;
-			}
-			return result;
-		}
-
-		private static void SetAlert(long junk)
-		{
-			AlertManager.Set(new Alert("LastDiskCleaningClutter", AlertSeverity.Alert, Localizator.SG.Get(1704, "Drives Cleaning", new object[0]), string.Format(Localizator.SG.Get(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), junk), Localizator.SG.Get(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
-		}
-
-
-		private static void OpenDiskCleaner()
-		{
-			WindowLauncher.OpenView(typeof(DiskCleanerForm), true, new string[0]);
-		}
-
-
-		public override bool IsEnabled()
-		{
-			return true;
-		}
-
-
-		public override bool IsVisible()
-		{
-			return true;
-		}
+		return "JunkFilesTask";
 	}
+
+	public override double GetInterval()
+	{
+		return 600.0;
+	}
+
+	/// <summary>
+	/// Runs every 600 s, but does nothing unless the junk-files alert is enabled.
+	/// </summary>
+	public override void Execute()
+	{
+		if (!AlertSettings.IsEnabled("HddMOnJunkFilesAlert"))
+		{
+			return;
+		}
+		JunkFilesTask.CheckJunkFiles();
+	}
+
+    /// <summary>
+    /// Recomputes junk sizes in full each run. Per-drive totals are reset first so that sizes do
+    /// not accumulate across runs.
+    /// </summary>
+    private static void CheckJunkFiles()
+    {
+        try
+        {
+            foreach (DiskDrive drive in DiskDriveRegistry.GetInstance().GetDrives())
+            {
+                drive.SetJunkSize(0L);
+            }
+            long total = 0L;
+            string[] folders = FolderPaths.GetJunkFolders();
+            // Only even-indexed entries are read. The first character of each path is used as the
+            // drive key.
+            for (int i = 0; i < folders.Length; i += 2)
+            {
+                long folderSize = JunkFilesTask.GetDirectorySize(new DirectoryInfo(folders[i]));
+                total += folderSize;
+                DiskDrive diskDrive = DiskDriveRegistry.GetInstance().GetDrive(folders[i][0]);
+                if (diskDrive != null)
+                    diskDrive.SetJunkSize(diskDrive.GetJunkSize() + folderSize);
+            }
+            string[] files = FolderPaths.GetJunkFiles();
+            for (int j = 0; j < files.Length; j += 2)
+            {
+                if (File.Exists(files[j]))
+                {
+                    FileInfo fileInfo = new FileInfo(files[j]);
+                    total += fileInfo.Length;
+                    DiskDrive fileDrive = DiskDriveRegistry.GetInstance().GetDrive(files[j][0]);
+                    if (fileDrive != null)
+                        fileDrive.SetJunkSize(fileDrive.GetJunkSize() + fileInfo.Length);
+                    // Sleep(0) yields the time slice between files so a long scan does not
+                    // monopolise the CPU.
+                    Thread.Sleep(0);
+                }
+            }
+            // Integer division truncates to whole MB. For example, 5767168 bytes gives 5.
+            total /= 1048576L;
+            // At or above the threshold the notice is added. Below it, any earlier notice is
+            // removed, so the board reflects the latest scan.
+            if (total >= AlertSettings.GetThreshold("HddMOnJunkFilesAlert"))
+            {
+                NoticeBoard.Add(new ActionNotice("LastDiskCleaningClutter", NoticeSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), new MethodInvoker(JunkFilesTask.OpenDiskCleaner)));
+            }
+            else
+            {
+                NoticeBoard.Remove("LastDiskCleaningClutter");
+            }
+            EventBus.Instance().Publish(new DriveDataSnapshot(EventKind.JunkFiles));
+        }
+        catch (Exception exception)
+        {
+            ErrorLogger.c(exception);
+        }
+    }
+
+    /// <summary>
+    /// Recursive total of file sizes in bytes. A missing or unreadable directory counts as 0, and a
+    /// failure in a subfolder drops only that subtree.
+    /// </summary>
+    public static long GetDirectorySize(DirectoryInfo directory)
+    {
+        try
+        {
+            if (!directory.Exists)
+            {
+                return 0L;
+            }
+            long size = 0L;
+            FileInfo[] files = directory.GetFiles();
+            foreach (FileInfo fileInfo in files)
+            {
+                size += fileInfo.Length;
+                Thread.Sleep(0);
+            }
+            DirectoryInfo[] directories = directory.GetDirectories();
+            foreach (DirectoryInfo subDirectory in directories)
+            {
+                size += JunkFilesTask.GetDirectorySize(subDirectory);
+            }
+            return size;
+        }
+        catch (Exception exception)
+        {
+            ErrorLogger.c(exception);
+            return 0L;
+        }
+    }
+
+    private static void OpenDiskCleaner()
+    {
+        MainForm.NotifyNodesOfType(typeof(DiskCleanerPage), true, new string[0]);
+    }
+
+    public override bool IsEnabled()
+    {
+        return true;
+    }
+
+    public override bool RunsInBackground()
+    {
+        return true;
+    }
+}
