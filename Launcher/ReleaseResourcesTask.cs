@@ -18,7 +18,7 @@ public class ReleaseResourcesTask : ITask
     public void Execute()
     {
         // Passing -1 for both sizes asks Windows to trim the working set of this process.
-        dm.SetProcessWorkingSetSize(Process.GetCurrentProcess().Handle, -1, -1);    
+        NativeMethods.SetProcessWorkingSetSize(Process.GetCurrentProcess().Handle, -1, -1);    
     }
 
     public bool IsEnabled()

@@ -161,7 +161,7 @@ BOOL CloseHandle(HANDLE handle)
 
 /* ---------------------------------------------------------------- kernel32: memory */
 
-/* ReleaseResourcesTask asks with -1, -1 to trim the working set as far as it goes (dm.cs declares
+/* ReleaseResourcesTask asks with -1, -1 to trim the working set as far as it goes (NativeMethods.cs declares
  * the sizes as int, so they come as int). Linux sets no working-set limits; what it can trim is
  * the C heap: malloc_trim hands its free pages back to the system. The trim is of this process,
  * the only one the program names. */
