@@ -6,7 +6,7 @@ using System.IO;
 /// </summary>
 public static class ActivityLog
 {
-    public static void a(string format, params object[] args)
+    public static void Write(string format, params object[] args)
     {
         try
         {

@@ -26,11 +26,11 @@ class Launcher
     [STAThread]
     static void Main(string[] args)
     {
-        ActivityLog.a("Program Start");
+        ActivityLog.Write("Program Start");
 
         ErrorLogger.d("Starting program...");
 
-        ActivityLog.a("Log message written");
+        ActivityLog.Write("Log message written");
 
         bool appCreated;
         bool startupCheck = true;
@@ -42,7 +42,7 @@ class Launcher
         {
             LockHolder cl = new LockHolder();
 
-            ActivityLog.a("Mutex initialized");
+            ActivityLog.Write("Mutex initialized");
 
             // Service install and uninstall switches run alone and exit before any UI, listener
             // thread or tasks start.
@@ -70,11 +70,11 @@ class Launcher
             try
             {
                 Application.EnableVisualStyles();
-                ActivityLog.a("Enabled visual styles");
+                ActivityLog.Write("Enabled visual styles");
                 SkinManager.EnableFormSkinsIfNotVista();
-                ActivityLog.a("Enabled skins");
+                ActivityLog.Write("Enabled skins");
                 Application.DoEvents();
-                ActivityLog.a("Done events");
+                ActivityLog.Write("Done events");
 
                 if (!Contains(args, "nocheck"))
                 {
@@ -106,19 +106,19 @@ class Launcher
                 }
 
                 DiskDriveRegistry.a();
-                ActivityLog.a("IPC client inited");
+                ActivityLog.Write("IPC client inited");
 
                 // The log directory must exist before tasks or logging write into it.
                 if (!Directory.Exists(LogPaths.s))
                     Directory.CreateDirectory(LogPaths.s);
-                ActivityLog.a("App data dir created");
+                ActivityLog.Write("App data dir created");
 
                 if (AppSettings.a("IsFirstTimeStarted", true))
                     OptionsPanel.SetAutorunEnabled(true);
-                ActivityLog.a("First time start checked");
+                ActivityLog.Write("First time start checked");
 
                 UnselectedItems.GetInstance(LogPaths.s);
-                ActivityLog.a("Registry faker list loaded");
+                ActivityLog.Write("Registry faker list loaded");
 
                 EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
                 LanguageService.Load();
@@ -126,37 +126,37 @@ class Launcher
                 // Must run before the tray icon is built, because the constructor reads hlChecker
                 // and hddActivityThread, which CreateTasks assigns.
                 CreateTasks();
-                ActivityLog.a("Task created");
+                ActivityLog.Write("Task created");
 
                 trayIcon = new TrayIconManager(hlChecker, hddActivityThread, Contains(args, "nohide"));
-                ActivityLog.a("Tray icon created");
+                ActivityLog.Write("Tray icon created");
                 LicensePage.RegisterClicked += (sender, e) => new cs().ShowDialog(MainForm.Instance);
 
                 TaskManager pf = new TaskManager();
-                ActivityLog.a("Task manager created");
+                ActivityLog.Write("Task manager created");
 
                 pf.AddErrorOccurred(new EventHandler<ExceptionEventArgs>(taskManager_ExceptionCatched));
 
                 pf.AddTasks(tasks);
 
-                ActivityLog.a("Waiting for lock...");
+                ActivityLog.Write("Waiting for lock...");
                 // Blocks until the listener thread releases the shared lock; tasks start only if
                 // the service reports ready, otherwise the program exits with no message loop.
                 lock (cl.lockObject)
                 {
-                    ActivityLog.a("Lock aquired");
+                    ActivityLog.Write("Lock aquired");
 
                     if (!ServiceManager.ServiceReady)
                     {
-                        ActivityLog.a("Service not running");
+                        ActivityLog.Write("Service not running");
                         return;
                     }
 
                     pf.Start2();
                 }
-                ActivityLog.a("Task manager started");
+                ActivityLog.Write("Task manager started");
 
-                ActivityLog.a("Splash closed");
+                ActivityLog.Write("Splash closed");
 
                 if (Contains(args, "nohide"))
                     trayIcon.ShowMainForm();
@@ -170,7 +170,7 @@ class Launcher
                     if (!AppSettings.a("HaveIcons", true))
                         trayIcon.CheckFirstTimeStart();
 
-                    ActivityLog.a("Main form shown");
+                    ActivityLog.Write("Main form shown");
                 }
 
                 if (Contains(args, "defrag"))
@@ -287,19 +287,19 @@ class Launcher
     private static void CreateTasks()
     {
         hlChecker = new HealthCheckTask();
-        ActivityLog.a("HL task created");
+        ActivityLog.Write("HL task created");
         ReleaseResourcesTask rrt = new ReleaseResourcesTask();
-        ActivityLog.a("ReleaseResource task created");
+        ActivityLog.Write("ReleaseResource task created");
         TrialCheckTask trialtask = new TrialCheckTask();
-        ActivityLog.a("Trial chack task created");
+        ActivityLog.Write("Trial chack task created");
         JunkFilesTask cif = new JunkFilesTask();
-        ActivityLog.a("JunkFiles task created");
+        ActivityLog.Write("JunkFiles task created");
         hddActivityThread = new HddActivityMonitor();
-        ActivityLog.a("HDDActivity task created");
+        ActivityLog.Write("HDDActivity task created");
         LogDeleterTask ld = new LogDeleterTask();
-        ActivityLog.a("LogDeleter task created");
+        ActivityLog.Write("LogDeleter task created");
         NewsCheckTask newstask = new NewsCheckTask();
-        ActivityLog.a("NewsCheck task created");
+        ActivityLog.Write("NewsCheck task created");
 
         // Order here is the order handed to the task manager.
         tasks = new ITask[] {

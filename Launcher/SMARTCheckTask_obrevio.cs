@@ -24,39 +24,39 @@ internal class ServiceManager
         {
             try
             {
-                ActivityLog.a("Thread ServiceManager.Manage started", new object[0]);
+                ActivityLog.Write("Thread ServiceManager.Manage started", new object[0]);
                 WindowsService service = new WindowsService("HDD Observer Service");
                 string startupType = service.a();
-                ActivityLog.a("Service startup type is {0}", new object[] { startupType });
+                ActivityLog.Write("Service startup type is {0}", new object[] { startupType });
                 // A disabled service cannot be started, so the startup type is switched to
                 // automatic first.
                 if (startupType == "Disabled")
                 {
-                    ActivityLog.a("Setting service status to Auto...", new object[0]);
+                    ActivityLog.Write("Setting service status to Auto...", new object[0]);
                     service.a("Automatic");
-                    ActivityLog.a("Service status set to Auto.", new object[0]);
+                    ActivityLog.Write("Service status set to Auto.", new object[0]);
                 }
                 ServiceControllerStatus status = service.Status;
-                ActivityLog.a("Service status is {0}", new object[] { status });
+                ActivityLog.Write("Service status is {0}", new object[] { status });
                 if (status != ServiceControllerStatus.Running)
                 {
                     // A service that is already starting is not started again; the code only waits
                     // for it.
                     if (status != ServiceControllerStatus.StartPending)
                     {
-                        ActivityLog.a("Starting service...", new object[0]);
+                        ActivityLog.Write("Starting service...", new object[0]);
                         service.Start();
-                        ActivityLog.a("Service started", new object[0]);
+                        ActivityLog.Write("Service started", new object[0]);
                     }
-                    ActivityLog.a("Waiting for service status...", new object[0]);
+                    ActivityLog.Write("Waiting for service status...", new object[0]);
                     // Waits up to three minutes; when time runs out, the exception is caught below
                     // and ServiceReady stays false.
                     service.WaitForStatus(ServiceControllerStatus.Running, new TimeSpan(0, 3, 0));
                     status = service.Status;
-                    ActivityLog.a("Service status is {0}", new object[] { status });
+                    ActivityLog.Write("Service status is {0}", new object[] { status });
                     if (status != ServiceControllerStatus.Running)
                     {
-                        ActivityLog.a("Failed to start service. Exiting...", new object[0]);
+                        ActivityLog.Write("Failed to start service. Exiting...", new object[0]);
                         // ServiceReady stays false on this path.
                         return;
                     }

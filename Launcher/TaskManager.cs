@@ -197,7 +197,7 @@ public class TaskManager
                 else
                 {
                     task.Execute();
-                    ActivityLog.a(string.Format("Task {0} executed", task.GetName()), new object[0]);
+                    ActivityLog.Write(string.Format("Task {0} executed", task.GetName()), new object[0]);
                 }
             }
             catch (Exception exc)
@@ -216,7 +216,7 @@ public class TaskManager
             try
             {
                 ((ITask)state).Execute();
-                ActivityLog.a(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
+                ActivityLog.Write(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
             }
             catch (Exception exc)
             {

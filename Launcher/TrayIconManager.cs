@@ -35,11 +35,11 @@ public class TrayIconManager
             this.activityMonitor.AddThresholdReached(trayIcon_DataUpdated);
             this.activityMonitor.AddActivityUpdated(trayIcon_DataUpdated2);
 
-            ActivityLog.a("Tray Icon stuff created");
+            ActivityLog.Write("Tray Icon stuff created");
 
             this.CreateMainForm();
 
-            ActivityLog.a("Main form crteated");
+            ActivityLog.Write("Main form crteated");
         }
 
         private void trayIcon_exit(object s, EventArgs e)
