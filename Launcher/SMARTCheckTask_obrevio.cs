@@ -26,14 +26,14 @@ internal class ServiceManager
             {
                 ActivityLog.Write("Thread ServiceManager.Manage started", new object[0]);
                 WindowsService service = new WindowsService("HDD Observer Service");
-                string startupType = service.a();
+                string startupType = service.GetStartType();
                 ActivityLog.Write("Service startup type is {0}", new object[] { startupType });
                 // A disabled service cannot be started, so the startup type is switched to
                 // automatic first.
                 if (startupType == "Disabled")
                 {
                     ActivityLog.Write("Setting service status to Auto...", new object[0]);
-                    service.a("Automatic");
+                    service.SetStartType("Automatic");
                     ActivityLog.Write("Service status set to Auto.", new object[0]);
                 }
                 ServiceControllerStatus status = service.Status;

@@ -3,7 +3,7 @@ using System.ServiceProcess;
 using Microsoft.Win32;
 
 /// <summary>
-/// A service's controller with its start type: a() reads and a(startType) writes the Start value
+/// A service's controller with its start type: GetStartType() reads and SetStartType(startType) writes the Start value
 /// under HKLM\SYSTEM\CurrentControlSet\Services\&lt;name&gt;, by ServiceStartMode's names
 /// ("Automatic", "Manual", "Disabled"…).
 /// </summary>
@@ -17,7 +17,7 @@ public class WindowsService : ServiceController
         keyPath = @"SYSTEM\CurrentControlSet\Services\" + name;
     }
 
-    public string a()
+    public string GetStartType()
     {
         using (RegistryKey key = OpenKey(false))
         {
@@ -25,7 +25,7 @@ public class WindowsService : ServiceController
         }
     }
 
-    public void a(string startType)
+    public void SetStartType(string startType)
     {
         using (RegistryKey key = OpenKey(true))
         {
