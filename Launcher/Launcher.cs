@@ -152,7 +152,7 @@ class Launcher
                         return;
                     }
 
-                    pf.Start2();
+                    pf.Start();
                 }
                 ActivityLog.Write("Task manager started");
 

@@ -32,11 +32,11 @@ public class TaskManager
     /// <summary>
     /// Startup tasks run synchronously on the calling thread before the loop thread starts.
     /// </summary>
-    public void Start2()
+    public void Start()
     {
         if (this.running)
         {
-            // A second Start2 while running is rejected rather than starting a second loop.
+            // A second Start while running is rejected rather than starting a second loop.
             throw new Exception("Task Manager is already running");
         }
         // A loop that Stop ended has yet to see it and stop its monitors: it ends before another starts.

@@ -69,7 +69,7 @@ public class StartTests
             CountingTask task = new CountingTask();
             TaskManager manager = new TaskManager();
             manager.AddTasks(new ITask[] { task });
-            manager.Start2();
+            manager.Start();
             Thread.Sleep(1500);
             Assert.True(task.Runs > 0);
 
@@ -89,10 +89,10 @@ public class StartTests
         TaskManager manager = new TaskManager();
         ThreadsTask task = new ThreadsTask { Manager = manager };
         manager.AddTasks(new ITask[] { task });
-        manager.Start2();
+        manager.Start();
         Thread.Sleep(700);
         manager.Stop();
-        manager.Start2();
+        manager.Start();
         lock (task.Threads) task.Threads.Clear();
         Thread.Sleep(1500);
         manager.Stop();
