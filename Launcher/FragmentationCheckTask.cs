@@ -40,7 +40,7 @@ public class FragmentationCheckTask : IRunnableTask
     /// Returns without doing anything when the fragmentation alert is off, when this task is
     /// already running, or when DefragManager.a().b() reports true.
     /// </summary>
-    public void Run2()
+    public void Execute()
     {
         if (!AlertSettings.IsEnabled("HddMOnFragmentationAlert"))
         {
@@ -103,7 +103,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     void ITask.Execute()
     {
-        this.Run2();
+        this.Execute();
     }
 
     private void OnAnalysisFinished(object sender, DiskEventArgs e)
@@ -199,7 +199,7 @@ public class FragmentationCheckTask : IRunnableTask
     }
 
     /// <summary>
-    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Run2.
+    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Execute.
     /// </summary>
     public void Run()
     {
