@@ -374,24 +374,24 @@ public class HealthCheckTask : ITask
         return null;
     }
 
-    public bool IsEnabled2()
+    public bool IsEnabled()
     {
         return true;
     }
 
     bool ITask.IsEnabled()
     {
-        return this.IsEnabled2();
+        return this.IsEnabled();
     }
 
-    public bool IsRunnable()
+    public bool RunsInBackground()
     {
         return true;
     }
 
     bool ITask.RunsInBackground()
     {
-        return this.IsRunnable();
+        return this.RunsInBackground();
     }
 
     /// <summary>
