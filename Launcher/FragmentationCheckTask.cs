@@ -55,7 +55,7 @@ public class FragmentationCheckTask : IRunnableTask
             return;
         }
         ErrorLogger.d("Starting fragmentation check...");
-        // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
+        // Set before any job is queued; only OnDefragFinished or Stop clears it, and the wait loop
         // below spins until one of them does.
         this.isRunning = true;
         DefragManager.a().a(new EventHandler(this.OnDefragFinished));
@@ -188,7 +188,7 @@ public class FragmentationCheckTask : IRunnableTask
         return this.IsEnabledByDefault();
     }
 
-    public bool IsStarted()
+    public bool CanStop()
     {
         return true;
     }
@@ -199,9 +199,10 @@ public class FragmentationCheckTask : IRunnableTask
     }
 
     /// <summary>
-    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Execute.
+    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Execute,
+    /// and stops the defragmentation.
     /// </summary>
-    public void Run()
+    public void Stop()
     {
         DiskDrive[] allDrives = DiskDriveRegistry.b().c();
         for (int i = 0; i < allDrives.Length; i++)
@@ -212,7 +213,7 @@ public class FragmentationCheckTask : IRunnableTask
         DefragManager.a().a(true);
     }
 
-    public bool IsDue()
+    public bool IsRunning()
     {
         return this.isRunning;
     }

@@ -1,9 +1,10 @@
 /// <summary>
-/// A task with its own due state, which the scheduler times against user idle time.
+/// A task with its own running state, which the scheduler times against user idle time and stops
+/// when the user comes back.
 /// </summary>
 interface IRunnableTask : ITask
     {
-    void Run();
-    bool IsDue();
-    bool IsStarted();
+    void Stop();
+    bool IsRunning();
+    bool CanStop();
     }

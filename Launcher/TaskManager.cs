@@ -140,20 +140,20 @@ public class TaskManager
                 if (runnable != null)
                 {
                     // A runnable task whose interval is no longer than the user's current idle
-                    // time runs through ExecuteTask, and only while it is not yet due.
+                    // time runs through ExecuteTask, and only while it is not yet running.
                     if (interval <= (double)idleSeconds)
                     {
-                        if (!runnable.IsDue())
+                        if (!runnable.IsRunning())
                         {
                             this.ExecuteTask(task);
                         }
                         continue;
                     }
-                    // When the user is active, a runnable task runs only once it is both started
-                    // and due.
-                    if (runnable.IsStarted() && runnable.IsDue())
+                    // When the user is active, a runnable task is stopped once it can stop and
+                    // is running.
+                    if (runnable.CanStop() && runnable.IsRunning())
                     {
-                        this.RunTask(runnable);
+                        this.StopTask(runnable);
                     }
                     continue;
                 }
@@ -170,11 +170,11 @@ public class TaskManager
         ErrorLogger.d("Current cycle: " + this.cycle);
     }
 
-    private void RunTask(IRunnableTask task)
+    private void StopTask(IRunnableTask task)
     {
         try
         {
-            task.Run();
+            task.Stop();
         }
         catch (Exception exc)
         {
