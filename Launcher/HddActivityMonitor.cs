@@ -10,27 +10,27 @@ using System.Runtime.CompilerServices;
 public class HddActivityMonitor : MonitorBase, ITask
 {
 	[MethodImpl(MethodImplOptions.Synchronized)]
-	public void AddActivityUpdated(EventHandler handler)
+	public void AddActivityHidden(EventHandler handler)
 	{
-		this.activityUpdated += handler;
+		this.activityHidden += handler;
 	}
 
 	[MethodImpl(MethodImplOptions.Synchronized)]
-	public void RemoveActivityUpdated(EventHandler handler)
+	public void RemoveActivityHidden(EventHandler handler)
 	{
-		this.activityUpdated -= handler;
+		this.activityHidden -= handler;
 	}
 
 	[MethodImpl(MethodImplOptions.Synchronized)]
-	public void AddThresholdReached(EventHandler handler)
+	public void AddActivityShown(EventHandler handler)
 	{
-		this.thresholdReached += handler;
+		this.activityShown += handler;
 	}
 
 	[MethodImpl(MethodImplOptions.Synchronized)]
-	public void RemoveThresholdReached(EventHandler handler)
+	public void RemoveActivityShown(EventHandler handler)
 	{
-		this.thresholdReached -= handler;
+		this.activityShown -= handler;
 	}
 
 	public string GetName()
@@ -85,10 +85,10 @@ public class HddActivityMonitor : MonitorBase, ITask
 		{
 			// When display is turned off, only subscribers are notified. No sample is taken, so
 			// the stored load keeps its last value.
-			this.activityUpdated?.Invoke(this, EventArgs.Empty);
+			this.activityHidden?.Invoke(this, EventArgs.Empty);
 			return;
 		}
-		this.thresholdReached?.Invoke(this, EventArgs.Empty);
+		this.activityShown?.Invoke(this, EventArgs.Empty);
 		// The counter reports idle time, so load is its complement. The scaling factor can push
 		// the value out of range, hence the clamp to 0–100 below.
 		float load = 100f - (this.diskStats ? this.ReadDiskStatsIdle() : this.counter.NextValue());
@@ -163,9 +163,9 @@ public class HddActivityMonitor : MonitorBase, ITask
 		return this.RunsInBackground();
 	}
 
-	public void OnActivityUpdated()
+	public void OnActivityHidden()
 	{
-		this.activityUpdated?.Invoke(this, EventArgs.Empty);
+		this.activityHidden?.Invoke(this, EventArgs.Empty);
 	}
 
 	public HddActivityMonitor()
@@ -174,9 +174,9 @@ public class HddActivityMonitor : MonitorBase, ITask
 
 	private PerformanceCounter counter;
 
-	private EventHandler activityUpdated;
+	private EventHandler activityHidden;
 
-	private EventHandler thresholdReached;
+	private EventHandler activityShown;
 
 	private float currentLoad;
 

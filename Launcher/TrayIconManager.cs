@@ -32,8 +32,8 @@ public class TrayIconManager
             this.noHide = noHide;
             // activityMonitor is used without a null check, so a monitor must always be passed in;
             // healthChecker may be null.
-            this.activityMonitor.AddThresholdReached(trayIcon_DataUpdated);
-            this.activityMonitor.AddActivityUpdated(trayIcon_DataUpdated2);
+            this.activityMonitor.AddActivityShown(activityMonitor_ActivityShown);
+            this.activityMonitor.AddActivityHidden(activityMonitor_ActivityHidden);
 
             ActivityLog.Write("Tray Icon stuff created");
 
@@ -57,9 +57,9 @@ public class TrayIconManager
                 MainForm.ToggleVisibility();
         }
 
-        private void trayIcon_DataUpdated2(object sender, EventArgs e)
+        private void activityMonitor_ActivityHidden(object sender, EventArgs e)
         {
-            // Activity updates reset the displayed load to zero.
+            // Hiding the activity resets the displayed load to zero.
             this.notifier.SetPercent(0);
             // Hidden on the main form's thread, where it was made: hidden from this one, Mono waits
             // for a message that only that thread reads, while that thread waits for Mono's lock.
@@ -67,11 +67,11 @@ public class TrayIconManager
                 this.mainForm.Invoke(new MethodInvoker(this.notifier.HideIcon));
         }
 
-        private void trayIcon_DataUpdated(object sender, EventArgs e)
+        private void activityMonitor_ActivityShown(object sender, EventArgs e)
         {
             this.notifier.SetPercent((int)this.activityMonitor.GetLoad());
 
-            // The context menu is created lazily, only the first time a threshold update finds
+            // The context menu is created lazily, only the first time an activity sample finds
             // none attached.
             // Made on the main form's thread: Mono hands a tray icon's mouse and tooltip messages
             // to the thread that made it, and this one runs no message loop.
