@@ -16,8 +16,8 @@ class Launcher
 {
     private static ITask[] tasks;
     private static TrayIconManager trayIcon;
-    private static HealthCheckTask hlChecker;
-    private static HddActivityMonitor hddActivityThread;
+    private static HealthCheckTask healthChecker;
+    private static HddActivityMonitor activityMonitor;
 
     /// <summary>
     /// Entry point. STA is required because the process hosts Windows Forms and the tray icon on
@@ -40,7 +40,7 @@ class Launcher
         // process made it, though the flow below goes on either way.
         using (System.Threading.Mutex mutex = new System.Threading.Mutex(true, string.Format("{0}.Mutex", "HDD Observer"), out appCreated))
         {
-            LockHolder cl = new LockHolder();
+            LockHolder lockHolder = new LockHolder();
 
             ActivityLog.Write("Mutex initialized");
 
@@ -59,9 +59,9 @@ class Launcher
 
             // The lock object must exist before the listener thread starts, since ListenForRemote
             // hands it to ServiceManager.Manage.
-            cl.lockObject = new object();
+            lockHolder.lockObject = new object();
 
-            thread = new Thread(new ThreadStart(cl.ListenForRemote));
+            thread = new Thread(new ThreadStart(lockHolder.ListenForRemote));
             thread.Start();
             // Yields the time slice so the listener thread can begin running before startup
             // continues.
@@ -95,8 +95,8 @@ class Launcher
                         return;
 
                     // Registered only on the path where the check above failed, so messages reach
-                    // the main form through umsg_OnMessage.
-                    RemoteExecuter.Changed += new EventHandler(umsg_OnMessage);
+                    // the main form through RemoteExecuter_Changed.
+                    RemoteExecuter.Changed += new EventHandler(RemoteExecuter_Changed);
 
                     try
                     {
@@ -123,26 +123,26 @@ class Launcher
                 EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
                 LanguageService.Load();
 
-                // Must run before the tray icon is built, because the constructor reads hlChecker
-                // and hddActivityThread, which CreateTasks assigns.
+                // Must run before the tray icon is built, because the constructor reads healthChecker
+                // and activityMonitor, which CreateTasks assigns.
                 CreateTasks();
                 ActivityLog.Write("Task created");
 
-                trayIcon = new TrayIconManager(hlChecker, hddActivityThread, Contains(args, "nohide"));
+                trayIcon = new TrayIconManager(healthChecker, activityMonitor, Contains(args, "nohide"));
                 ActivityLog.Write("Tray icon created");
                 LicensePage.RegisterClicked += (sender, e) => new cs().ShowDialog(MainForm.Instance);
 
-                TaskManager pf = new TaskManager();
+                TaskManager taskManager = new TaskManager();
                 ActivityLog.Write("Task manager created");
 
-                pf.AddErrorOccurred(new EventHandler<ExceptionEventArgs>(taskManager_ExceptionCatched));
+                taskManager.AddErrorOccurred(new EventHandler<ExceptionEventArgs>(taskManager_ErrorOccurred));
 
-                pf.AddTasks(tasks);
+                taskManager.AddTasks(tasks);
 
                 ActivityLog.Write("Waiting for lock...");
                 // Blocks until the listener thread releases the shared lock; tasks start only if
                 // the service reports ready, otherwise the program exits with no message loop.
-                lock (cl.lockObject)
+                lock (lockHolder.lockObject)
                 {
                     ActivityLog.Write("Lock aquired");
 
@@ -152,7 +152,7 @@ class Launcher
                         return;
                     }
 
-                    pf.Start();
+                    taskManager.Start();
                 }
                 ActivityLog.Write("Task manager started");
 
@@ -184,7 +184,7 @@ class Launcher
                 // called, after which tasks are stopped and resources released.
                 Application.Run();
 
-                pf.Stop();
+                taskManager.Stop();
                 UnselectedItems.a();
                 Application.DoEvents();
                 ErrorLogger.d("Stoped.");
@@ -204,19 +204,19 @@ class Launcher
     {
         try
         {
-            String[] ag = 
+            String[] installerArgs = 
             {
                 GetHDDObserverDaemonLocation()
             }
             ;
 
-            ManagedInstallerClass.InstallHelper(ag);
+            ManagedInstallerClass.InstallHelper(installerArgs);
 
-            ProcessStartInfo p = new ProcessStartInfo("net", "start \"HDD Observer Service\"");
-            p.CreateNoWindow = true;
-            p.UseShellExecute = false;
+            ProcessStartInfo startInfo = new ProcessStartInfo("net", "start \"HDD Observer Service\"");
+            startInfo.CreateNoWindow = true;
+            startInfo.UseShellExecute = false;
 
-            Process process = Process.Start(p);
+            Process process = Process.Start(startInfo);
             if (process != null)
             {
                 process.WaitForExit();
@@ -242,8 +242,8 @@ class Launcher
 
     private static string GetHDDObserverDaemonLocation()
     {
-        var a = System.Reflection.Assembly.GetExecutingAssembly().Location;
-        var path = Path.Combine(Path.GetDirectoryName(a), @"HDDObserver.Service.exe");
+        var assemblyPath = System.Reflection.Assembly.GetExecutingAssembly().Location;
+        var path = Path.Combine(Path.GetDirectoryName(assemblyPath), @"HDDObserver.Service.exe");
         return path;
     }
 
@@ -274,43 +274,43 @@ class Launcher
         return false;
     }
 
-    private static void taskManager_ExceptionCatched(object sender, ExceptionEventArgs e)
+    private static void taskManager_ErrorOccurred(object sender, ExceptionEventArgs e)
     {
         ErrorLogger.c(e.Error());
     }
 
-    private static void umsg_OnMessage(object sender, EventArgs e)
+    private static void RemoteExecuter_Changed(object sender, EventArgs e)
     {
         MainForm.RestoreWindow();
     }
 
     private static void CreateTasks()
     {
-        hlChecker = new HealthCheckTask();
+        healthChecker = new HealthCheckTask();
         ActivityLog.Write("HL task created");
-        ReleaseResourcesTask rrt = new ReleaseResourcesTask();
+        ReleaseResourcesTask releaseResourcesTask = new ReleaseResourcesTask();
         ActivityLog.Write("ReleaseResource task created");
-        TrialCheckTask trialtask = new TrialCheckTask();
+        TrialCheckTask trialCheckTask = new TrialCheckTask();
         ActivityLog.Write("Trial chack task created");
-        JunkFilesTask cif = new JunkFilesTask();
+        JunkFilesTask junkFilesTask = new JunkFilesTask();
         ActivityLog.Write("JunkFiles task created");
-        hddActivityThread = new HddActivityMonitor();
+        activityMonitor = new HddActivityMonitor();
         ActivityLog.Write("HDDActivity task created");
-        LogDeleterTask ld = new LogDeleterTask();
+        LogDeleterTask logDeleterTask = new LogDeleterTask();
         ActivityLog.Write("LogDeleter task created");
-        NewsCheckTask newstask = new NewsCheckTask();
+        NewsCheckTask newsCheckTask = new NewsCheckTask();
         ActivityLog.Write("NewsCheck task created");
 
         // Order here is the order handed to the task manager.
         tasks = new ITask[] {
-            hddActivityThread ,
-            hlChecker,
-            ld,
+            activityMonitor ,
+            healthChecker,
+            logDeleterTask,
             new FragmentationCheckTask(),
-            rrt,
-            cif,
-            trialtask,
-             newstask
+            releaseResourcesTask,
+            junkFilesTask,
+            trialCheckTask,
+             newsCheckTask
         };
     }
 
