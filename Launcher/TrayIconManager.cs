@@ -15,7 +15,7 @@ public class TrayIconManager
         private readonly bool noHide;
 
         
-        public TrayIconManager(HealthCheckTask hddLHChecker, HddActivityMonitor hddActivityThread, bool noHide)
+        public TrayIconManager(HealthCheckTask healthChecker, HddActivityMonitor activityMonitor, bool noHide)
         {
             // The notifier, its mouse handlers and the activity subscriptions must be set up
             // before the main form is built, since handlers can fire once the form exists.
@@ -24,11 +24,11 @@ public class TrayIconManager
             this.notifier = new TrayIcon(img);
             this.notifier.MouseMove += new MouseEventHandler(trayIcon_MouseMove);
 
-            this.healthChecker = hddLHChecker;
+            this.healthChecker = healthChecker;
             if (this.healthChecker != null)
-                this.healthChecker.AddUpdatedHandler(new EventHandler(hddc_ReportUpdated));
+                this.healthChecker.AddUpdatedHandler(new EventHandler(healthChecker_Updated));
 
-            this.activityMonitor = hddActivityThread;
+            this.activityMonitor = activityMonitor;
             this.noHide = noHide;
             // activityMonitor is used without a null check, so a monitor must always be passed in;
             // healthChecker may be null.
@@ -47,7 +47,7 @@ public class TrayIconManager
             this.notifier.HideIcon();
         }
 
-        private static void mainForm_SettingsChanged(object sender, ToggleEventArgs e)
+        private static void mainForm_StateChanged(object sender, ToggleEventArgs e)
         {
         }
 
@@ -148,7 +148,7 @@ public class TrayIconManager
             int y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - mainForm.Height) / 2;
             mainForm.Location = new Point(x, y);
 
-            MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_SettingsChanged);
+            MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_StateChanged);
             // The notifier is cleaned up when the application exits.
             Application.ApplicationExit += this.trayIcon_exit;
 
@@ -202,7 +202,7 @@ public class TrayIconManager
         }
 
 
-        private void hddc_ReportUpdated(object sender, EventArgs e)
+        private void healthChecker_Updated(object sender, EventArgs e)
         {
             if (this.mainForm != null)
             {
