@@ -127,7 +127,7 @@ public class HddActivityMonitor : MonitorBase, ITask
 			}
 		}
 		int now = Environment.TickCount;
-		float idle = 100f - (float)(busy - this.busyTime) * 100f / (float)Math.Max(1, now - this.sampleTime);
+		float idle = 100f - (busy - this.busyTime) * 100f / Math.Max(1, now - this.sampleTime);
 		this.busyTime = busy;
 		this.sampleTime = now;
 		return idle;

@@ -243,8 +243,7 @@ class Launcher
     private static string GetHDDObserverDaemonLocation()
     {
         var assemblyPath = System.Reflection.Assembly.GetExecutingAssembly().Location;
-        var path = Path.Combine(Path.GetDirectoryName(assemblyPath), @"HDDObserver.Service.exe");
-        return path;
+        return Path.Combine(Path.GetDirectoryName(assemblyPath), @"HDDObserver.Service.exe");
     }
 
     private static void UninstallService()

@@ -7,7 +7,7 @@ class LogDeleterTask : ITask
 
     public double GetInterval()
     {
-        return (double)86400;
+        return 86400;
     }
 
     /// <summary>

@@ -14,7 +14,7 @@ class NewsCheckTask : ITask
     public double GetInterval()
     {
         // The setting is in hours. The default of 3 gives 10800 seconds.
-        return (double)(3600 * AlertSettings.GetThreshold("NewsAndNewVersionCheck", 3));
+        return 3600 * AlertSettings.GetThreshold("NewsAndNewVersionCheck", 3);
     }
 
     public void Execute()

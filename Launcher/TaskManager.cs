@@ -141,7 +141,7 @@ public class TaskManager
                 {
                     // A runnable task whose interval is no longer than the user's current idle
                     // time runs through ExecuteTask, and only while it is not yet running.
-                    if (interval <= (double)idleSeconds)
+                    if (interval <= idleSeconds)
                     {
                         if (!runnable.IsRunning())
                         {

@@ -90,7 +90,7 @@ public class TrayIconManager
                 if (MeasurementTracker.SecondCounter > 0 || MeasurementTracker.ThirdCounter > 0)
                 {
                     TemperatureScale scale = (TemperatureScale)AppSettings.a("CurrentTempScale", 1);
-                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.ThirdCounter) + " " + TemperatureConverter.GetUnitSymbol(scale);
+                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.ThirdCounter) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
                     this.notifier.SetTrayText(string.Format(Localizer.a(1815, "Activity", new object[0]) + ": {3}%\r\n" +
                                             Localizer.a(629, "Perf", new object[0]) + ": {2}%\r\n" +
