@@ -7,9 +7,9 @@ public class ExceptionEventArgs : EventArgs
     {
         private Exception error;
 
-        public ExceptionEventArgs(Exception tException)
+        public ExceptionEventArgs(Exception exception)
         {
-            error = tException;
+            error = exception;
         }
 
         public Exception Error()
