@@ -32,60 +32,60 @@ using HDDObserver.Implementation.CS;
 		{
 			try
 			{
-				foreach (DiskDrive obj in DiskDriveHelper.GetDrives())
+				foreach (DiskDrive drive in DiskDriveHelper.GetDrives())
 				{
 					// Per-drive clutter totals are zeroed first because both loops below add to
 					// them, not overwrite them.
-					obj.SetLastClutterSize(0L);
+					drive.SetLastClutterSize(0L);
 				}
 
-				long maxDiskClutter = 0L;
+				long totalClutter = 0L;
 				string[] recycleBinFolders = FileLocator.GetRecycleBinFolders();
 
-				int num = 0;
-				while (num < recycleBinFolders.Length)
+				int i = 0;
+				while (i < recycleBinFolders.Length)
 				{
-					long num2 = JunkFilesTask.MeasureDirectory(new DirectoryInfo(recycleBinFolders[num]));
-					maxDiskClutter += num2;
+					long folderSize = JunkFilesTask.MeasureDirectory(new DirectoryInfo(recycleBinFolders[i]));
+					totalClutter += folderSize;
 					// The drive is looked up by the path's first character, so a path must begin
 					// with its drive letter.
-					DiskDrive driveInfoForLogicalDrive2 = DiskDriveHelper.GetDriveInfoForLogicalDrive(recycleBinFolders[num][0]);
-					if (driveInfoForLogicalDrive2 != null)
+					DiskDrive folderDrive = DiskDriveHelper.GetDriveInfoForLogicalDrive(recycleBinFolders[i][0]);
+					if (folderDrive != null)
 					{
-						driveInfoForLogicalDrive2.SetLastClutterSize(driveInfoForLogicalDrive2.GetLastClutterSize() + num2);
+						folderDrive.SetLastClutterSize(folderDrive.GetLastClutterSize() + folderSize);
 					}
 					// The locator gives pairs of a path and its label: the paths stand at even
 					// indices.
-					num += 2;
+					i += 2;
 				}
 
 				string[] unknownFilesPaths = FileLocator.GetUnknownFilesPaths();
 
-				num = 0;
-				while (num < unknownFilesPaths.Length)
+				i = 0;
+				while (i < unknownFilesPaths.Length)
 				{
-					if (File.Exists(unknownFilesPaths[num]))
+					if (File.Exists(unknownFilesPaths[i]))
 					{
-						FileInfo fileInfo = new FileInfo(unknownFilesPaths[num]);
-						maxDiskClutter += fileInfo.Length;
-						DiskDrive driveInfoForLogicalDrive = DiskDriveHelper.GetDriveInfoForLogicalDrive(unknownFilesPaths[num][0]);
-						if (driveInfoForLogicalDrive != null)
+						FileInfo fileInfo = new FileInfo(unknownFilesPaths[i]);
+						totalClutter += fileInfo.Length;
+						DiskDrive fileDrive = DiskDriveHelper.GetDriveInfoForLogicalDrive(unknownFilesPaths[i][0]);
+						if (fileDrive != null)
 						{
-							driveInfoForLogicalDrive.SetLastClutterSize(driveInfoForLogicalDrive.GetLastClutterSize() + fileInfo.Length);
+							fileDrive.SetLastClutterSize(fileDrive.GetLastClutterSize() + fileInfo.Length);
 						}
 						Thread.Sleep(0);
 					}
 					// Like the recycle-bin loop, this steps over each path's label.
-					num += 2;
+					i += 2;
 				}
 
 				// Bytes are converted to whole megabytes and rounded down before comparison, so
 				// 1,572,864 bytes counts as 1 MB.
-				maxDiskClutter /= 1048576L;
+				totalClutter /= 1048576L;
 				// The megabyte threshold is kept beside the on/off flag that Execute reads.
-				if (maxDiskClutter >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
+				if (totalClutter >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
 				{
-					SetAlert(maxDiskClutter);
+					SetAlert(totalClutter);
 				}
 				else
 				{
@@ -96,9 +96,9 @@ using HDDObserver.Implementation.CS;
 
 				ServiceHub.GetInstance().Send(new UiRequest(RequestKind.RefreshAlerts));
 			}
-			catch (Exception e_)
+			catch (Exception exception)
 			{
-				ErrorLogger.Error(e_);
+				ErrorLogger.Error(exception);
 			}
 		}
 
@@ -106,37 +106,37 @@ using HDDObserver.Implementation.CS;
 		/// Sums file sizes recursively; an unreadable or missing directory contributes 0 and only
 		/// its own subtree is lost.
 		/// </summary>
-		public static long MeasureDirectory(DirectoryInfo di)
+		public static long MeasureDirectory(DirectoryInfo directory)
 		{
 			long result;
 			try
 			{
-				if (!di.Exists)
+				if (!directory.Exists)
 				{
 					result = 0L;
 				}
 				else
 				{
-					long num = 0L;
-					FileInfo[] files = di.GetFiles();
+					long size = 0L;
+					FileInfo[] files = directory.GetFiles();
 					for (int i = 0; i < files.Length; i++)
 					{
 						FileInfo fileInfo = files[i];
-						num += fileInfo.Length;
+						size += fileInfo.Length;
 						Thread.Sleep(0);
 					}
-					DirectoryInfo[] directories = di.GetDirectories();
+					DirectoryInfo[] directories = directory.GetDirectories();
 					for (int i = 0; i < directories.Length; i++)
 					{
-						DirectoryInfo directoryInfo = directories[i];
-						num += JunkFilesTask.MeasureDirectory(directoryInfo);
+						DirectoryInfo subDirectory = directories[i];
+						size += JunkFilesTask.MeasureDirectory(subDirectory);
 					}
-					result = num;
+					result = size;
 				}
 			}
-			catch (Exception e_)
+			catch (Exception exception)
 			{
-				ErrorLogger.Error(e_);
+				ErrorLogger.Error(exception);
 				result = 0L;
 			}
 			return result;
