@@ -28,19 +28,19 @@ public class JunkFilesTask : ScheduledTask
             return;
         }
 
-        AlertMessages();
+        CheckJunkFiles();
     }
 
-    private static void AlertMessages()
+    private static void CheckJunkFiles()
     {
         try
         {
-            DiskDrive[] dsks = DiskDriveRegistry.GetInstance().GetList();
-            foreach (DiskDrive dsk in dsks)
+            DiskDrive[] drives = DiskDriveRegistry.GetInstance().GetList();
+            foreach (DiskDrive drive in drives)
             {
                 // Every drive's junk total starts at zero on each run, so the sums below describe
                 // only this run and a drive with no junk paths ends at zero.
-                dsk.SetSpaceOccupiedByJunk(0);
+                drive.SetSpaceOccupiedByJunk(0);
             }
 
             long totalTemp = 0;
@@ -55,8 +55,8 @@ public class JunkFilesTask : ScheduledTask
 
                 // The drive is looked up by the first character of the path, which is taken as the
                 // drive letter.
-                DiskDrive dsk = DiskDriveRegistry.GetInstance().GetDrive(junkDirs[i][0]);
-                dsk.SetSpaceOccupiedByJunk(dsk.GetSpaceOccupiedByJunk() + thisSize);
+                DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(junkDirs[i][0]);
+                drive.SetSpaceOccupiedByJunk(drive.GetSpaceOccupiedByJunk() + thisSize);
             }
 
             string[] junkFiles = PathProvider.FindFiles();
@@ -68,11 +68,11 @@ public class JunkFilesTask : ScheduledTask
                     continue;
                 }
 
-                FileInfo fInfo = new FileInfo(junkFiles[i]);
-                totalTemp += fInfo.Length;
+                FileInfo fileInfo = new FileInfo(junkFiles[i]);
+                totalTemp += fileInfo.Length;
 
-                DiskDrive dsk = DiskDriveRegistry.GetInstance().GetDrive(junkFiles[i][0]);
-                dsk.SetSpaceOccupiedByJunk(dsk.GetSpaceOccupiedByJunk() + fInfo.Length);
+                DiskDrive drive = DiskDriveRegistry.GetInstance().GetDrive(junkFiles[i][0]);
+                drive.SetSpaceOccupiedByJunk(drive.GetSpaceOccupiedByJunk() + fileInfo.Length);
 
                 System.Threading.Thread.Sleep(0);
             }
@@ -82,7 +82,7 @@ public class JunkFilesTask : ScheduledTask
             // The MB threshold is kept beside the setting that enables the task in Execute.
             if (totalTemp >= AppSettings.GetLong("HddMOnJunkFilesAlertThreshold"))
             {
-                AlertManager.Add(new Alert("LastDiskCleaningClutter", AlertSeverity.Recommendation, Localization.GetText(1704, "Drives Cleaning", new object[0]), string.Format(Localization.GetText(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), totalTemp), Localization.GetText(1706, "Start 'Disk Cleaner'", new object[0]), lnkPatchUsageChecker_LinkClicked));
+                AlertManager.Add(new Alert("LastDiskCleaningClutter", AlertSeverity.Recommendation, Localization.GetText(1704, "Drives Cleaning", new object[0]), string.Format(Localization.GetText(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), totalTemp), Localization.GetText(1706, "Start 'Disk Cleaner'", new object[0]), OpenDiskCleaner));
             }
             else
             {
@@ -99,42 +99,42 @@ public class JunkFilesTask : ScheduledTask
         }
     }
 
-    public static long GetDirectorySize(DirectoryInfo d)
+    public static long GetDirectorySize(DirectoryInfo directory)
     {
-        long Size;
+        long size;
 
         try
         {
-            if (d.Exists == false)
+            if (directory.Exists == false)
             {
                 return 0;
             }
 
-            Size = 0;
+            size = 0;
             // Add file sizes.
-            FileInfo[] fis = d.GetFiles();
-            foreach (FileInfo fi in fis)
+            FileInfo[] files = directory.GetFiles();
+            foreach (FileInfo file in files)
             {
-                Size += fi.Length;
+                size += file.Length;
                 System.Threading.Thread.Sleep(0);
             }
             // Add subdirectory sizes.
-            DirectoryInfo[] dis = d.GetDirectories();
-            foreach (DirectoryInfo di in dis)
+            DirectoryInfo[] directories = directory.GetDirectories();
+            foreach (DirectoryInfo subDirectory in directories)
             {
-                Size += GetDirectorySize(di);
+                size += GetDirectorySize(subDirectory);
             }
         }
         catch (Exception ex)
         {
             ErrorLogger.ReportException(ex);
-            Size = 0;
+            size = 0;
         }
 
-        return (Size);
+        return (size);
     }
 
-    private static void lnkPatchUsageChecker_LinkClicked()
+    private static void OpenDiskCleaner()
     {
         UiLauncher.ActivateForm(typeof(DiskCleanerTool), true, new string[0]);
     }
