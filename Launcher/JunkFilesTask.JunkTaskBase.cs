@@ -37,31 +37,31 @@ public class JunkFilesTask : JunkTaskBase
                     // and are not added to the previous one.
                     usage.a(0L);
                 }
-                long num = 0L;
-                string[] array = JunkPathSource.b();
+                long total = 0L;
+                string[] folders = JunkPathSource.b();
                 int i = 0;
-                while (i < array.Length)
+                while (i < folders.Length)
                 {
-                    long num2 = JunkFilesTask.ComputeDirectorySize(new DirectoryInfo(array[i]));
-                    num += num2;
+                    long folderSize = JunkFilesTask.ComputeDirectorySize(new DirectoryInfo(folders[i]));
+                    total += folderSize;
                     // The first character of the path picks the drive whose tally receives this
                     // size, so a drive-letter path is expected.
-                    DriveUsage d = DriveUsage.a(array[i][0]);
-                    d.a(d.l() + num2);
+                    DriveUsage folderUsage = DriveUsage.a(folders[i][0]);
+                    folderUsage.a(folderUsage.l() + folderSize);
                     // Only every other entry is measured, so each path is followed by one entry
                     // that is never read here.
                     i += 2;
                 }
-                string[] array2 = JunkPathSource.a();
+                string[] files = JunkPathSource.a();
                 int j = 0;
-                while (j < array2.Length)
+                while (j < files.Length)
                 {
-                    if (File.Exists(array2[j]))
+                    if (File.Exists(files[j]))
                     {
-                        FileInfo fileInfo = new FileInfo(array2[j]);
-                        num += fileInfo.Length;
-                        DriveUsage d2 = DriveUsage.a(array2[j][0]);
-                        d2.a(d2.l() + fileInfo.Length);
+                        FileInfo fileInfo = new FileInfo(files[j]);
+                        total += fileInfo.Length;
+                        DriveUsage fileUsage = DriveUsage.a(files[j][0]);
+                        fileUsage.a(fileUsage.l() + fileInfo.Length);
                         // Sleep(0) yields the rest of the time slice so a long scan does not hold
                         // the CPU.
                         Thread.Sleep(0);
@@ -70,12 +70,12 @@ public class JunkFilesTask : JunkTaskBase
                 }
                 // Integer division truncates to whole megabytes before the comparison, so
                 // 1,572,864 bytes counts as 1 MB.
-                num /= 1048576L;
-                if (num >= AlertSettings.a("HddMOnJunkFilesAlert"))
+                total /= 1048576L;
+                if (total >= AlertSettings.a("HddMOnJunkFilesAlert"))
                 {
                     // The fixed key lets the clearing call below remove this same warning once the
                     // clutter drops under the threshold.
-                    NotificationCenter.a(new AlertNotification("LastDiskCleaningClutter", AlertSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), num), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), () => ComponentRegistry.a(typeof(ClutterAlertHandler), true)));
+                    NotificationCenter.a(new AlertNotification("LastDiskCleaningClutter", AlertSeverity.Warning, Localizer.a(1704, "Drives Cleaning", new object[0]), string.Format(Localizer.a(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner.", new object[0]), total), Localizer.a(1706, "Start 'Disk Cleaner'", new object[0]), () => ComponentRegistry.a(typeof(ClutterAlertHandler), true)));
                     EventHub.a().a(new TaskCompletedEvent(TaskState.Completed));
                     return;
                 }
@@ -94,7 +94,7 @@ public class JunkFilesTask : JunkTaskBase
         long result;
         checked
         {
-            long num;
+            long size;
             if (!directoryInfo.Exists)
             {
                 result = 0L;
@@ -103,19 +103,19 @@ public class JunkFilesTask : JunkTaskBase
             {
                 try
                 {
-                    num = 0L;
+                    size = 0L;
                     FileInfo[] files = directoryInfo.GetFiles();
                     foreach (FileInfo fileInfo in files)
                     {
-                        num += fileInfo.Length;
+                        size += fileInfo.Length;
                         Thread.Sleep(0);
                     }
                     DirectoryInfo[] directories = directoryInfo.GetDirectories();
-                    foreach (DirectoryInfo directoryInfo2 in directories)
+                    foreach (DirectoryInfo subDirectory in directories)
                     {
-                        num += JunkFilesTask.ComputeDirectorySize(directoryInfo2);
+                        size += JunkFilesTask.ComputeDirectorySize(subDirectory);
                     }
-                    result = num;
+                    result = size;
                 }
                 catch (Exception ex)
                 {
