@@ -27,48 +27,47 @@ public class JunkFilesCleanupTask : MaintenanceTask
 	{
 		try
 		{
-			long num = 0L;
-			DiskDrive[] array = DiskDriveManager.GetInstance().GetDrives();
-			DiskDrive[] array2 = array;
-			for (int i = 0; i < array2.Length; i++)
+			long total = 0L;
+			DiskDrive[] drives = DiskDriveManager.GetInstance().GetDrives();
+			for (int i = 0; i < drives.Length; i++)
 			{
-				DiskDrive diskDrive = array2[i];
+				DiskDrive drive = drives[i];
 				// Per-drive junk sizes are zeroed first so this pass adds to zero rather than to
 				// the previous run's totals.
-				diskDrive.SetJunkSize(0L);
+				drive.SetJunkSize(0L);
 			}
-			string[] array3 = JunkPaths.GetDirectories();
+			string[] folders = JunkPaths.GetDirectories();
 			// Only every second entry is read as a path, stepping by two, so the entry after each
 			// one is never used here.
-			for (int j = 0; j < array3.Length; j += 2)
+			for (int j = 0; j < folders.Length; j += 2)
 			{
-				long num2 = JunkFilesCleanupTask.GetDirectorySize(new DirectoryInfo(array3[j]));
-				num += num2;
+				long folderSize = JunkFilesCleanupTask.GetDirectorySize(new DirectoryInfo(folders[j]));
+				total += folderSize;
 				// The first character of the path picks the drive, so each entry is expected to
 				// begin with a drive letter.
-				DiskDrive diskDrive2 = DiskDriveManager.GetInstance().GetDrive(array3[j][0]);
-				diskDrive2.SetJunkSize(diskDrive2.GetJunkSize() + num2);
+				DiskDrive folderDrive = DiskDriveManager.GetInstance().GetDrive(folders[j][0]);
+				folderDrive.SetJunkSize(folderDrive.GetJunkSize() + folderSize);
 			}
-			string[] array4 = JunkPaths.GetFiles();
-			for (int k = 0; k < array4.Length; k += 2)
+			string[] files = JunkPaths.GetFiles();
+			for (int k = 0; k < files.Length; k += 2)
 			{
-				if (File.Exists(array4[k]))
+				if (File.Exists(files[k]))
 				{
-					FileInfo fileInfo = new FileInfo(array4[k]);
-					num += fileInfo.Length;
-					DiskDrive diskDrive3 = DiskDriveManager.GetInstance().GetDrive(array4[k][0]);
-					diskDrive3.SetJunkSize(diskDrive3.GetJunkSize() + fileInfo.Length);
+					FileInfo fileInfo = new FileInfo(files[k]);
+					total += fileInfo.Length;
+					DiskDrive fileDrive = DiskDriveManager.GetInstance().GetDrive(files[k][0]);
+					fileDrive.SetJunkSize(fileDrive.GetJunkSize() + fileInfo.Length);
 					// Yielding after each file keeps the scan from monopolising the processor.
 					System.Threading.Thread.Sleep(0);
 				}
 			}
 			// Bytes become whole megabytes by dividing and truncating, so 5,767,168 bytes gives 5
 			// MB before the threshold check.
-			num /= 1048576L;
+			total /= 1048576L;
 			// The megabyte threshold is kept beside the setting that switches the task on.
-			if (num >= ConfigStore.GetLong("HddMOnJunkFilesAlertThreshold"))
+			if (total >= ConfigStore.GetLong("HddMOnJunkFilesAlertThreshold"))
 			{
-				AlertManager.Show(new Alert("LastDiskCleaningClutter", AlertLevel.Warning, Localizer.Translate(1704, "Drives Cleaning"), string.Format(Localizer.Translate(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner."), num), Localizer.Translate(1706, "Start 'Disk Cleaner'"), new MethodInvoker(JunkFilesCleanupTask.OpenDiskCleaner)));
+				AlertManager.Show(new Alert("LastDiskCleaningClutter", AlertLevel.Warning, Localizer.Translate(1704, "Drives Cleaning"), string.Format(Localizer.Translate(1705, "There is at least {0} MB of clutter on your system. A drive clean is strongly recommended using Disk Cleaner."), total), Localizer.Translate(1706, "Start 'Disk Cleaner'"), new MethodInvoker(JunkFilesCleanupTask.OpenDiskCleaner)));
 			}
 			else
 			{
@@ -82,35 +81,33 @@ public class JunkFilesCleanupTask : MaintenanceTask
 		}
 	}
 
-	public static long GetDirectorySize(DirectoryInfo A_0)
+	public static long GetDirectorySize(DirectoryInfo directory)
 	{
-		long num;
+		long size;
 		long result;
 		try
 		{
-			if (!A_0.Exists)
+			if (!directory.Exists)
 			{
 				result = 0L;
 			}
 			else
 			{
-				num = 0L;
-				FileInfo[] files = A_0.GetFiles();
-				FileInfo[] array = files;
-				for (int i = 0; i < array.Length; i++)
+				size = 0L;
+				FileInfo[] files = directory.GetFiles();
+				for (int i = 0; i < files.Length; i++)
 				{
-					FileInfo file = array[i];
-					num += file.Length;
+					FileInfo file = files[i];
+					size += file.Length;
 					System.Threading.Thread.Sleep(0);
 				}
-				DirectoryInfo[] directories = A_0.GetDirectories();
-				DirectoryInfo[] array2 = directories;
-				for (int j = 0; j < array2.Length; j++)
+				DirectoryInfo[] directories = directory.GetDirectories();
+				for (int j = 0; j < directories.Length; j++)
 				{
-					DirectoryInfo A_1 = array2[j];
-					num += JunkFilesCleanupTask.GetDirectorySize(A_1);
+					DirectoryInfo subDirectory = directories[j];
+					size += JunkFilesCleanupTask.GetDirectorySize(subDirectory);
 				}
-				result = num;
+				result = size;
 			}
 		}
 		catch (Exception ex)
