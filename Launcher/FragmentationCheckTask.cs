@@ -40,7 +40,7 @@ public class FragmentationCheckTask : IRunnableTask
     /// Returns without doing anything when the fragmentation alert is off, when this task is
     /// already running, or when DefragManager.Instance().IsBusy() reports true.
     /// </summary>
-    public void Run2()
+    public void Execute()
     {
         if (!AlertSettings.IsEnabled("HddMOnFragmentationAlert"))
         {
@@ -55,7 +55,7 @@ public class FragmentationCheckTask : IRunnableTask
             return;
         }
         ErrorLogger.LogInfo("Starting fragmentation check...");
-        // Set before any job is queued; only OnDefragFinished or Run clears it, and the wait loop
+        // Set before any job is queued; only OnDefragFinished or Stop clears it, and the wait loop
         // below spins until one of them does.
         this.isRunning = true;
         DefragManager.Instance().AddFinished(new EventHandler(this.OnDefragFinished));
@@ -103,7 +103,7 @@ public class FragmentationCheckTask : IRunnableTask
 
     void ITask.Execute()
     {
-        this.Run2();
+        this.Execute();
     }
 
     private void OnAnalysisFinished(object sender, DiskEventArgs e)
@@ -188,7 +188,7 @@ public class FragmentationCheckTask : IRunnableTask
         return this.IsEnabledByDefault();
     }
 
-    public bool IsStarted()
+    public bool CanStop()
     {
         return true;
     }
@@ -199,9 +199,10 @@ public class FragmentationCheckTask : IRunnableTask
     }
 
     /// <summary>
-    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Run2.
+    /// Resets every drive's state flag and the running flag, which also ends the wait loop in Execute,
+    /// and stops the defragmentation.
     /// </summary>
-    public void Run()
+    public void Stop()
     {
         DiskDrive[] allDrives = DiskDriveRegistry.GetInstance().GetDrives();
         for (int i = 0; i < allDrives.Length; i++)
@@ -212,7 +213,7 @@ public class FragmentationCheckTask : IRunnableTask
         DefragManager.Instance().Stop(true);
     }
 
-    public bool IsDue()
+    public bool IsRunning()
     {
         return this.isRunning;
     }

@@ -16,8 +16,8 @@ class Launcher
 {
     private static ITask[] tasks;
     private static TrayIconManager trayIcon;
-    private static HealthCheckTask hlChecker;
-    private static HddActivityMonitor hddActivityThread;
+    private static HealthCheckTask healthChecker;
+    private static HddActivityMonitor activityMonitor;
 
     /// <summary>
     /// Entry point. STA is required because the process hosts Windows Forms and the tray icon on
@@ -26,11 +26,11 @@ class Launcher
     [STAThread]
     static void Main(string[] args)
     {
-        ActivityLog.a("Program Start");
+        ActivityLog.Write("Program Start");
 
         ErrorLogger.LogInfo("Starting program...");
 
-        ActivityLog.a("Log message written");
+        ActivityLog.Write("Log message written");
 
         bool appCreated;
         bool startupCheck = true;
@@ -40,9 +40,9 @@ class Launcher
         // process made it, though the flow below goes on either way.
         using (System.Threading.Mutex mutex = new System.Threading.Mutex(true, string.Format("{0}.Mutex", "HDD Observer"), out appCreated))
         {
-            LockHolder cl = new LockHolder();
+            LockHolder lockHolder = new LockHolder();
 
-            ActivityLog.a("Mutex initialized");
+            ActivityLog.Write("Mutex initialized");
 
             // Service install and uninstall switches run alone and exit before any UI, listener
             // thread or tasks start.
@@ -59,9 +59,9 @@ class Launcher
 
             // The lock object must exist before the listener thread starts, since ListenForRemote
             // hands it to ServiceManager.Manage.
-            cl.lockObject = new object();
+            lockHolder.lockObject = new object();
 
-            thread = new Thread(new ThreadStart(cl.ListenForRemote));
+            thread = new Thread(new ThreadStart(lockHolder.ListenForRemote));
             thread.Start();
             // Yields the time slice so the listener thread can begin running before startup
             // continues.
@@ -70,11 +70,11 @@ class Launcher
             try
             {
                 Application.EnableVisualStyles();
-                ActivityLog.a("Enabled visual styles");
+                ActivityLog.Write("Enabled visual styles");
                 SkinManager.EnableFormSkinsIfNotVista();
-                ActivityLog.a("Enabled skins");
+                ActivityLog.Write("Enabled skins");
                 Application.DoEvents();
-                ActivityLog.a("Done events");
+                ActivityLog.Write("Done events");
 
                 if (!Contains(args, "nocheck"))
                 {
@@ -95,8 +95,8 @@ class Launcher
                         return;
 
                     // Registered only on the path where the check above failed, so messages reach
-                    // the main form through umsg_OnMessage.
-                    RemoteExecuter.Changed += new EventHandler(umsg_OnMessage);
+                    // the main form through RemoteExecuter_Changed.
+                    RemoteExecuter.Changed += new EventHandler(RemoteExecuter_Changed);
 
                     try
                     {
@@ -106,57 +106,57 @@ class Launcher
                 }
 
                 DiskDriveRegistry.Connect();
-                ActivityLog.a("IPC client inited");
+                ActivityLog.Write("IPC client inited");
 
                 // The log directory must exist before tasks or logging write into it.
                 if (!Directory.Exists(LogPaths.DataFolder))
                     Directory.CreateDirectory(LogPaths.DataFolder);
-                ActivityLog.a("App data dir created");
+                ActivityLog.Write("App data dir created");
 
                 if (AppSettings.GetValue("IsFirstTimeStarted", true))
                     OptionsPanel.SetAutorunEnabled(true);
-                ActivityLog.a("First time start checked");
+                ActivityLog.Write("First time start checked");
 
                 UnselectedItems.GetInstance(LogPaths.DataFolder);
-                ActivityLog.a("Registry faker list loaded");
+                ActivityLog.Write("Registry faker list loaded");
 
                 EmbeddedResources.Initialize(typeof(MainForm).Assembly, "HDDObserver", "HDDObserver");
                 LanguageService.Load();
 
-                // Must run before the tray icon is built, because the constructor reads hlChecker
-                // and hddActivityThread, which CreateTasks assigns.
+                // Must run before the tray icon is built, because the constructor reads healthChecker
+                // and activityMonitor, which CreateTasks assigns.
                 CreateTasks();
-                ActivityLog.a("Task created");
+                ActivityLog.Write("Task created");
 
-                trayIcon = new TrayIconManager(hlChecker, hddActivityThread, Contains(args, "nohide"));
-                ActivityLog.a("Tray icon created");
+                trayIcon = new TrayIconManager(healthChecker, activityMonitor, Contains(args, "nohide"));
+                ActivityLog.Write("Tray icon created");
                 LicensePage.RegisterClicked += (sender, e) => new cs().ShowDialog(MainForm.Instance);
 
-                TaskManager pf = new TaskManager();
-                ActivityLog.a("Task manager created");
+                TaskManager taskManager = new TaskManager();
+                ActivityLog.Write("Task manager created");
 
-                pf.AddErrorOccurred(new EventHandler<ExceptionEventArgs>(taskManager_ExceptionCatched));
+                taskManager.AddErrorOccurred(new EventHandler<ExceptionEventArgs>(taskManager_ErrorOccurred));
 
-                pf.AddTasks(tasks);
+                taskManager.AddTasks(tasks);
 
-                ActivityLog.a("Waiting for lock...");
+                ActivityLog.Write("Waiting for lock...");
                 // Blocks until the listener thread releases the shared lock; tasks start only if
                 // the service reports ready, otherwise the program exits with no message loop.
-                lock (cl.lockObject)
+                lock (lockHolder.lockObject)
                 {
-                    ActivityLog.a("Lock aquired");
+                    ActivityLog.Write("Lock aquired");
 
                     if (!ServiceManager.ServiceReady)
                     {
-                        ActivityLog.a("Service not running");
+                        ActivityLog.Write("Service not running");
                         return;
                     }
 
-                    pf.Start2();
+                    taskManager.Start();
                 }
-                ActivityLog.a("Task manager started");
+                ActivityLog.Write("Task manager started");
 
-                ActivityLog.a("Splash closed");
+                ActivityLog.Write("Splash closed");
 
                 if (Contains(args, "nohide"))
                     trayIcon.ShowMainForm();
@@ -170,7 +170,7 @@ class Launcher
                     if (!AppSettings.GetValue("HaveIcons", true))
                         trayIcon.CheckFirstTimeStart();
 
-                    ActivityLog.a("Main form shown");
+                    ActivityLog.Write("Main form shown");
                 }
 
                 if (Contains(args, "defrag"))
@@ -184,7 +184,7 @@ class Launcher
                 // called, after which tasks are stopped and resources released.
                 Application.Run();
 
-                pf.Stop();
+                taskManager.Stop();
                 UnselectedItems.a();
                 Application.DoEvents();
                 ErrorLogger.LogInfo("Stoped.");
@@ -204,19 +204,19 @@ class Launcher
     {
         try
         {
-            String[] ag = 
+            String[] installerArgs = 
             {
                 GetHDDObserverDaemonLocation()
             }
             ;
 
-            ManagedInstallerClass.InstallHelper(ag);
+            ManagedInstallerClass.InstallHelper(installerArgs);
 
-            ProcessStartInfo p = new ProcessStartInfo("net", "start \"HDD Observer Service\"");
-            p.CreateNoWindow = true;
-            p.UseShellExecute = false;
+            ProcessStartInfo startInfo = new ProcessStartInfo("net", "start \"HDD Observer Service\"");
+            startInfo.CreateNoWindow = true;
+            startInfo.UseShellExecute = false;
 
-            Process process = Process.Start(p);
+            Process process = Process.Start(startInfo);
             if (process != null)
             {
                 process.WaitForExit();
@@ -242,9 +242,8 @@ class Launcher
 
     private static string GetHDDObserverDaemonLocation()
     {
-        var a = System.Reflection.Assembly.GetExecutingAssembly().Location;
-        var path = Path.Combine(Path.GetDirectoryName(a), @"HDDObserver.Service.exe");
-        return path;
+        var assemblyPath = System.Reflection.Assembly.GetExecutingAssembly().Location;
+        return Path.Combine(Path.GetDirectoryName(assemblyPath), @"HDDObserver.Service.exe");
     }
 
     private static void UninstallService()
@@ -274,43 +273,43 @@ class Launcher
         return false;
     }
 
-    private static void taskManager_ExceptionCatched(object sender, ExceptionEventArgs e)
+    private static void taskManager_ErrorOccurred(object sender, ExceptionEventArgs e)
     {
         ErrorLogger.LogError(e.Error());
     }
 
-    private static void umsg_OnMessage(object sender, EventArgs e)
+    private static void RemoteExecuter_Changed(object sender, EventArgs e)
     {
         MainForm.RestoreWindow();
     }
 
     private static void CreateTasks()
     {
-        hlChecker = new HealthCheckTask();
-        ActivityLog.a("HL task created");
-        ReleaseResourcesTask rrt = new ReleaseResourcesTask();
-        ActivityLog.a("ReleaseResource task created");
-        TrialCheckTask trialtask = new TrialCheckTask();
-        ActivityLog.a("Trial chack task created");
-        JunkFilesTask cif = new JunkFilesTask();
-        ActivityLog.a("JunkFiles task created");
-        hddActivityThread = new HddActivityMonitor();
-        ActivityLog.a("HDDActivity task created");
-        LogDeleterTask ld = new LogDeleterTask();
-        ActivityLog.a("LogDeleter task created");
-        NewsCheckTask newstask = new NewsCheckTask();
-        ActivityLog.a("NewsCheck task created");
+        healthChecker = new HealthCheckTask();
+        ActivityLog.Write("HL task created");
+        ReleaseResourcesTask releaseResourcesTask = new ReleaseResourcesTask();
+        ActivityLog.Write("ReleaseResource task created");
+        TrialCheckTask trialCheckTask = new TrialCheckTask();
+        ActivityLog.Write("Trial chack task created");
+        JunkFilesTask junkFilesTask = new JunkFilesTask();
+        ActivityLog.Write("JunkFiles task created");
+        activityMonitor = new HddActivityMonitor();
+        ActivityLog.Write("HDDActivity task created");
+        LogDeleterTask logDeleterTask = new LogDeleterTask();
+        ActivityLog.Write("LogDeleter task created");
+        NewsCheckTask newsCheckTask = new NewsCheckTask();
+        ActivityLog.Write("NewsCheck task created");
 
         // Order here is the order handed to the task manager.
         tasks = new ITask[] {
-            hddActivityThread ,
-            hlChecker,
-            ld,
+            activityMonitor ,
+            healthChecker,
+            logDeleterTask,
             new FragmentationCheckTask(),
-            rrt,
-            cif,
-            trialtask,
-             newstask
+            releaseResourcesTask,
+            junkFilesTask,
+            trialCheckTask,
+             newsCheckTask
         };
     }
 

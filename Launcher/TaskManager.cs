@@ -32,11 +32,11 @@ public class TaskManager
     /// <summary>
     /// Startup tasks run synchronously on the calling thread before the loop thread starts.
     /// </summary>
-    public void Start2()
+    public void Start()
     {
         if (this.running)
         {
-            // A second Start2 while running is rejected rather than starting a second loop.
+            // A second Start while running is rejected rather than starting a second loop.
             throw new Exception("Task Manager is already running");
         }
         // A loop that Stop ended has yet to see it and stop its monitors: it ends before another starts.
@@ -140,20 +140,20 @@ public class TaskManager
                 if (runnable != null)
                 {
                     // A runnable task whose interval is no longer than the user's current idle
-                    // time runs through ExecuteTask, and only while it is not yet due.
-                    if (interval <= (double)idleSeconds)
+                    // time runs through ExecuteTask, and only while it is not yet running.
+                    if (interval <= idleSeconds)
                     {
-                        if (!runnable.IsDue())
+                        if (!runnable.IsRunning())
                         {
                             this.ExecuteTask(task);
                         }
                         continue;
                     }
-                    // When the user is active, a runnable task runs only once it is both started
-                    // and due.
-                    if (runnable.IsStarted() && runnable.IsDue())
+                    // When the user is active, a runnable task is stopped once it can stop and
+                    // is running.
+                    if (runnable.CanStop() && runnable.IsRunning())
                     {
-                        this.RunTask(runnable);
+                        this.StopTask(runnable);
                     }
                     continue;
                 }
@@ -170,11 +170,11 @@ public class TaskManager
         ErrorLogger.LogInfo("Current cycle: " + this.cycle);
     }
 
-    private void RunTask(IRunnableTask task)
+    private void StopTask(IRunnableTask task)
     {
         try
         {
-            task.Run();
+            task.Stop();
         }
         catch (Exception exc)
         {
@@ -197,7 +197,7 @@ public class TaskManager
                 else
                 {
                     task.Execute();
-                    ActivityLog.a(string.Format("Task {0} executed", task.GetName()), new object[0]);
+                    ActivityLog.Write(string.Format("Task {0} executed", task.GetName()), new object[0]);
                 }
             }
             catch (Exception exc)
@@ -216,7 +216,7 @@ public class TaskManager
             try
             {
                 ((ITask)state).Execute();
-                ActivityLog.a(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
+                ActivityLog.Write(string.Format("Task {0} executed", ((ITask)state).GetName()), new object[0]);
             }
             catch (Exception exc)
             {

@@ -15,7 +15,7 @@ public class TrayIconManager
         private readonly bool noHide;
 
         
-        public TrayIconManager(HealthCheckTask hddLHChecker, HddActivityMonitor hddActivityThread, bool noHide)
+        public TrayIconManager(HealthCheckTask healthChecker, HddActivityMonitor activityMonitor, bool noHide)
         {
             // The notifier, its mouse handlers and the activity subscriptions must be set up
             // before the main form is built, since handlers can fire once the form exists.
@@ -24,22 +24,22 @@ public class TrayIconManager
             this.notifier = new TrayIcon(img);
             this.notifier.MouseMove += new MouseEventHandler(trayIcon_MouseMove);
 
-            this.healthChecker = hddLHChecker;
+            this.healthChecker = healthChecker;
             if (this.healthChecker != null)
-                this.healthChecker.AddUpdatedHandler(new EventHandler(hddc_ReportUpdated));
+                this.healthChecker.AddUpdatedHandler(new EventHandler(healthChecker_Updated));
 
-            this.activityMonitor = hddActivityThread;
+            this.activityMonitor = activityMonitor;
             this.noHide = noHide;
             // activityMonitor is used without a null check, so a monitor must always be passed in;
             // healthChecker may be null.
-            this.activityMonitor.AddThresholdReached(trayIcon_DataUpdated);
-            this.activityMonitor.AddActivityUpdated(trayIcon_DataUpdated2);
+            this.activityMonitor.AddActivityShown(activityMonitor_ActivityShown);
+            this.activityMonitor.AddActivityHidden(activityMonitor_ActivityHidden);
 
-            ActivityLog.a("Tray Icon stuff created");
+            ActivityLog.Write("Tray Icon stuff created");
 
             this.CreateMainForm();
 
-            ActivityLog.a("Main form crteated");
+            ActivityLog.Write("Main form crteated");
         }
 
         private void trayIcon_exit(object s, EventArgs e)
@@ -47,7 +47,7 @@ public class TrayIconManager
             this.notifier.HideIcon();
         }
 
-        private static void mainForm_SettingsChanged(object sender, ToggleEventArgs e)
+        private static void mainForm_StateChanged(object sender, ToggleEventArgs e)
         {
         }
 
@@ -57,9 +57,9 @@ public class TrayIconManager
                 MainForm.ToggleVisibility();
         }
 
-        private void trayIcon_DataUpdated2(object sender, EventArgs e)
+        private void activityMonitor_ActivityHidden(object sender, EventArgs e)
         {
-            // Activity updates reset the displayed load to zero.
+            // Hiding the activity resets the displayed load to zero.
             this.notifier.SetPercent(0);
             // Hidden on the main form's thread, where it was made: hidden from this one, Mono waits
             // for a message that only that thread reads, while that thread waits for Mono's lock.
@@ -67,11 +67,11 @@ public class TrayIconManager
                 this.mainForm.Invoke(new MethodInvoker(this.notifier.HideIcon));
         }
 
-        private void trayIcon_DataUpdated(object sender, EventArgs e)
+        private void activityMonitor_ActivityShown(object sender, EventArgs e)
         {
             this.notifier.SetPercent((int)this.activityMonitor.GetLoad());
 
-            // The context menu is created lazily, only the first time a threshold update finds
+            // The context menu is created lazily, only the first time an activity sample finds
             // none attached.
             // Made on the main form's thread: Mono hands a tray icon's mouse and tooltip messages
             // to the thread that made it, and this one runs no message loop.
@@ -90,7 +90,7 @@ public class TrayIconManager
                 if (MeasurementTracker.SmartDriveCount > 0 || MeasurementTracker.MaxTemperature > 0)
                 {
                     TemperatureScale scale = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
-                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, (double)MeasurementTracker.MaxTemperature) + " " + TemperatureConverter.GetUnitSymbol(scale);
+                    string temperature = TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
                     this.notifier.SetTrayText(string.Format(Localizer.GetString(1815, "Activity", new object[0]) + ": {3}%\r\n" +
                                             Localizer.GetString(629, "Perf", new object[0]) + ": {2}%\r\n" +
@@ -148,7 +148,7 @@ public class TrayIconManager
             int y = (System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - mainForm.Height) / 2;
             mainForm.Location = new Point(x, y);
 
-            MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_SettingsChanged);
+            MainForm.StateChanged += new EventHandler<ToggleEventArgs>(mainForm_StateChanged);
             // The notifier is cleaned up when the application exits.
             Application.ApplicationExit += this.trayIcon_exit;
 
@@ -202,7 +202,7 @@ public class TrayIconManager
         }
 
 
-        private void hddc_ReportUpdated(object sender, EventArgs e)
+        private void healthChecker_Updated(object sender, EventArgs e)
         {
             if (this.mainForm != null)
             {
