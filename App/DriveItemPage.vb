@@ -44,11 +44,11 @@ Public Class DriveItemPage
     End Sub
 
     Private Sub ShowRecord()
-        performance.Value = CInt(Drive.h)
-        health.Value = CInt(Drive.g)
+        performance.Value = CInt(Drive.Performance)
+        health.Value = CInt(Drive.Health)
         ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
-        temperature.SetTrayValue(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale), Drive.e)))
-        temperature.Value = Drive.e
+        temperature.SetTrayValue(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale), Drive.Temperature)))
+        temperature.Value = Drive.Temperature
         For Each box As DiskDriveControl In logicalDrives
             box.UpdateDisplay()
         Next

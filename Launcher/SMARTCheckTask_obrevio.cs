@@ -196,18 +196,18 @@ public class HealthCheckTask : ITask
                 this.currentRecord = this.FindRecord(serialNumber);
                 if (this.currentRecord != null)
                 {
-                    this.currentRecord.a = hddName;
-                    this.currentRecord.b = capacity;
-                    this.currentRecord.c = true;
-                    this.currentRecord.d = workTime;
-                    this.currentRecord.e = temperature;
-                    this.currentRecord.f = reader.DetailedInfo;
-                    this.currentRecord.g = reliability;
-                    this.currentRecord.h = performance;
-                    this.currentRecord.i = reader.Attributes;
-                    this.currentRecord.j = letters;
-                    this.currentRecord.l = DateTime.Now;
-                    this.currentRecord.m = reader.SerialNumber.Trim();
+                    this.currentRecord.Name = hddName;
+                    this.currentRecord.Capacity = capacity;
+                    this.currentRecord.IsSmart = true;
+                    this.currentRecord.WorkTime = workTime;
+                    this.currentRecord.Temperature = temperature;
+                    this.currentRecord.DetailedInfo = reader.DetailedInfo;
+                    this.currentRecord.Health = reliability;
+                    this.currentRecord.Performance = performance;
+                    this.currentRecord.Attributes = reader.Attributes;
+                    this.currentRecord.Letters = letters;
+                    this.currentRecord.ReadTime = DateTime.Now;
+                    this.currentRecord.SerialNumber = reader.SerialNumber.Trim();
                     // Free-space alerts are refreshed for every drive each time a record is
                     // processed, not only for this record's drives.
                     UpdateFreeSpaceAlerts(this.currentRecord);
@@ -278,29 +278,29 @@ public class HealthCheckTask : ITask
     /// </summary>
     private static void CheckAlerts(DriveSnapshot record)
     {
-        if (AlertSettings.IsEnabled("HddMOnPerfAlert") && record.h < AlertSettings.GetThreshold("HddMOnPerfAlert"))
+        if (AlertSettings.IsEnabled("HddMOnPerfAlert") && record.Performance < AlertSettings.GetThreshold("HddMOnPerfAlert"))
         {
-            string message = string.Format(Localizer.GetString(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.a, (int)record.h);
+            string message = string.Format(Localizer.GetString(1716, "Hard Drive {0} performance is critical: {1} %!", new object[0]), record.Name, (int)record.Performance);
             NoticeBoard.Add(new ActionNotice(record.GetName() + "PerfAlert", NoticeSeverity.Critical, Localizer.GetString(1715, "Performance Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
             NoticeBoard.Remove(record.GetName() + "PerfAlert");
         }
-        if (AlertSettings.IsEnabled("HddMOnTempAlert") && record.e > AlertSettings.GetThreshold("HddMOnTempAlert"))
+        if (AlertSettings.IsEnabled("HddMOnTempAlert") && record.Temperature > AlertSettings.GetThreshold("HddMOnTempAlert"))
         {
             TemperatureScale unit = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
-            string temperature = TemperatureConverter.ConvertFromCelsius(unit, record.e) + " " + TemperatureConverter.GetUnitSymbol(unit);
-            string message = string.Format(Localizer.GetString(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.a, temperature);
+            string temperature = TemperatureConverter.ConvertFromCelsius(unit, record.Temperature) + " " + TemperatureConverter.GetUnitSymbol(unit);
+            string message = string.Format(Localizer.GetString(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.Name, temperature);
             NoticeBoard.Add(new ActionNotice(record.GetName() + "TempAlert", NoticeSeverity.Critical, Localizer.GetString(1718, "Temperature Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
         }
         else
         {
             NoticeBoard.Remove(record.GetName() + "TempAlert");
         }
-        if (AlertSettings.IsEnabled("HddMOnHealthAlert") && record.g < AlertSettings.GetThreshold("HddMOnHealthAlert"))
+        if (AlertSettings.IsEnabled("HddMOnHealthAlert") && record.Health < AlertSettings.GetThreshold("HddMOnHealthAlert"))
         {
-            string message = string.Format(Localizer.GetString(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.a, (int)record.g);
+            string message = string.Format(Localizer.GetString(1721, "Hard Drive {0} health is critical: {1} %!", new object[0]), record.Name, (int)record.Health);
             NoticeBoard.Add(new ActionNotice(record.GetName() + "HealthAlert", NoticeSeverity.Critical, Localizer.GetString(1720, "Health Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));
             return;
         }
@@ -321,7 +321,7 @@ public class HealthCheckTask : ITask
     {
         DiskDrive[] allDrives = DiskDriveRegistry.GetInstance().GetDrives();
         record.GetDrives().Clear();
-        char[] letters = record.j;
+        char[] letters = record.Letters;
         for (int i = 0; i < letters.Length; i++)
         {
             char letter = letters[i];
@@ -366,7 +366,7 @@ public class HealthCheckTask : ITask
     {
         foreach (DriveSnapshot record in this.records)
         {
-            if (serialNumber == record.m)
+            if (serialNumber == record.SerialNumber)
             {
                 return record;
             }

@@ -19,7 +19,7 @@ Public Class DriveItemPageTests
             Dim fragmentation As Control = page.Controls.OfType(Of DiskDriveControl)().Single().Controls("fragmentationBar")
             Assert.Equal(90, health.Value)
 
-            record.g = 20
+            record.Health = 20
             logicalDrive.IsAnalyzing = True
             logicalDrive.AnalyzingPercent = 5
             EventBus.Instance().Publish(New DriveDataSnapshot(EventKind.SmartUpdated, record))

@@ -26,14 +26,14 @@ public class HealthCheckTaskTests
         task.RefreshHealth();
 
         DriveSnapshot[] records = task.Records();
-        Assert.Equal(new[] { "WD-WCC2E1234567", "Z1D2ABCD" }, Array.ConvertAll(records, r => r.m));
+        Assert.Equal(new[] { "WD-WCC2E1234567", "Z1D2ABCD" }, Array.ConvertAll(records, r => r.SerialNumber));
         Assert.Equal("ST1000DM003-1CH162", records[1].GetName());
         Assert.Equal(2, MeasurementTracker.DriveCount);
         Assert.Equal(2, MeasurementTracker.SmartDriveCount);
         Assert.Equal(44, MeasurementTracker.MaxTemperature);
         Assert.Equal(0, MeasurementTracker.MinHealth);
-        Assert.Equal((int)Math.Min(records[0].h, records[1].h), MeasurementTracker.MinPerformance);
-        Assert.Equal((int)records[0].g / 2, MeasurementTracker.ComputeAverageHealth());
+        Assert.Equal((int)Math.Min(records[0].Performance, records[1].Performance), MeasurementTracker.MinPerformance);
+        Assert.Equal((int)records[0].Health / 2, MeasurementTracker.ComputeAverageHealth());
         ActionNotice alert = Array.Find(NoticeBoard.GetNotices(), n => n.Key == "ST1000DM003-1CH162HealthAlert");
         Assert.NotNull(alert);
         Assert.DoesNotContain(NoticeBoard.GetNotices(), n => n.Key == "WDC WD5000AAKX-00ERMA0HealthAlert");
