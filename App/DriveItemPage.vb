@@ -47,7 +47,7 @@ Public Class DriveItemPage
         performance.Value = CInt(Drive.Performance)
         health.Value = CInt(Drive.Health)
         ' The tray icon shows the temperature in the chosen scale; the bar stays in Celsius.
-        temperature.SetTrayValue(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale), Drive.Temperature)))
+        temperature.SetTrayValue(CInt(TemperatureConverter.ConvertFromCelsius(CType(AppSettings.GetValue("CurrentTempScale", TemperatureScale.Celsius), TemperatureScale), Drive.Temperature)))
         temperature.Value = Drive.Temperature
         For Each box As DiskDriveControl In logicalDrives
             box.UpdateDisplay()

@@ -98,7 +98,7 @@ Public Class GeneralStatusPanel
         ' Temperature, health and performance are shown only when SMART-capable drives exist;
         ' otherwise placeholders appear and the meter is set to 100.
         If MeasurementTracker.SmartDriveCount > 0 Then
-            Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
+            Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", TemperatureScale.Celsius), TemperatureScale)
             Me.maxTemp.SetValue(TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) & " " & TemperatureConverter.GetUnitSymbol(scale))
             Me.minPerf.SetValue(MeasurementTracker.MinPerformance & " %")
             Me.minHealth.SetValue(MeasurementTracker.MinHealth & " %")
@@ -111,7 +111,7 @@ Public Class GeneralStatusPanel
         End If
         ' Alert limits show even with no drives, in the same current scale as the temperature
         ' reading.
-        Dim alertScale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
+        Dim alertScale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", TemperatureScale.Celsius), TemperatureScale)
         Dim tempLimit As String = TemperatureConverter.ConvertFromCelsius(alertScale, AlertSettings.GetThreshold("HddMOnTempAlert")) & " " & TemperatureConverter.GetUnitSymbol(alertScale)
         Me.tempWarning.SetValue("> " & tempLimit)
         Me.healthWarning.SetValue("< " & AlertSettings.GetThreshold("HddMOnHealthAlert") & " %")

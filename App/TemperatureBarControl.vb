@@ -21,7 +21,7 @@ Public Class TemperatureBarControl
             If Me._pressed Then
                 ' The scale setting is read on each paint, default 1, so a changed scale shows on the
                 ' next repaint.
-                Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
+                Dim scale As TemperatureScale = CType(AppSettings.GetValue("CurrentTempScale", TemperatureScale.Celsius), TemperatureScale)
                 Dim criticalText As String = TemperatureConverter.ConvertFromCelsius(scale, Me._criticalValue) & " " & TemperatureConverter.GetUnitSymbol(scale)
                 g.DrawString(Localizer.GetString(604, "Critical value", New Object() {}) & ": " & criticalText, Me.Font, textBrush, 0.0!, 0.0!)
             End If

@@ -32,7 +32,7 @@ Public Class TemperatureOptionsPanel
         For Each scale As TemperatureScale In [Enum].GetValues(GetType(TemperatureScale))
             scaleBox.Items.Add(scale)
         Next
-        scaleBox.SelectedItem = CType(AppSettings.GetValue("CurrentTempScale", 1), TemperatureScale)
+        scaleBox.SelectedItem = CType(AppSettings.GetValue("CurrentTempScale", TemperatureScale.Celsius), TemperatureScale)
         AddHandler scaleBox.SelectedIndexChanged, AddressOf ScaleChanged
     End Sub
 

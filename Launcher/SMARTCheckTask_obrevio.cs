@@ -289,7 +289,7 @@ public class HealthCheckTask : ITask
         }
         if (AlertSettings.IsEnabled("HddMOnTempAlert") && record.Temperature > AlertSettings.GetThreshold("HddMOnTempAlert"))
         {
-            TemperatureScale unit = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
+            TemperatureScale unit = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", (int)TemperatureScale.Celsius);
             string temperature = TemperatureConverter.ConvertFromCelsius(unit, record.Temperature) + " " + TemperatureConverter.GetUnitSymbol(unit);
             string message = string.Format(Localizer.GetString(1719, "Hard Drive {0} temperature is critical: {1}!", new object[0]), record.Name, temperature);
             NoticeBoard.Add(new ActionNotice(record.GetName() + "TempAlert", NoticeSeverity.Critical, Localizer.GetString(1718, "Temperature Alert", new object[0]), message, Localizer.GetString(1717, "Go to hard drive", new object[0]), new AlertAction(ShowDrive), new object[] { record.GetName() }));

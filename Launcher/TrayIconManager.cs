@@ -89,7 +89,7 @@ public class TrayIconManager
                 // line or a plain title is shown.
                 if (MeasurementTracker.SmartDriveCount > 0 || MeasurementTracker.MaxTemperature > 0)
                 {
-                    TemperatureScale scale = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", 1);
+                    TemperatureScale scale = (TemperatureScale)AppSettings.GetValue("CurrentTempScale", (int)TemperatureScale.Celsius);
                     string temperature = TemperatureConverter.ConvertFromCelsius(scale, MeasurementTracker.MaxTemperature) + " " + TemperatureConverter.GetUnitSymbol(scale);
 
                     this.notifier.SetTrayText(string.Format(Localizer.GetString(1815, "Activity", new object[0]) + ": {3}%\r\n" +
