@@ -265,7 +265,7 @@ Public Class IndicatorControl
     Protected Overridable Sub PushValue()
         ' This is Nothing until Initialize, so earlier values only repaint.
         If _trayIcon IsNot Nothing Then
-            _trayIcon.SetPercent(_currentValue)
+            _trayIcon.SetValue(_currentValue)
             UpdateAlarm()
         End If
     End Sub

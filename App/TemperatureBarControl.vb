@@ -40,7 +40,7 @@ Public Class TemperatureBarControl
     Protected Overrides Sub PushValue()
         ' Without a tray icon the value is only stored.
         If Not Me._trayIcon Is Nothing Then
-            Me._trayIcon.SetPercent(Me._trayValue)
+            Me._trayIcon.SetValue(Me._trayValue)
             Me.UpdateAlarm()
         End If
     End Sub

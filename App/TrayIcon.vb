@@ -164,7 +164,7 @@ Public Class TrayIcon
         End Try
     End Sub
 
-    Public Sub SetPercent(ByVal value As Integer)
+    Public Sub SetValue(ByVal value As Integer)
         Me.shownValue = value
 
         Me.UpdateIcon()

@@ -315,7 +315,7 @@ public class HealthCheckTask : ITask
 
     /// <summary>
     /// Rebuilds the record's drive list from its letters, matching each letter against the first
-    /// character of a drive's m().
+    /// character of a drive's DriveLetter.
     /// </summary>
     private static void UpdateFreeSpaceAlerts(DriveSnapshot record)
     {

@@ -60,7 +60,7 @@ public class TrayIconManager
         private void activityMonitor_ActivityHidden(object sender, EventArgs e)
         {
             // Hiding the activity resets the displayed load to zero.
-            this.notifier.SetPercent(0);
+            this.notifier.SetValue(0);
             // Hidden on the main form's thread, where it was made: hidden from this one, Mono waits
             // for a message that only that thread reads, while that thread waits for Mono's lock.
             if (this.notifier.IsVisible())
@@ -69,7 +69,7 @@ public class TrayIconManager
 
         private void activityMonitor_ActivityShown(object sender, EventArgs e)
         {
-            this.notifier.SetPercent((int)this.activityMonitor.GetLoad());
+            this.notifier.SetValue((int)this.activityMonitor.GetLoad());
 
             // The context menu is created lazily, only the first time an activity sample finds
             // none attached.
