@@ -185,7 +185,7 @@ class Launcher
                 Application.Run();
 
                 pf.Stop();
-                UnselectedItems.a();
+                UnselectedItems.SaveInstance();
                 Application.DoEvents();
                 ErrorLogger.d("Stoped.");
             }

@@ -55,7 +55,7 @@ Public Class FileTypeScanner
                 End Try
                 If ValueName <> "" Then
                     extensionHasValue = True
-                    If GuidValidator.c(ValueName) Then
+                    If GuidValidator.IsMissingPath(ValueName) Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2229, "Invalid File Type"))
                     End If
                 End If
@@ -251,7 +251,7 @@ Public Class FileTypeScanner
                 End Try
                 If ValueName <> "" Then
                     fileTypeHasValue = True
-                    If GuidValidator.c(ValueName) Then
+                    If GuidValidator.IsMissingPath(ValueName) Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2239, "Invalid FileType"))
                     End If
                 End If

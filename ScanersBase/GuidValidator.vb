@@ -8,7 +8,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Friend NotInheritable Class GuidValidator
 
-    Public Shared Function c(ByVal text As String) As Boolean
+    Public Shared Function IsMissingPath(ByVal text As String) As Boolean
         If text Is Nothing Then Return False
         Dim p As String = Environment.ExpandEnvironmentVariables(text).Trim()
         If p.StartsWith("""") Then

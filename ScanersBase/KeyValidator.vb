@@ -1,14 +1,14 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' b tells whether a registry finding may be reported; a fixes one by deleting it.
+''' IsReportable tells whether a registry finding may be reported; DeleteFinding fixes one by deleting it.
 ''' </summary>
 Friend NotInheritable Class KeyValidator
 
     ''' <summary>
     ''' The program's own settings key and the keys below it are never reported.
     ''' </summary>
-    Public Shared Function b(ByVal hive As String, ByVal keyPath As String) As Boolean
+    Public Shared Function IsReportable(ByVal hive As String, ByVal keyPath As String) As Boolean
         Dim own As String = AppSettings.KeyPath.ToLower()
         keyPath = keyPath.ToLower()
         Return Not (hive = "HKEY_CURRENT_USER" AndAlso (keyPath = own OrElse keyPath.StartsWith(own & "\")))
@@ -18,7 +18,7 @@ Friend NotInheritable Class KeyValidator
     ''' A finding that names a value, or is of the "value" kind, loses that value; any other loses
     ''' its whole key.
     ''' </summary>
-    Public Shared Sub a(ByVal hive As String, ByVal keyPath As String, ByVal valueName As String, ByVal kind As String)
+    Public Shared Sub DeleteFinding(ByVal hive As String, ByVal keyPath As String, ByVal valueName As String, ByVal kind As String)
         Dim root As RegistryKey = OpenHive(hive)
         If valueName <> "" OrElse kind = "value" Then
             Using key As RegistryKey = root.OpenSubKey(keyPath, True)

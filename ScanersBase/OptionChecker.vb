@@ -4,12 +4,12 @@
 ''' </summary>
 Public NotInheritable Class OptionChecker
 
-    Public Shared Function a(ByVal key As String) As Boolean
+    Public Shared Function IsOptionOn(ByVal key As String) As Boolean
         Return AppSettings.a(key, key <> "ScanQuick")
     End Function
 
     Public Shared Function getBooleanSetting(ByVal key As String) As Boolean
-        Return a(key)
+        Return IsOptionOn(key)
     End Function
 
 End Class

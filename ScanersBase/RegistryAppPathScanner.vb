@@ -260,13 +260,13 @@ Public Class RegistryAppPathScanner
                     Try
                         ' The name is tested first and the data only when the name does not match,
                         ' so each value is logged at most once.
-                        If GuidValidator.c(entryName) Then
+                        If GuidValidator.IsMissingPath(entryName) Then
                             Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
                             ' Cancellation is checked after each logged entry, so stopping takes
                             ' effect during long scans.
                             ThrowIfStopped()
                         ElseIf ValueName <> "" Then
-                            If GuidValidator.c(ValueName) Then
+                            If GuidValidator.IsMissingPath(ValueName) Then
                                 Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
                                 ThrowIfStopped()
                             End If
@@ -419,7 +419,7 @@ Public Class RegistryAppPathScanner
                     ThrowIfStopped()
                     Try
                         ValueName = DecodeUserAssistName(BasePath)
-                        If GuidValidator.c(ValueName) Then
+                        If GuidValidator.IsMissingPath(ValueName) Then
                             Me.LogEvent(root.Name, path, BasePath, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
                         End If
                     Catch ex As Exception

@@ -109,7 +109,7 @@ Public MustInherit Class RegistryConfigBase
 
         Dim item As New RegistryItem(keyPath, entryName, title, details, category, data)
 
-        If Not KeyValidator.b(keyPath, entryName) Then Exit Sub
+        If Not KeyValidator.IsReportable(keyPath, entryName) Then Exit Sub
 
         item.Marked = True
         Me.AddChanged(item)

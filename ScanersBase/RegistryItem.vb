@@ -1,4 +1,4 @@
-Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
+Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegistryFinding
 
     Private pName As String
     Public Marked As Boolean
@@ -50,7 +50,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
         End Get
     End Property
 
-    Private ReadOnly Property Name() As String Implements df.Name
+    Private ReadOnly Property Name() As String Implements IRegistryFinding.Name
         Get
             Return ""
         End Get
@@ -58,14 +58,14 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
 
     Public Sub Open() Implements IScanListItem.Validate
 
-        KeyValidator.a(pLocation, pProject, pPath, pType)
+        KeyValidator.DeleteFinding(pLocation, pProject, pPath, pType)
 
         ' Each call adds a 50 ms pause, so validating 20 items takes at least one second.
         Threading.Thread.Sleep(50)
 
     End Sub
 
-    Public Property Menu() As Boolean Implements IScanListItem.IsSelected, df.Checked
+    Public Property Menu() As Boolean Implements IScanListItem.IsSelected, IRegistryFinding.Checked
         Get
             Return pChecked
         End Get
@@ -82,7 +82,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
         End Get
     End Property
 
-    Private Function GetKey() As String Implements df.GetKey
+    Private Function GetKey() As String Implements IRegistryFinding.GetKey
         Return IsSelected
     End Function
 
@@ -141,7 +141,7 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, df
             ' Opens at location\project with the path passed separately; the folder is not used.
             ' Errors are only logged.
             Dim key As String = pLocation & "\" & pProject
-            fh.a(key, pPath)
+            RegeditLauncher.OpenAt(key, pPath)
 
         Catch ex As Exception
             ErrorLogger.c(ex)

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 
 ''' <summary>
-''' A shortcut (.lnk) file read through the shell's ShellLink object; b() gives its target path.
+''' A shortcut (.lnk) file read through the shell's ShellLink object; GetTargetPath() gives its target path.
 ''' Where COM is absent the constructor throws, and callers catch it.
 ''' </summary>
 Friend Class ShellLink
@@ -14,7 +14,7 @@ Friend Class ShellLink
         CType(link, ComTypes.IPersistFile).Load(linkFile, 0)
     End Sub
 
-    Public Function b() As String
+    Public Function GetTargetPath() As String
         Dim target As New StringBuilder(260)
         Dim data As New ShellInterop.FileFindData()
         CType(link, ShellInterop.IShortcutReader).GetPath(target, target.Capacity, data, 0)

@@ -36,7 +36,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Protected Overrides Sub Title()
         ' System locations are scanned before the drive walk, so items found in both places are
         ' reported twice.
-        If (OptionChecker.a("ScanForTempFiles")) Then
+        If (OptionChecker.IsOptionOn("ScanForTempFiles")) Then
             ScanSystemLocations()
         End If
         If Not ScanSettings.Options.k Then
@@ -47,11 +47,11 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Sub ScanSystemLocations()
         Dim SystemTemp, LocalTemp As String
 
-        If OptionChecker.a("WbemLogs") Then
+        If OptionChecker.IsOptionOn("WbemLogs") Then
             Dim WbemLogs As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\system32\wbem\logs"
             ScanFolder(WbemLogs, "Wbem Log")
         End If
-        If (OptionChecker.a("TempInternetFiles")) Then
+        If (OptionChecker.IsOptionOn("TempInternetFiles")) Then
             ' The default of " " is returned when the value is missing. ScanFolder then skips it,
             ' because a space never matches the drive letter.
             Dim TempInternetFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Cache", " "), String)
@@ -60,7 +60,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             Dim InternetExplorerCache As String = DirectCast(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\Cache\Paths", "Directory", " "), String)
             ScanFolder(InternetExplorerCache, Localizator.SG.Get(1115, "Internet Explorer", New Object() {}))
         End If
-        If (OptionChecker.a("WindowsTemp")) Then
+        If (OptionChecker.IsOptionOn("WindowsTemp")) Then
             SystemTemp = System.Environment.GetEnvironmentVariable("SystemRoot") & "\temp"
             ScanFolder(SystemTemp, Localizator.SG.Get(2194, "System Temp", New Object() {}))
             ' When the system temp folder is on another drive, the usual Windows temp folder names
@@ -73,23 +73,23 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                 End With
             End If
         End If
-        If (OptionChecker.a("RootTemp")) Then
+        If (OptionChecker.IsOptionOn("RootTemp")) Then
             Dim RootTemp As String = rootPath(0) & ":\temp"
             ScanFolder(RootTemp, Localizator.SG.Get(2195, "Root Temp", New Object() {}))
         End If
-        If (OptionChecker.a("LocalTemp")) Then
+        If (OptionChecker.IsOptionOn("LocalTemp")) Then
             Dim UserTemp As String = System.Environment.GetEnvironmentVariable("TEMP")
             ScanFolder(UserTemp, Localizator.SG.Get(2196, "Temp", New Object() {}))
         End If
-        If (OptionChecker.a("InternetCookies")) Then
+        If (OptionChecker.IsOptionOn("InternetCookies")) Then
             Dim CookieFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Cookies", " "), String)
             ScanFolder(CookieFiles, Localizator.SG.Get(2197, "Cookie", New Object() {}))
         End If
-        If (OptionChecker.a("RecentFiles")) Then
+        If (OptionChecker.IsOptionOn("RecentFiles")) Then
             Dim RecentFiles As String = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Recent", " "), String)
             ScanFolder(RecentFiles, Localizator.SG.Get(2198, "Recent", New Object() {}))
         End If
-        If (OptionChecker.a("LocalTemp")) Then
+        If (OptionChecker.IsOptionOn("LocalTemp")) Then
             LocalTemp = DirectCast(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", "Local AppData", " "), String)
             ' This avoids turning the " " default into " \Temp". A one-character value is passed
             ' on unchanged and then skipped by ScanFolder.
@@ -98,7 +98,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             End If
             ScanFolder(LocalTemp, Localizator.SG.Get(2199, "Local Temp", New Object() {}))
         End If
-        If (OptionChecker.a("DumpFiles")) Then
+        If (OptionChecker.IsOptionOn("DumpFiles")) Then
             ScanDumpFiles()
         End If
 
@@ -358,13 +358,13 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     .MyLinkFile = New ShellLink(filePath)
                     ' A target whose file name starts with "_" is never reported as broken. An
                     ' empty target throws here, and the result is False.
-                    If System.IO.Path.GetFileNameWithoutExtension(.MyLinkFile.b())(0) <> "_" Then
-                        If System.IO.File.Exists(.MyLinkFile.b()) Then
+                    If System.IO.Path.GetFileNameWithoutExtension(.MyLinkFile.GetTargetPath())(0) <> "_" Then
+                        If System.IO.File.Exists(.MyLinkFile.GetTargetPath()) Then
                             Return False
                         End If
                         ' The target is tried again on the link's own drive. For example, a link
                         ' on D: pointing to C:\app\x.exe also checks D:\app\x.exe.
-                        If System.IO.File.Exists(filePath(0) & .MyLinkFile.b().Remove(0, 1)) Then
+                        If System.IO.File.Exists(filePath(0) & .MyLinkFile.GetTargetPath().Remove(0, 1)) Then
                             Return False
                         End If
                         IsBrokenLink = True

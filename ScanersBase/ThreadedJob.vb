@@ -1,5 +1,5 @@
 Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
-    Implements IEventSource(Of T0), x
+    Implements IEventSource(Of T0), IRunningJob
 
     Protected UseThreadPool As Boolean
     Private pKeepWorking As Boolean
@@ -125,7 +125,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
             ' other exceptions are logged and leave the status unchanged.
             WorkThread = System.Threading.Thread.CurrentThread
 
-            ft.b(Me)
+            RunningJobs.Add(Me)
 
             Title()
 
@@ -145,7 +145,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
         Finally
 
             ' Runs on every exit, including the Returns above.
-            ft.a(Me)
+            RunningJobs.Remove(Me)
 
             WorkThread = Nothing
             pKeepWorking = False

@@ -103,7 +103,7 @@ Public Class UnselectedItems
     ''' <summary>
     ''' Saves the shared instance, when one was made; the program calls this as it shuts down.
     ''' </summary>
-    Public Shared Sub a()
+    Public Shared Sub SaveInstance()
         If instance IsNot Nothing Then
             instance.Save()
         End If

@@ -171,7 +171,7 @@ Public Class ScanersBaseTests
         Dim field = GetType(UnselectedItems).GetField("instance", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         field.SetValue(Nothing, Nothing)
         UnselectedItems.GetInstance(temp).SetExcluded(GetType(ScanResult), "C:\a.tmp", True)
-        UnselectedItems.a()
+        UnselectedItems.SaveInstance()
         field.SetValue(Nothing, Nothing)
         Dim loaded = UnselectedItems.GetInstance(temp)
         Assert.True(System.IO.File.Exists(Path.Combine(temp, "excls.exc")))

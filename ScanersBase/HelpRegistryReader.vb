@@ -45,7 +45,7 @@ Public Class HelpRegistryReader
                 strB = str + "\" + Me.BasePath
               End If
 
-              If (GuidValidator.c(strB) = True) Then
+              If (GuidValidator.IsMissingPath(strB) = True) Then
                 Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, str, "Invalid Help")
               End If
             End If
@@ -90,7 +90,7 @@ Public Class HelpRegistryReader
               strB = str + "\" + Me.BasePath
             End If
 
-            If (GuidValidator.c(strB) = True) Then
+            If (GuidValidator.IsMissingPath(strB) = True) Then
               Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, str, "Invalid Help")
             End If
           End If

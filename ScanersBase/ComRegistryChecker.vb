@@ -155,12 +155,12 @@ Public Class ComRegistryChecker
                     serverKey.Close()
                     If value <> "" Then
                         ' A braced value is checked as a registered COM ID. Any other value goes
-                        ' to GuidValidator.c.
+                        ' to GuidValidator.IsMissingPath.
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
                                 LogEvent("HKEY_CLASSES_ROOT", "CLSID\" & clsid, "", value, "Invalid InprocServer32", "key")
                             End If
-                        ElseIf GuidValidator.c(value) Then
+                        ElseIf GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", "CLSID\" & clsid, "", value, "Invalid InprocServer32", "key")
                         End If
                     End If
@@ -269,7 +269,7 @@ Public Class ComRegistryChecker
             End If
 
             ' DefaultIcon, LocalServer32 and ToolboxBitmap32 values are never checked as IDs; a
-            ' non-empty value goes only to GuidValidator.c.
+            ' non-empty value goes only to GuidValidator.IsMissingPath.
             If keyPath.ToLower.EndsWith("\defaulticon") Then
                 Try
                     Dim iconKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath, False)
@@ -279,7 +279,7 @@ Public Class ComRegistryChecker
                     value = CStr(iconKey.GetValue("", ""))
                     iconKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2211, "Invalid DefaultIcon"), "key")
                         End If
                     Else
@@ -301,7 +301,7 @@ Public Class ComRegistryChecker
                     value = CStr(serverKey.GetValue("", ""))
                     serverKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, "Invalid LocalServer32", "key")
                         End If
                     Else
@@ -323,7 +323,7 @@ Public Class ComRegistryChecker
                     value = CStr(bitmapKey.GetValue("", ""))
                     bitmapKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2214, "Invalid ToolboxBitmap32"), "key")
                         End If
                     Else
@@ -374,7 +374,7 @@ Public Class ComRegistryChecker
                             If IsRegisteredGuid(value) = False Then
                                 LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
                             End If
-                        ElseIf GuidValidator.c(value) Then
+                        ElseIf GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
                         End If
                     Else
@@ -544,7 +544,7 @@ Public Class ComRegistryChecker
                         If Path.GetFileName(value).Length = 1 Then
                             value = Path.GetDirectoryName(value)
                         End If
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2223, "Invalid Win32"), "key")
                         End If
                     Else
@@ -564,7 +564,7 @@ Public Class ComRegistryChecker
                     value = CStr(helpKey.GetValue("", ""))
                     helpKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2225, "Invalid HELPDIR"), "key")
                         End If
                     Else
