@@ -39,7 +39,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         If (OptionChecker.IsOptionOn("ScanForTempFiles")) Then
             ScanSystemLocations()
         End If
-        If Not ScanSettings.Options.k Then
+        If Not ScanSettings.Options.ScanQuick Then
             CleanAll(rootPath)
         End If
     End Sub
@@ -294,24 +294,24 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
             IsSystem = FileSystemHelper.IsSystemFile(filePath)
             IsReadOnly = FileSystemHelper.IsReadOnlyFile(filePath)
-            ' The four branches cover every combination of r and q, so one of them always returns.
+            ' The four branches cover every combination of IsInitialized and ScanLargeFiles, so one of them always returns.
             ' If an attribute lookup throws, the result is False.
-            If ScanSettings.Options.r And Not ScanSettings.Options.q Then
+            If ScanSettings.Options.IsInitialized And Not ScanSettings.Options.ScanLargeFiles Then
                 If Not IsSystem Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf Not ScanSettings.Options.r And ScanSettings.Options.q Then
+            ElseIf Not ScanSettings.Options.IsInitialized And ScanSettings.Options.ScanLargeFiles Then
                 If Not IsReadOnly Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf ScanSettings.Options.r And ScanSettings.Options.q Then
+            ElseIf ScanSettings.Options.IsInitialized And ScanSettings.Options.ScanLargeFiles Then
                 If Not IsSystem And Not IsReadOnly Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf Not ScanSettings.Options.r And Not ScanSettings.Options.q Then
+            ElseIf Not ScanSettings.Options.IsInitialized And Not ScanSettings.Options.ScanLargeFiles Then
                 Return True
             End If
             IsFileAllowed = False
@@ -383,11 +383,11 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Function MatchesCustomPattern(ByVal filePath As String) As Boolean
         MatchesCustomPattern = False
 
-        If ScanSettings.Options.e Is Nothing OrElse ScanSettings.Options.e.Count = 0 Then
+        If ScanSettings.Options.TempFilePatterns Is Nothing OrElse ScanSettings.Options.TempFilePatterns.Count = 0 Then
             Return False
         End If
         Try
-            For Each T As String In ScanSettings.Options.e
+            For Each T As String In ScanSettings.Options.TempFilePatterns
                 Try
                     ' Both sides are lower-cased, so Like matches without regard to case. For
                     ' example, the pattern "*.tmp" matches "A.TMP".
@@ -411,7 +411,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Function IsExcludedFolder(ByVal folderPath As String) As Boolean
         IsExcludedFolder = False
         Try
-            For Each T As String In ScanSettings.Options.p
+            For Each T As String In ScanSettings.Options.ExcludedDirectories
                 Try
                     ' Each exclusion is matched as a substring anywhere in the path. For example,
                     ' "cache" excludes "C:\x\mycache\y".
@@ -429,7 +429,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Catch ex As Exception
             ErrorLogger.c(ex)
         End Try
-        If ScanSettings.Options.l Then
+        If ScanSettings.Options.ScanForTempFiles Then
             Try
                 ' The user temp folder and the folders below it, and folders whose path contains
                 ' the Windows temp folder, are excluded.
@@ -481,16 +481,16 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     ThrowIfStopped()
                     If (IsFileAllowed(S)) Then
                         ' These checks are exclusive and run in order. A custom-pattern match
-                        ' wins, and when g is set the zero-byte check never runs.
+                        ' wins, and when ScanInvalidShortcuts is set the zero-byte check never runs.
                         If (MatchesCustomPattern(S)) Then
                             ' TrimStart strips the dot from the extension, so "a.tmp" gives "TMP
                             ' File", and a file with no extension gives " File".
                             AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
-                        ElseIf (ScanSettings.Options.g) Then
+                        ElseIf (ScanSettings.Options.ScanInvalidShortcuts) Then
                             If (IsBrokenLink(S)) Then
                                 AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
                             End If
-                        ElseIf (ScanSettings.Options.n) Then
+                        ElseIf (ScanSettings.Options.ScanInvalidShortcutTargets) Then
                             If CDbl(FileSystemHelper.GetFileSize(S)) = 0 Then
                                 ' A zero-byte file is skipped if "sendto" appears anywhere in its
                                 ' path.
@@ -537,7 +537,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         GoTo NextFolder
                     End If
                     Try
-                        If ScanSettings.Options.m Then
+                        If ScanSettings.Options.ScanEmptyFolders Then
                             ' A folder matching a temp pattern is reported whole and is not
                             ' descended into.
                             If MatchesTempPattern(S) Then
@@ -550,7 +550,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     Catch ex As Exception
                         ErrorLogger.c(ex)
                     End Try
-                    If ScanSettings.Options.i Then
+                    If ScanSettings.Options.ScanFileHistory Then
                         If IsSafeFolder(S) Then
                             Try
                                 ' A folder counts as empty only when it has no files and no
@@ -592,10 +592,12 @@ NextFolder:
     End Sub
 
     Public Sub CleanAll(ByVal rootFolder As String)
-        ' When e is empty, a tree walk needs g, i, m or n to be set, and h, j or l alone do not
-        ' start one. When e is Nothing, any of h, g, i, j, l, m or n starts the walk.
-        If (ScanSettings.Options.e IsNot Nothing AndAlso ScanSettings.Options.e.Count <> 0) OrElse ScanSettings.Options.h OrElse ScanSettings.Options.g OrElse ScanSettings.Options.i OrElse ScanSettings.Options.j OrElse ScanSettings.Options.l OrElse ScanSettings.Options.m OrElse ScanSettings.Options.n Then
-            If ScanSettings.Options.e Is Nothing OrElse ScanSettings.Options.e.Count > 0 OrElse ScanSettings.Options.g OrElse ScanSettings.Options.i OrElse ScanSettings.Options.m OrElse ScanSettings.Options.n Then
+        ' When TempFilePatterns is empty, a tree walk needs ScanInvalidShortcuts, ScanFileHistory,
+        ' ScanEmptyFolders or ScanInvalidShortcutTargets to be set, and ScanInvalidStartMenu,
+        ' ScanInvalidProgramFiles or ScanForTempFiles alone do not start one. When TempFilePatterns
+        ' is Nothing, any of these seven starts the walk.
+        If (ScanSettings.Options.TempFilePatterns IsNot Nothing AndAlso ScanSettings.Options.TempFilePatterns.Count <> 0) OrElse ScanSettings.Options.ScanInvalidStartMenu OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanFileHistory OrElse ScanSettings.Options.ScanInvalidProgramFiles OrElse ScanSettings.Options.ScanForTempFiles OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidShortcutTargets Then
+            If ScanSettings.Options.TempFilePatterns Is Nothing OrElse ScanSettings.Options.TempFilePatterns.Count > 0 OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanFileHistory OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidShortcutTargets Then
                 ScanFolderTree(rootFolder)
             End If
         End If
