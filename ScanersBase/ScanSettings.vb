@@ -15,16 +15,16 @@ Partial Public NotInheritable Class ScanSettings
         Dim ScanFileFilter As String
         Dim ScanInvalidShortcuts As Boolean
         Dim ScanInvalidStartMenu As Boolean
-        Dim ScanFileHistory As Boolean
+        Dim ScanEmptyFolders As Boolean
         Dim ScanInvalidProgramFiles As Boolean
         Dim ScanQuick As Boolean
         Dim ScanForTempFiles As Boolean
-        Dim ScanEmptyFolders As Boolean
-        Dim ScanInvalidShortcutTargets As Boolean
+        Dim ScanInvalidFolders As Boolean
+        Dim ScanZeroByteFiles As Boolean
         Dim IgnoredDirectories As ArrayList 'location to ignore
         Dim ExcludedDirectories As ArrayList
-        Dim ScanLargeFiles As Boolean
-        Dim IsInitialized As Boolean
+        Dim SkipReadOnlyFiles As Boolean
+        Dim SkipSystemFiles As Boolean
     End Structure
 
     Public Shared Options As ScanOptions
@@ -43,7 +43,7 @@ Partial Public NotInheritable Class ScanSettings
         Options.ScanInvalidStartMenu = OptionChecker.getBooleanSetting("ScanForInvalidStartMenu")
         ' This reads the same setting as ScanInvalidShortcuts, so the two flags are always equal
         ' after Initialize.
-        Options.ScanInvalidShortcutTargets = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
+        Options.ScanZeroByteFiles = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
         Options.ScanQuick = OptionChecker.getBooleanSetting("ScanQuick")
         ' The list is created even when the setting is off, so callers get an empty list rather
         ' than Nothing.
@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ScanSettings
 
         initDirectoriesToIgnore()
 
-        Options.IsInitialized = True
+        Options.SkipSystemFiles = True
     End Sub
 
     Private Shared Sub initDirectoriesToIgnore()

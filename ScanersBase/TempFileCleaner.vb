@@ -294,24 +294,24 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
             IsSystem = FileSystemHelper.IsSystemFile(filePath)
             IsReadOnly = FileSystemHelper.IsReadOnlyFile(filePath)
-            ' The four branches cover every combination of IsInitialized and ScanLargeFiles, so one of them always returns.
+            ' The four branches cover every combination of SkipSystemFiles and SkipReadOnlyFiles, so one of them always returns.
             ' If an attribute lookup throws, the result is False.
-            If ScanSettings.Options.IsInitialized And Not ScanSettings.Options.ScanLargeFiles Then
+            If ScanSettings.Options.SkipSystemFiles And Not ScanSettings.Options.SkipReadOnlyFiles Then
                 If Not IsSystem Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf Not ScanSettings.Options.IsInitialized And ScanSettings.Options.ScanLargeFiles Then
+            ElseIf Not ScanSettings.Options.SkipSystemFiles And ScanSettings.Options.SkipReadOnlyFiles Then
                 If Not IsReadOnly Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf ScanSettings.Options.IsInitialized And ScanSettings.Options.ScanLargeFiles Then
+            ElseIf ScanSettings.Options.SkipSystemFiles And ScanSettings.Options.SkipReadOnlyFiles Then
                 If Not IsSystem And Not IsReadOnly Then
                     IsFileAllowed = True
                 End If
                 Return IsFileAllowed
-            ElseIf Not ScanSettings.Options.IsInitialized And Not ScanSettings.Options.ScanLargeFiles Then
+            ElseIf Not ScanSettings.Options.SkipSystemFiles And Not ScanSettings.Options.SkipReadOnlyFiles Then
                 Return True
             End If
             IsFileAllowed = False
@@ -490,7 +490,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                             If (IsBrokenLink(S)) Then
                                 AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
                             End If
-                        ElseIf (ScanSettings.Options.ScanInvalidShortcutTargets) Then
+                        ElseIf (ScanSettings.Options.ScanZeroByteFiles) Then
                             If CDbl(FileSystemHelper.GetFileSize(S)) = 0 Then
                                 ' A zero-byte file is skipped if "sendto" appears anywhere in its
                                 ' path.
@@ -537,7 +537,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         GoTo NextFolder
                     End If
                     Try
-                        If ScanSettings.Options.ScanEmptyFolders Then
+                        If ScanSettings.Options.ScanInvalidFolders Then
                             ' A folder matching a temp pattern is reported whole and is not
                             ' descended into.
                             If MatchesTempPattern(S) Then
@@ -550,7 +550,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     Catch ex As Exception
                         ErrorLogger.c(ex)
                     End Try
-                    If ScanSettings.Options.ScanFileHistory Then
+                    If ScanSettings.Options.ScanEmptyFolders Then
                         If IsSafeFolder(S) Then
                             Try
                                 ' A folder counts as empty only when it has no files and no
@@ -592,12 +592,12 @@ NextFolder:
     End Sub
 
     Public Sub CleanAll(ByVal rootFolder As String)
-        ' When TempFilePatterns is empty, a tree walk needs ScanInvalidShortcuts, ScanFileHistory,
-        ' ScanEmptyFolders or ScanInvalidShortcutTargets to be set, and ScanInvalidStartMenu,
+        ' When TempFilePatterns is empty, a tree walk needs ScanInvalidShortcuts, ScanEmptyFolders,
+        ' ScanInvalidFolders or ScanZeroByteFiles to be set, and ScanInvalidStartMenu,
         ' ScanInvalidProgramFiles or ScanForTempFiles alone do not start one. When TempFilePatterns
         ' is Nothing, any of these seven starts the walk.
-        If (ScanSettings.Options.TempFilePatterns IsNot Nothing AndAlso ScanSettings.Options.TempFilePatterns.Count <> 0) OrElse ScanSettings.Options.ScanInvalidStartMenu OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanFileHistory OrElse ScanSettings.Options.ScanInvalidProgramFiles OrElse ScanSettings.Options.ScanForTempFiles OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidShortcutTargets Then
-            If ScanSettings.Options.TempFilePatterns Is Nothing OrElse ScanSettings.Options.TempFilePatterns.Count > 0 OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanFileHistory OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidShortcutTargets Then
+        If (ScanSettings.Options.TempFilePatterns IsNot Nothing AndAlso ScanSettings.Options.TempFilePatterns.Count <> 0) OrElse ScanSettings.Options.ScanInvalidStartMenu OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidProgramFiles OrElse ScanSettings.Options.ScanForTempFiles OrElse ScanSettings.Options.ScanInvalidFolders OrElse ScanSettings.Options.ScanZeroByteFiles Then
+            If ScanSettings.Options.TempFilePatterns Is Nothing OrElse ScanSettings.Options.TempFilePatterns.Count > 0 OrElse ScanSettings.Options.ScanInvalidShortcuts OrElse ScanSettings.Options.ScanEmptyFolders OrElse ScanSettings.Options.ScanInvalidFolders OrElse ScanSettings.Options.ScanZeroByteFiles Then
                 ScanFolderTree(rootFolder)
             End If
         End If
