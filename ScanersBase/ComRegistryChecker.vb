@@ -611,7 +611,7 @@ Public Class ComRegistryChecker
     ''' <summary>
     ''' Entry point of this checker: runs the full COM registry scan.
     ''' </summary>
-    Protected Overrides Sub Title()
+    Protected Overrides Sub DoWork()
         ScanComRegistry()
     End Sub
 End Class

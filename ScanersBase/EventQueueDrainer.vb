@@ -10,7 +10,7 @@ Friend Class EventQueueDrainer(Of TItem As {EventArgs, IScanListItem})
 
 #Region "Methods"
 
-  Protected Overrides Sub Title()
+  Protected Overrides Sub DoWork()
     Me.DrainQueue()
   End Sub
 
@@ -36,7 +36,7 @@ Friend Class EventQueueDrainer(Of TItem As {EventArgs, IScanListItem})
 
         ' Every item is removed and reported, selected or not, before the stop check.
         _queue.Remove(item)
-        Me.AddChanged(item)
+        Me.Report(item)
         Me.ThrowIfStopped()
       Next
 

@@ -287,15 +287,15 @@ Public Class FileTypeScanner
     End Sub
 
     ''' <summary>
-    ''' Refresh runs first, then IsEnabled. Both share BasePath and RootKey, so they must not run
+    ''' ScanFileTypes runs first, then ScanFileExtensions. Both share BasePath and RootKey, so they must not run
     ''' concurrently on one instance.
     ''' </summary>
-    Protected Overrides Sub Title()
-        Refresh()
-        IsEnabled()
+    Protected Overrides Sub DoWork()
+        ScanFileTypes()
+        ScanFileExtensions()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub ScanFileTypes()
         SetStatus("File Type: ClassesRoot")
         ThrowIfStopped()
         Try
@@ -411,7 +411,7 @@ Public Class FileTypeScanner
     ''' For each extension under FileExts, this validates OpenWithList application names and
     ''' OpenWithProgids ProgIDs.
     ''' </summary>
-    Public Sub IsEnabled()
+    Public Sub ScanFileExtensions()
         SetStatus("File Extension: Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts")
         ThrowIfStopped()
         Try

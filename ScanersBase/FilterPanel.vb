@@ -41,9 +41,9 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         _statusLabel = statusLabel
         _source = source
         _items = New List(Of T)()
-        AddHandler source.onProgress, AddressOf OnItemAdded
-        AddHandler source.Changed, AddressOf OnSourceChanged
-        AddHandler source.Started, AddressOf OnSourceStarted
+        AddHandler source.ItemReported, AddressOf OnItemAdded
+        AddHandler source.Finished, AddressOf OnSourceChanged
+        AddHandler source.StatusChanged, AddressOf OnSourceStarted
         _countLabel = New Label() With {.TextAlign = ContentAlignment.MiddleCenter}
         AddHandler listControl.Click, AddressOf OnListClick
     End Sub
@@ -53,7 +53,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
     End Function
 
     Public Function CanLoad() As Boolean
-        Return _source.IsEnabled()
+        Return _source.IsRunning()
     End Function
 
     Public Function GetItemCount() As Integer
@@ -67,7 +67,7 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
     End Sub
 
     Private Sub OnSourceStarted(ByVal sender As Object, ByVal e As EventArgs)
-        _statusText = _source.Title()
+        _statusText = _source.GetStatus()
         Try
             UpdateStatus()
         Catch ex As Exception
@@ -93,10 +93,10 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         ' The drainer walks its own copy, so OnItemRemoved can shrink _items during the drain.
         Dim snapshot As New List(Of T)(_items.ToArray())
         Dim drainer As IEventSource(Of T) = New EventQueueDrainer(Of T)(snapshot)
-        AddHandler drainer.onProgress, AddressOf OnItemRemoved
-        ' The drainer's Started event marks completion and ends the refresh.
-        AddHandler drainer.Started, AddressOf OnDrainFinished
-        drainer.AddChanged(True)
+        AddHandler drainer.ItemReported, AddressOf OnItemRemoved
+        ' The drainer's StatusChanged event marks completion and ends the refresh.
+        AddHandler drainer.StatusChanged, AddressOf OnDrainFinished
+        drainer.Start(True)
     End Sub
 
     Private Sub OnRefreshStarted()
@@ -162,26 +162,26 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
     End Sub
 
     Public Sub SetFilterActive(ByVal active As Boolean)
-        ' No matching RefreshFinished is raised here. It comes later from the source's Changed
+        ' No matching RefreshFinished is raised here. It comes later from the source's Finished
         ' event.
         OnRefreshStarted()
         _filterActive = active
         If active Then
             ' The host is disabled only on activation, and ResumeFiltering re-enables it. If
-            ' _source.Refresh throws there, the host stays disabled.
+            ' _source.RequestStop throws there, the host stays disabled.
             GetHostControl().Enabled = False
         End If
         ' The list is cleared before the source restarts, so items reported afterwards start from
         ' empty.
         _items.Clear()
         _listControl.Enabled = False
-        _source.AddChanged(active)
+        _source.Start(active)
         _countLabel.Text = String.Empty
     End Sub
 
     Public Sub ResumeFiltering()
         Try
-            _source.Refresh()
+            _source.RequestStop()
             If _filterActive Then
                 GetHostControl().Enabled = True
             End If

@@ -5,11 +5,11 @@ Public Class HelpRegistryReader
 
 #Region "Methods"
 
-  Protected Overrides Sub Title()
-    Me.IsEnabled()
+  Protected Overrides Sub DoWork()
+    Me.ScanHelpFiles()
   End Sub
 
-  Public Sub IsEnabled()
+  Public Sub ScanHelpFiles()
     Dim strB As String = Nothing
     Dim str As String = Nothing
 

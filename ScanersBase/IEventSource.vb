@@ -1,18 +1,18 @@
 ''' <summary>
-''' T is the argument type that onProgress events carry.
+''' T is the argument type that ItemReported events carry.
 ''' </summary>
 Public Interface IEventSource(Of T As EventArgs)
 
-    Function Title() As String
-    Function IsEnabled() As Boolean
+    Function GetStatus() As String
+    Function IsRunning() As Boolean
 
     'events
-    Event Changed As EventHandler
-    Event onProgress As EventHandler(Of T)
-    Event Started As EventHandler
+    Event Finished As EventHandler
+    Event ItemReported As EventHandler(Of T)
+    Event StatusChanged As EventHandler
 
     'methods
-    Sub AddChanged(ByVal value As Boolean)
-    Sub Refresh()
+    Sub Start(ByVal async As Boolean)
+    Sub RequestStop()
 
 End Interface

@@ -33,7 +33,7 @@ Public Class RegistryAppPathScanner
 
     Public Shared Function IsChineseCharacter(ByVal ch As Char) As Boolean
         Try
-            If IsCjkIdeograph(ch) OrElse AddChanged(ch) Then
+            If IsCjkIdeograph(ch) OrElse IsCjkSymbol(ch) Then
                 Return True
             Else
                 Return False
@@ -57,7 +57,7 @@ Public Class RegistryAppPathScanner
         End If
     End Function
 
-    Public Shared Overloads Function AddChanged(ByVal ch As Char) As Boolean
+    Public Shared Function IsCjkSymbol(ByVal ch As Char) As Boolean
         ' Covers the CJK Symbols and Punctuation block, such as the ideographic space and
         ' brackets.
         If System.Text.RegularExpressions.Regex.IsMatch(ch.ToString(), "^\p{IsCJKSymbolsandPunctuation}$") Then
@@ -202,7 +202,7 @@ Public Class RegistryAppPathScanner
     Private Sub CheckAppPathEntries(ByVal root As RegistryKey, ByVal path As String)
         Try
             ' The result accumulates with And, so one False from this key or any descendant
-            ' visited by ScanAppPathKeys keeps the flag False until IsEnabled resets it.
+            ' visited by ScanAppPathKeys keeps the flag False until ScanAppPaths resets it.
             Me.pathsValid = Me.pathsValid And HasValidEntries(root, path)
         Catch ex As CancelledException
             Throw
@@ -331,8 +331,8 @@ Public Class RegistryAppPathScanner
 
 #Region "Override"
 
-    Protected Overrides Sub Title()
-        Me.IsEnabled()
+    Protected Overrides Sub DoWork()
+        Me.ScanAppPaths()
         ' App Paths and Classes\Applications are checked first, then the current user's software
         ' tree, then the machine's.
         ScanHive(Microsoft.Win32.Registry.CurrentUser, "Software")
@@ -348,7 +348,7 @@ Public Class RegistryAppPathScanner
         ScanSubKeys(root, path)
     End Sub
 
-    Public Sub IsEnabled()
+    Public Sub ScanAppPaths()
         SetStatus("Applicaton Path: SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths")
         ThrowIfStopped()
 

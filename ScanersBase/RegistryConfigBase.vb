@@ -112,7 +112,7 @@ Public MustInherit Class RegistryConfigBase
         If Not KeyValidator.IsReportable(keyPath, entryName) Then Exit Sub
 
         item.Marked = True
-        Me.AddChanged(item)
+        Me.Report(item)
 
     End Sub
 

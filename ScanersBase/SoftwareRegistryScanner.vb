@@ -6,7 +6,7 @@ Public Class SoftwareRegistryScanner
     Inherits RegistryConfigBase
 
     ''' <summary>
-    ''' Accumulated with And across one top-level subtree. IsEnabled resets it to True before the
+    ''' Accumulated with And across one top-level subtree. ScanSoftware resets it to True before the
     ''' next top-level key, so results never carry over.
     ''' </summary>
     Private checkResult As Boolean = True
@@ -37,7 +37,7 @@ Public Class SoftwareRegistryScanner
 
         Try
 
-            ' The children of this exact path are never walked. IsEnabled still runs CheckKey on
+            ' The children of this exact path are never walked. ScanSoftware still runs CheckKey on
             ' the key itself.
             If keyPath = "SOFTWARE\Wow6432Node" Then
             Else
@@ -71,11 +71,11 @@ Public Class SoftwareRegistryScanner
         End Try
     End Sub
 
-    Protected Overrides Sub Title()
-        IsEnabled()
+    Protected Overrides Sub DoWork()
+        ScanSoftware()
     End Sub
 
-    Public Sub IsEnabled()
+    Public Sub ScanSoftware()
         Dim machineKeyNames() As String
         Dim machineIndex As Integer
 

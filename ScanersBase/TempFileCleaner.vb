@@ -33,7 +33,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         allowThumbsDb = IsThumbsDbAllowed()
     End Sub
 
-    Protected Overrides Sub Title()
+    Protected Overrides Sub DoWork()
         ' System locations are scanned before the drive walk, so items found in both places are
         ' reported twice.
         If (OptionChecker.IsOptionOn("ScanForTempFiles")) Then
@@ -178,7 +178,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         For n As Int32 = 0 To TDir.Length - 1
                             CTI = TDir(n)
                             Try
-                                AddResult(False, CTI.FullName, AddChanged(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                                AddResult(False, CTI.FullName, GetDirectorySize(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
@@ -203,21 +203,21 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     ''' 100-byte file plus a subfolder holding a 50-byte file gives 150. Any access error is passed
     ''' to the caller.
     ''' </summary>
-    Public Overloads Shared Function AddChanged(ByVal DirInfo As DirectoryInfo) As Int64
-        AddChanged = 0
+    Public Shared Function GetDirectorySize(ByVal DirInfo As DirectoryInfo) As Int64
+        GetDirectorySize = 0
         Dim FI As System.IO.FileInfo()
         FI = DirInfo.GetFiles()
         Dim FileInformation As System.IO.FileInfo
         For n As Int32 = 0 To FI.Length - 1
             FileInformation = FI(n)
-            AddChanged += FileInformation.Length()
+            GetDirectorySize += FileInformation.Length()
         Next
         Dim TI As System.IO.DirectoryInfo()
         TI = DirInfo.GetDirectories()
         Dim DirectoryInformation As System.IO.DirectoryInfo
         For n As Int32 = 0 To TI.Length - 1
             DirectoryInformation = TI(n)
-            AddChanged += AddChanged(DirectoryInformation)
+            GetDirectorySize += GetDirectorySize(DirectoryInformation)
         Next
 
     End Function
@@ -259,7 +259,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ' and the item is logged and not reported.
             Dim FI As New ScanResult(IsFile, ItemPath, Size, System.Convert.ToInt64(Size), Description, FileSystemHelper.GetLastAccessTime(ItemPath))
 
-            MyBase.AddChanged(FI)
+            MyBase.Report(FI)
             resultCount += 1
             ThrowIfStopped()
         Catch ex As CancelledException

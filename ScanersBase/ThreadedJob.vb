@@ -12,32 +12,32 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
 #Region "Events"
 
-    Private Event Finished As EventHandler Implements IEventSource(Of T0).Changed
-    Private Event Received As EventHandler(Of T0) Implements IEventSource(Of T0).onProgress
-    Private Event StatusChanged As EventHandler Implements IEventSource(Of T0).Started
+    Private Event Finished As EventHandler Implements IEventSource(Of T0).Finished
+    Private Event Received As EventHandler(Of T0) Implements IEventSource(Of T0).ItemReported
+    Private Event StatusChanged As EventHandler Implements IEventSource(Of T0).StatusChanged
 
-    Public Sub AddStarted(ByVal A_0 As EventHandler)
-        AddHandler Finished, A_0
+    Public Sub AddFinished(ByVal handler As EventHandler)
+        AddHandler Finished, handler
     End Sub
 
-    Public Sub RemoveStarted(ByVal A_0 As EventHandler)
-        RemoveHandler Finished, A_0
+    Public Sub RemoveFinished(ByVal handler As EventHandler)
+        RemoveHandler Finished, handler
     End Sub
 
-    Public Sub AddReceived(ByVal A_0 As EventHandler(Of T0))
-        AddHandler Received, A_0
+    Public Sub AddReceived(ByVal handler As EventHandler(Of T0))
+        AddHandler Received, handler
     End Sub
 
-    Public Sub RemoveReceived(ByVal A_0 As EventHandler(Of T0))
-        RemoveHandler Received, A_0
+    Public Sub RemoveReceived(ByVal handler As EventHandler(Of T0))
+        RemoveHandler Received, handler
     End Sub
 
-    Public Sub AddChanged(ByVal A_0 As EventHandler)
-        AddHandler StatusChanged, A_0
+    Public Sub AddStatusChanged(ByVal handler As EventHandler)
+        AddHandler StatusChanged, handler
     End Sub
 
-    Public Sub RemoveChanged(ByVal A_0 As EventHandler)
-        RemoveHandler StatusChanged, A_0
+    Public Sub RemoveStatusChanged(ByVal handler As EventHandler)
+        RemoveHandler StatusChanged, handler
     End Sub
 
 #End Region
@@ -51,16 +51,16 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
         End Get
     End Property
 
-    Private Function GetTitle() As String Implements IEventSource(Of T0).Title
+    Private Function GetStatus() As String Implements IEventSource(Of T0).GetStatus
         Return Status
     End Function
 
-    Protected Sub SetStatus(ByVal A_0 As String)
+    Protected Sub SetStatus(ByVal status As String)
         Try
             ' Only the write is locked; StatusChanged is raised outside the lock, on the caller's
             ' thread, and handler exceptions are logged, not rethrown.
             SyncLock Me
-                pStatus = A_0
+                pStatus = status
             End SyncLock
             RaiseEvent StatusChanged(Me, EventArgs.Empty)
         Catch ex As Exception
@@ -78,9 +78,9 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
     ''' thread, or the pool when UseThreadPool is set. The flag is set first so an early
     ''' ThrowIfStopped does not cancel.
     ''' </summary>
-    Public Sub AddChanged(ByVal A_0 As Boolean) Implements IEventSource(Of T0).AddChanged
+    Public Sub Start(ByVal async As Boolean) Implements IEventSource(Of T0).Start
         pKeepWorking = True
-        If Not A_0 Then
+        If Not async Then
             RunWorker(Nothing)
         Else
             If Not UseThreadPool Then
@@ -98,7 +98,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
     ''' <summary>
     ''' Only clears the flag; the job stops at its next ThrowIfStopped call.
     ''' </summary>
-    Public Sub RequestStop() Implements IEventSource(Of T0).Refresh
+    Public Sub RequestStop() Implements IEventSource(Of T0).RequestStop
         pKeepWorking = False
     End Sub
 
@@ -108,7 +108,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
         End Get
     End Property
 
-    Private Function GetIsEnabled() As Boolean Implements IEventSource(Of T0).IsEnabled
+    Private Function GetIsRunning() As Boolean Implements IEventSource(Of T0).IsRunning
         Return IsRunning
     End Function
 
@@ -117,7 +117,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
 #Region "База"
 
-    Protected Sub RunWorker(ByVal A_0 As Object)
+    Protected Sub RunWorker(ByVal state As Object)
 
         Try
 
@@ -127,7 +127,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
             RunningJobs.Add(Me)
 
-            Title()
+            DoWork()
 
             SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
 
@@ -158,7 +158,7 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
     End Sub
 
-    Protected MustOverride Sub Title()
+    Protected MustOverride Sub DoWork()
 
     ''' <summary>
     ''' Jobs call this between steps; Sleep(0) yields the rest of the time slice.
@@ -174,8 +174,8 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
 #Region "Receive"
 
-    Public Sub AddChanged(ByVal A_0 As T0)
-        RaiseEvent Received(Me, A_0)
+    Public Sub Report(ByVal item As T0)
+        RaiseEvent Received(Me, item)
     End Sub
 
 #End Region

@@ -39,8 +39,8 @@ Public Class ScanersBaseTests
 
     Private Shared Function Scan(Of T As EventArgs)(ByVal job As IEventSource(Of T)) As List(Of T)
         Dim found As New List(Of T)
-        AddHandler job.onProgress, Sub(sender, e) found.Add(e)
-        job.AddChanged(False)
+        AddHandler job.ItemReported, Sub(sender, e) found.Add(e)
+        job.Start(False)
         Return found
     End Function
 
@@ -205,7 +205,7 @@ Public Class ScanersBaseTests
     Private Class FailingJob
         Inherits ThreadedJob(Of EventArgs)
 
-        Protected Overrides Sub Title()
+        Protected Overrides Sub DoWork()
             Throw New IOException("The drive is gone")
         End Sub
     End Class
@@ -215,11 +215,11 @@ Public Class ScanersBaseTests
         Dim job As New FailingJob()
         Dim worker As Threading.Thread = Nothing
         Dim ended As New Threading.ManualResetEvent(False)
-        job.AddStarted(Sub(s, e)
+        job.AddFinished(Sub(s, e)
                            worker = Threading.Thread.CurrentThread
                            ended.Set()
                        End Sub)
-        job.AddChanged(True)
+        job.Start(True)
         Assert.True(ended.WaitOne(10000))
         Assert.True(worker.Join(10000))
         Assert.False(job.IsRunning)
