@@ -107,10 +107,10 @@ Public Class DiskCleanerPage
     End Sub
 
     ''' <summary>
-    ''' A finding added to (IsExpanded) or removed from the FilterPanel, on the UI thread.
+    ''' A finding added to (IsListed) or removed from the FilterPanel, on the UI thread.
     ''' </summary>
     Private Sub ItemChanged(ByVal sender As Object, ByVal item As ScanResult)
-        If item.IsExpanded Then
+        If item.IsListed Then
             If resultList.Columns.Count = 0 Then resultList.Columns.AddRange(item.Columns())
             filling = True
             resultList.Items.Add(New ListViewItem(item.GetTags()) With {.Tag = item, .Checked = item.IsSelected})
@@ -142,7 +142,7 @@ Public Class DiskCleanerPage
             If row.Checked Then ticked.Add(DirectCast(row.Tag, IScanListItem))
         Next
         If resultList.Items.Count > 0 Then
-            deleteButton.Text = DirectCast(resultList.Items(0).Tag, IScanListItem).GetKeyFor(ticked.ToArray())
+            deleteButton.Text = DirectCast(resultList.Items(0).Tag, IScanListItem).GetFixText(ticked.ToArray())
         Else
             deleteButton.Text = Localizer.a(1106, "Delete")
         End If

@@ -100,11 +100,11 @@ Public Class RegistryCleanerPage
     End Sub
 
     ''' <summary>
-    ''' A finding listed (IsExpanded) or, once fixed or passed over by Fix, taken off the list.
+    ''' A finding listed (IsListed) or, once fixed or passed over by Fix, taken off the list.
     ''' </summary>
     Private Sub PanelItemChanged(ByVal sender As Object, ByVal item As RegistryItem)
         Dim entry As IScanListItem = item
-        If entry.IsExpanded Then
+        If entry.IsListed Then
             If resultList.Columns.Count = 0 Then resultList.Columns.AddRange(entry.Columns())
             resultList.Items.Add(New ListViewItem(entry.GetTags()) With {.Tag = item, .Checked = entry.IsSelected})
             ' Findings are fixed once the scan is over, as on the Disk Cleaner page.

@@ -26,7 +26,7 @@ Friend Class EventQueueDrainer(Of TItem As {EventArgs, IScanListItem})
       For Each item In items
         If (item.IsSelected = True) Then
           Try
-            item.Validate()
+            item.Fix()
           Catch ex As CancelledException
             Throw
           Catch ex As Exception

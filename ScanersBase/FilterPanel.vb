@@ -135,9 +135,9 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         Dim count As Integer = _items.Count
         ' A zero count shows a blank label instead of "0".
         _countLabel.Text = If(count = 0, String.Empty, count.ToString())
-        ' IsExpanded is set only when ItemChanged has a listener: True on add, False on remove.
+        ' IsListed is set only when ItemChanged has a listener: True on add, False on remove.
         If ItemChangedEvent IsNot Nothing Then
-            item.IsExpanded = added
+            item.IsListed = added
             RaiseEvent ItemChanged(Me, item)
         End If
     End Sub

@@ -1,14 +1,14 @@
 ''' <summary>
-''' Contract for a row in the results list: selection, expansion, menu and columns.
+''' Contract for a row in the results list: selection, listing, fix, menu and columns.
 ''' </summary>
 Public Interface IScanListItem
     Property IsSelected() As Boolean
     ReadOnly Property DisplayName() As String
     ReadOnly Property Menu() As ContextMenu
-    Function GetKeyFor(ByVal items As IScanListItem()) As String
-    Property IsExpanded() As Boolean
+    Function GetFixText(ByVal items As IScanListItem()) As String
+    Property IsListed() As Boolean
 
-    Sub Validate()
+    Sub Fix()
     Function GetTags() As String()
     Function Columns() As ColumnHeader()
 End Interface

@@ -1,31 +1,31 @@
 Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegistryFinding
 
-    Private pName As String
+    Private pCategory As String
     Public Marked As Boolean
-    Private pLocation As String
-    Private pProject As String
-    Private pType As String
-    Private pFolder As String
-    Private pPath As String
+    Private pHive As String
+    Private pKeyPath As String
+    Private pKind As String
+    Private pData As String
+    Private pValueName As String
 
     ''' <summary>
-    ''' Items start checked and with pSupported True.
+    ''' Items start checked and with pListed True.
     ''' </summary>
     Private pChecked As Boolean = True
-    Private pSupported As Boolean = True
+    Private pListed As Boolean = True
 
 
     ''' <summary>
-    ''' Argument order is location, project, path, folder, name, type; nothing is checked.
+    ''' Argument order is hive, key path, value name, data, category, kind; nothing is checked.
     ''' </summary>
-    Public Sub New(ByVal A_0 As String, ByVal A_1 As String, ByVal A_2 As String, ByVal A_3 As String, ByVal A_4 As String, ByVal A_5 As String)
+    Public Sub New(ByVal hive As String, ByVal keyPath As String, ByVal valueName As String, ByVal data As String, ByVal category As String, ByVal kind As String)
 
-        pLocation = A_0
-        pProject = A_1
-        pPath = A_2
-        pFolder = A_3
-        pName = A_4
-        pType = A_5
+        pHive = hive
+        pKeyPath = keyPath
+        pValueName = valueName
+        pData = data
+        pCategory = category
+        pKind = kind
 
     End Sub
 
@@ -34,19 +34,19 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegi
 
     Public ReadOnly Property Root() As String
         Get
-            Return pLocation
+            Return pHive
         End Get
     End Property
 
-    Public ReadOnly Property Parent() As String
+    Public ReadOnly Property KeyPath() As String
         Get
-            Return pProject
+            Return pKeyPath
         End Get
     End Property
 
-    Public ReadOnly Property Columns() As String
+    Public ReadOnly Property ValueName() As String
         Get
-            Return pPath
+            Return pValueName
         End Get
     End Property
 
@@ -56,16 +56,16 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegi
         End Get
     End Property
 
-    Public Sub Open() Implements IScanListItem.Validate
+    Public Sub Fix() Implements IScanListItem.Fix
 
-        KeyValidator.DeleteFinding(pLocation, pProject, pPath, pType)
+        KeyValidator.DeleteFinding(pHive, pKeyPath, pValueName, pKind)
 
         ' Each call adds a 50 ms pause, so validating 20 items takes at least one second.
         Threading.Thread.Sleep(50)
 
     End Sub
 
-    Public Property Menu() As Boolean Implements IScanListItem.IsSelected, IRegistryFinding.Checked
+    Public Property IsSelected() As Boolean Implements IScanListItem.IsSelected, IRegistryFinding.Checked
         Get
             Return pChecked
         End Get
@@ -74,25 +74,25 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegi
         End Set
     End Property
 
-    Public ReadOnly Property IsSelected() As String
+    Public ReadOnly Property FullKey() As String
         Get
             ' Parts "A", "B", "C", "D" give "A\B\C\D". An empty part leaves a doubled backslash.
             ' This string is the key, the display name and the first tag.
-            Return pLocation & "\" & pProject & "\" & pPath & "\" & pFolder
+            Return pHive & "\" & pKeyPath & "\" & pValueName & "\" & pData
         End Get
     End Property
 
     Private Function GetKey() As String Implements IRegistryFinding.GetKey
-        Return IsSelected
+        Return FullKey
     End Function
 
-    Public ReadOnly Property GetDisplayPath() As String Implements IScanListItem.DisplayName
+    Public ReadOnly Property DisplayName() As String Implements IScanListItem.DisplayName
         Get
-            Return IsSelected
+            Return FullKey
         End Get
     End Property
 
-    Public ReadOnly Property Validate() As ContextMenu Implements IScanListItem.Menu
+    Public ReadOnly Property Menu() As ContextMenu Implements IScanListItem.Menu
         Get
             ' A new menu is built on every read.
             Dim mi As New MenuItem(Localizator.SG.Get(1143, "Open in Regedit"), AddressOf OpenInRegedit)
@@ -101,30 +101,30 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegi
         End Get
     End Property
 
-    Public Function GetKeyFor(ByVal A_0() As IScanListItem) As String Implements IScanListItem.GetKeyFor
+    Public Function GetFixText(ByVal items() As IScanListItem) As String Implements IScanListItem.GetFixText
 
         ' Counts the array passed in: three items give "Delete (3)".
-        Return String.Format(Localizator.SG.Get(1106, "Delete") & " ({0})", A_0.Length)
+        Return String.Format(Localizator.SG.Get(1106, "Delete") & " ({0})", items.Length)
 
     End Function
 
-    Public Property Visible() As Boolean Implements IScanListItem.IsExpanded
+    Public Property IsListed() As Boolean Implements IScanListItem.IsListed
         Get
-            Return pSupported
+            Return pListed
         End Get
         Set(ByVal value As Boolean)
-            pSupported = value
+            pListed = value
         End Set
     End Property
 
     Public Function GetTags() As String() Implements IScanListItem.GetTags
 
         ' Tag order is full key, name, root.
-        Return New String() {IsSelected, pName, Root}
+        Return New String() {FullKey, pCategory, Root}
 
     End Function
 
-    Public Function DisplayName() As ColumnHeader() Implements IScanListItem.Columns
+    Public Function Columns() As ColumnHeader() Implements IScanListItem.Columns
 
         Dim ch1 As New ColumnHeader() With {.Text = Localizator.SG.Get(1118, "Name"), .Width = 370}
         Dim ch2 As New ColumnHeader() With {.Text = Localizator.SG.Get(1120, "Type"), .Width = 150, .TextAlign = HorizontalAlignment.Center}
@@ -134,14 +134,14 @@ Public Class RegistryItem : Inherits EventArgs : Implements IScanListItem, IRegi
 
     End Function
 
-    Private Sub OpenInRegedit(ByVal A_0 As Object, ByVal A_1 As EventArgs)
+    Private Sub OpenInRegedit(ByVal sender As Object, ByVal e As EventArgs)
 
         Try
 
-            ' Opens at location\project with the path passed separately; the folder is not used.
+            ' Opens at hive\key path with the value name passed separately; the data is not used.
             ' Errors are only logged.
-            Dim key As String = pLocation & "\" & pProject
-            RegeditLauncher.OpenAt(key, pPath)
+            Dim key As String = pHive & "\" & pKeyPath
+            RegeditLauncher.OpenAt(key, pValueName)
 
         Catch ex As Exception
             ErrorLogger.c(ex)

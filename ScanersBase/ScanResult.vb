@@ -5,7 +5,7 @@
 Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
 
     Private pSelected As Boolean = True
-    Private pExpanded As Boolean
+    Private pListed As Boolean
 
     Public ReadOnly IsFile As Boolean
     Public ReadOnly Path As String
@@ -32,12 +32,12 @@ Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
         End Set
     End Property
 
-    Public Property IsExpanded() As Boolean Implements IScanListItem.IsExpanded
+    Public Property IsListed() As Boolean Implements IScanListItem.IsListed
         Get
-            Return pExpanded
+            Return pListed
         End Get
         Set(ByVal value As Boolean)
-            pExpanded = value
+            pListed = value
         End Set
     End Property
 
@@ -53,11 +53,11 @@ Public Class ScanResult : Inherits EventArgs : Implements IScanListItem
         End Get
     End Property
 
-    Public Function GetKeyFor(ByVal items() As IScanListItem) As String Implements IScanListItem.GetKeyFor
+    Public Function GetFixText(ByVal items() As IScanListItem) As String Implements IScanListItem.GetFixText
         Return String.Format(Localizator.SG.Get(1106, "Delete") & " ({0})", items.Length)
     End Function
 
-    Public Sub Validate() Implements IScanListItem.Validate
+    Public Sub Fix() Implements IScanListItem.Fix
         If IsFile Then
             File.Delete(Path)
         Else

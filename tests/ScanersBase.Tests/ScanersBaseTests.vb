@@ -45,7 +45,7 @@ Public Class ScanersBaseTests
     End Function
 
     Private Shared Function Keys(ByVal items As List(Of RegistryItem)) As String()
-        Return items.Select(Function(i) (i.Parent & "|" & i.Columns).ToLower()).ToArray()
+        Return items.Select(Function(i) (i.KeyPath & "|" & i.ValueName).ToLower()).ToArray()
     End Function
 
     <Fact>
@@ -74,7 +74,7 @@ Public Class ScanersBaseTests
         Const exts As String = "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\"
         Put(Registry.CurrentUser, exts & ".hddoopen")
         Put(Registry.CurrentUser, exts & ".hddoopen\OpenWithList")
-        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.Parent & "|" & i.GetTags()(1)).ToList()
+        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.KeyPath & "|" & i.GetTags()(1)).ToList()
         Assert.Contains(exts & ".hddoopen|Invalid FileExt", found)
     End Sub
 
@@ -146,7 +146,7 @@ Public Class ScanersBaseTests
     <InlineData("", "key", False)>
     Public Sub FixingARegistryItemRemovesItsValueOrItsKey(ByVal name As String, ByVal kind As String, ByVal keyStays As Boolean)
         Put(Registry.LocalMachine, "SOFTWARE\HDDOFix", "Bad", Missing).SetValue("Other", "1")
-        CType(New RegistryItem("HKEY_LOCAL_MACHINE", "SOFTWARE\HDDOFix", name, Missing, "Invalid Path", kind), IScanListItem).Validate()
+        CType(New RegistryItem("HKEY_LOCAL_MACHINE", "SOFTWARE\HDDOFix", name, Missing, "Invalid Path", kind), IScanListItem).Fix()
         Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HDDOFix")
         Assert.Equal(keyStays, key IsNot Nothing)
         If keyStays Then Assert.Equal(New String() {"Other"}, key.GetValueNames())
@@ -162,7 +162,7 @@ Public Class ScanersBaseTests
         Else
             Directory.CreateDirectory(Path.Combine(target, "sub"))
         End If
-        CType(New ScanResult(isFile, target, "1", 1, "Temp File", ""), IScanListItem).Validate()
+        CType(New ScanResult(isFile, target, "1", 1, "Temp File", ""), IScanListItem).Fix()
         Assert.False(System.IO.File.Exists(target) OrElse Directory.Exists(target))
     End Sub
 
@@ -186,7 +186,7 @@ Public Class ScanersBaseTests
         Environment.SetEnvironmentVariable("TEMP", temp)
         Dim panel As New FilterPanel(Of ScanResult)(New Panel(), New ListView(), New Label(), New TempFileCleaner(temp), temp)
         Dim listed As New List(Of ScanResult)
-        AddHandler panel.ItemChanged, Sub(s, item) If item.IsExpanded Then listed.Add(item)
+        AddHandler panel.ItemChanged, Sub(s, item) If item.IsListed Then listed.Add(item)
         panel.SetFilterActive(False)
         Assert.True(panel.GetItemCount() >= 2)
         For Each item In listed
