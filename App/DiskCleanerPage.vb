@@ -69,17 +69,17 @@ Public Class DiskCleanerPage
         filter._countLabel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         Controls.AddRange(New Control() {deleteButton, filter._countLabel})
         AddHandler filter.ItemChanged, AddressOf ItemChanged
-        AddHandler filter.RefreshStarted, AddressOf Started
-        AddHandler filter.RefreshFinished, AddressOf Finished
+        AddHandler filter.WorkStarted, AddressOf Started
+        AddHandler filter.WorkFinished, AddressOf Finished
 
         resultList.Items.Clear()
         scanning = True
         stopButton.Enabled = True
-        filter.SetFilterActive(True)
+        filter.StartScan(True)
     End Sub
 
     Private Sub StopClick(ByVal sender As Object, ByVal e As EventArgs)
-        filter.ResumeFiltering()
+        filter.StopScan()
     End Sub
 
     ''' <summary>
@@ -98,8 +98,8 @@ Public Class DiskCleanerPage
             Return
         End If
         If sender IsNot filter Then Return
-        ' ResumeFiltering unlocks the drive box and Scan again.
-        filter.ResumeFiltering()
+        ' StopScan unlocks the drive box and Scan again.
+        filter.StopScan()
         scanning = False
         stopButton.Enabled = False
         deleteButton.Enabled = resultList.Items.Count > 0

@@ -46,7 +46,7 @@ Public Class RegistryCleanerPage
                 New HelpRegistryReader(), New ComRegistryChecker()}
             Dim panel As New FilterPanel(Of RegistryItem)(scanButton, fixButton, statusLabel, scanner, LogPaths.s)
             AddHandler panel.ItemChanged, AddressOf PanelItemChanged
-            AddHandler panel.RefreshFinished, AddressOf PanelRefreshFinished
+            AddHandler panel.WorkFinished, AddressOf PanelRefreshFinished
             panels.Add(panel)
         Next
 
@@ -66,7 +66,7 @@ Public Class RegistryCleanerPage
     Private Sub StopClick(ByVal sender As Object, ByVal e As EventArgs)
         stopping = True
         stopButton.Enabled = False
-        If scanIndex >= 0 Then panels(scanIndex).ResumeFiltering()
+        If scanIndex >= 0 Then panels(scanIndex).StopScan()
     End Sub
 
     ''' <summary>
@@ -75,7 +75,7 @@ Public Class RegistryCleanerPage
     Private Sub StartScanner(ByVal index As Integer)
         If index < panels.Count AndAlso Not stopping Then
             scanIndex = index
-            panels(index).SetFilterActive(True)
+            panels(index).StartScan(True)
         Else
             scanIndex = -1
             stopButton.Enabled = False
@@ -94,7 +94,7 @@ Public Class RegistryCleanerPage
             BeginInvoke(New EventHandler(AddressOf PanelRefreshFinished), sender, e)
             Return
         End If
-        If scanIndex >= 0 AndAlso sender Is panels(scanIndex) AndAlso Not panels(scanIndex).CanLoad() Then
+        If scanIndex >= 0 AndAlso sender Is panels(scanIndex) AndAlso Not panels(scanIndex).IsRunning() Then
             StartScanner(scanIndex + 1)
         End If
     End Sub

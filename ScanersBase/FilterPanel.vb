@@ -1,58 +1,58 @@
 ''' <summary>
 ''' T must be both EventArgs and IScanListItem. Items arrive from the source, and exclusions are
-''' looked up per filter key.
+''' looked up in the exclusions file of the given folder.
 ''' </summary>
 Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
 
     Private ReadOnly _hostControl As Control
-    Public _listControl As Control
+    Public _fixControl As Control
     Public _countLabel As Label
     Public _filterButton As Control
     Public _items As List(Of T)
 
-    Private _isRefreshing As Boolean
+    Private _isFixing As Boolean
     Private _source As IEventSource(Of T)
-    Private _filterActive As Boolean
+    Private _startedAsync As Boolean
 
     Public _statusLabel As Label
     Private _statusText As String
-    Private _filterKey As String
+    Private _exclusionsFolder As String
 
-    Public Event RefreshStarted As EventHandler
-    Public Event RefreshFinished As EventHandler
+    Public Event WorkStarted As EventHandler
+    Public Event WorkFinished As EventHandler
     Public Event ItemChanged As EventHandler(Of T)
     Public Event FilterRequested As EventHandler(Of ItemsEventArgs(Of T))
 
-    Public Sub New(ByVal hostControl As Control, ByVal listControl As Control, ByVal statusLabel As Label, ByVal source As IEventSource(Of T), ByVal filterButton As Control, ByVal filterKey As String)
+    Public Sub New(ByVal hostControl As Control, ByVal fixControl As Control, ByVal statusLabel As Label, ByVal source As IEventSource(Of T), ByVal filterButton As Control, ByVal exclusionsFolder As String)
         ' The chained constructor wires the source and list handlers first. This overload adds the
         ' button, whose enabled state then follows the list.
-        Me.New(hostControl, listControl, statusLabel, source, filterKey)
+        Me.New(hostControl, fixControl, statusLabel, source, exclusionsFolder)
         _filterButton = filterButton
-        _filterKey = filterKey
+        _exclusionsFolder = exclusionsFolder
         AddHandler _filterButton.Click, AddressOf OnFilterClick
-        AddHandler _listControl.EnabledChanged, AddressOf OnListEnabledChanged
+        AddHandler _fixControl.EnabledChanged, AddressOf OnFixControlEnabledChanged
         filterButton.Text = Localizator.SG.Get(1308, "Filter")
     End Sub
 
-    Public Sub New(ByVal hostControl As Control, ByVal listControl As Control, ByVal statusLabel As Label, ByVal source As IEventSource(Of T), ByVal filterKey As String)
+    Public Sub New(ByVal hostControl As Control, ByVal fixControl As Control, ByVal statusLabel As Label, ByVal source As IEventSource(Of T), ByVal exclusionsFolder As String)
         _hostControl = hostControl
-        _filterKey = filterKey
-        _listControl = listControl
+        _exclusionsFolder = exclusionsFolder
+        _fixControl = fixControl
         _statusLabel = statusLabel
         _source = source
         _items = New List(Of T)()
         AddHandler source.ItemReported, AddressOf OnItemAdded
-        AddHandler source.Finished, AddressOf OnSourceChanged
-        AddHandler source.StatusChanged, AddressOf OnSourceStarted
+        AddHandler source.Finished, AddressOf OnSourceFinished
+        AddHandler source.StatusChanged, AddressOf OnSourceStatusChanged
         _countLabel = New Label() With {.TextAlign = ContentAlignment.MiddleCenter}
-        AddHandler listControl.Click, AddressOf OnListClick
+        AddHandler fixControl.Click, AddressOf OnFixClick
     End Sub
 
     Public Function GetHostControl() As Control
         Return _hostControl
     End Function
 
-    Public Function CanLoad() As Boolean
+    Public Function IsRunning() As Boolean
         Return _source.IsRunning()
     End Function
 
@@ -62,11 +62,11 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         End SyncLock
     End Function
 
-    Private Sub OnListEnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
-        _filterButton.Enabled = _listControl.Enabled
+    Private Sub OnFixControlEnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _filterButton.Enabled = _fixControl.Enabled
     End Sub
 
-    Private Sub OnSourceStarted(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnSourceStatusChanged(ByVal sender As Object, ByVal e As EventArgs)
         _statusText = _source.GetStatus()
         Try
             UpdateStatus()
@@ -83,13 +83,13 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         End If
     End Sub
 
-    Public Sub Refresh()
+    Public Sub FixSelected()
         ' Does nothing when there are no items or a drain is already running. Only OnDrainFinished
         ' clears the flag.
-        If _items.Count = 0 OrElse _isRefreshing Then Return
+        If _items.Count = 0 OrElse _isFixing Then Return
 
-        _isRefreshing = True
-        OnRefreshStarted()
+        _isFixing = True
+        OnWorkStarted()
         ' The drainer walks its own copy, so OnItemRemoved can shrink _items during the drain.
         Dim snapshot As New List(Of T)(_items.ToArray())
         Dim drainer As IEventSource(Of T) = New EventQueueDrainer(Of T)(snapshot)
@@ -99,31 +99,31 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         drainer.Start(True)
     End Sub
 
-    Private Sub OnRefreshStarted()
-        RaiseEvent RefreshStarted(Me, EventArgs.Empty)
+    Private Sub OnWorkStarted()
+        RaiseEvent WorkStarted(Me, EventArgs.Empty)
     End Sub
 
     Private Sub OnDrainFinished(ByVal sender As Object, ByVal e As EventArgs)
-        _isRefreshing = False
-        RaiseEvent RefreshFinished(Me, Nothing)
+        _isFixing = False
+        RaiseEvent WorkFinished(Me, Nothing)
     End Sub
 
     Private Sub OnItemRemoved(ByVal sender As Object, ByVal item As T)
-        If _listControl.InvokeRequired Then
+        If _fixControl.InvokeRequired Then
             ' Runs on the UI thread, and the calling thread waits until it finishes.
-            _listControl.Invoke(New MethodInvoker(Sub() OnItemRemoved(sender, item)))
+            _fixControl.Invoke(New MethodInvoker(Sub() OnItemRemoved(sender, item)))
             Return
         End If
 
         _items.Remove(item)
-        ' Removing the last item disables the list, and through OnListEnabledChanged also the
+        ' Removing the last item disables the list, and through OnFixControlEnabledChanged also the
         ' filter button.
-        _listControl.Enabled = _items.Count > 0
+        _fixControl.Enabled = _items.Count > 0
         OnItemChanged(item, False)
     End Sub
 
-    Private Sub OnListClick(ByVal sender As Object, ByVal e As EventArgs)
-        Refresh()
+    Private Sub OnFixClick(ByVal sender As Object, ByVal e As EventArgs)
+        FixSelected()
     End Sub
 
     Private Sub OnItemChanged(ByVal item As T, ByVal added As Boolean)
@@ -142,13 +142,13 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
         End If
     End Sub
 
-    Private Sub OnSourceChanged(ByVal sender As Object, ByVal e As EventArgs)
-        RaiseEvent RefreshFinished(Me, e)
+    Private Sub OnSourceFinished(ByVal sender As Object, ByVal e As EventArgs)
+        RaiseEvent WorkFinished(Me, e)
     End Sub
 
     Private Sub OnItemAdded(ByVal sender As Object, ByVal item As T)
-        If _listControl.InvokeRequired Then
-            _listControl.Invoke(New MethodInvoker(Sub() OnItemAdded(sender, item)))
+        If _fixControl.InvokeRequired Then
+            _fixControl.Invoke(New MethodInvoker(Sub() OnItemAdded(sender, item)))
             Return
         End If
 
@@ -156,33 +156,33 @@ Public Class FilterPanel(Of T As {EventArgs, IScanListItem})
             _items.Add(item)
         End SyncLock
         ' An item stays selected unless its name was excluded for this filter key and item type.
-        item.IsSelected = Not Scaners.Base.UnselectedItems.GetInstance(_filterKey).IsExcluded(GetType(T), item.DisplayName)
-        _listControl.Enabled = True
+        item.IsSelected = Not Scaners.Base.UnselectedItems.GetInstance(_exclusionsFolder).IsExcluded(GetType(T), item.DisplayName)
+        _fixControl.Enabled = True
         OnItemChanged(item, True)
     End Sub
 
-    Public Sub SetFilterActive(ByVal active As Boolean)
-        ' No matching RefreshFinished is raised here. It comes later from the source's Finished
+    Public Sub StartScan(ByVal async As Boolean)
+        ' No matching WorkFinished is raised here. It comes later from the source's Finished
         ' event.
-        OnRefreshStarted()
-        _filterActive = active
-        If active Then
-            ' The host is disabled only on activation, and ResumeFiltering re-enables it. If
+        OnWorkStarted()
+        _startedAsync = async
+        If async Then
+            ' The host is disabled only on an asynchronous start, and StopScan re-enables it. If
             ' _source.RequestStop throws there, the host stays disabled.
             GetHostControl().Enabled = False
         End If
         ' The list is cleared before the source restarts, so items reported afterwards start from
         ' empty.
         _items.Clear()
-        _listControl.Enabled = False
-        _source.Start(active)
+        _fixControl.Enabled = False
+        _source.Start(async)
         _countLabel.Text = String.Empty
     End Sub
 
-    Public Sub ResumeFiltering()
+    Public Sub StopScan()
         Try
             _source.RequestStop()
-            If _filterActive Then
+            If _startedAsync Then
                 GetHostControl().Enabled = True
             End If
         Catch ex As Exception

@@ -187,14 +187,14 @@ Public Class ScanersBaseTests
         Dim panel As New FilterPanel(Of ScanResult)(New Panel(), New ListView(), New Label(), New TempFileCleaner(temp), temp)
         Dim listed As New List(Of ScanResult)
         AddHandler panel.ItemChanged, Sub(s, item) If item.IsListed Then listed.Add(item)
-        panel.SetFilterActive(False)
+        panel.StartScan(False)
         Assert.True(panel.GetItemCount() >= 2)
         For Each item In listed
             item.IsSelected = Path.GetFileName(item.Path.Replace("\", "/")) = "one.tmp"
         Next
         Dim done As New Threading.ManualResetEvent(False)
-        AddHandler panel.RefreshFinished, Sub(s, e) done.Set()
-        panel.Refresh()
+        AddHandler panel.WorkFinished, Sub(s, e) done.Set()
+        panel.FixSelected()
         Assert.True(done.WaitOne(10000))
         Assert.Equal(0, panel.GetItemCount())
         Assert.False(System.IO.File.Exists(old1))
