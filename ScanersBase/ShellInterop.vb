@@ -12,7 +12,7 @@ Friend Module ShellInterop
     <ComImportAttribute()> _
     <InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown)> _
     <GuidAttribute("000214EE-0000-0000-C000-000000000046")> _
-    Public Interface IShortcutReader
+    Public Interface IShellLinkA
 
         ''' <summary>
         ''' pszFile must have a capacity of at least cchMaxPath characters. LPStr marshals it as
@@ -39,28 +39,6 @@ Friend Module ShellInterop
         NoSearch = 16
         NoTrack = 32
     End Enum
-
-#End Region
-
-#Region "COM Wrapper Interfaces"
-
-    <ComImportAttribute()> _
-    <InterfaceTypeAttribute(ComInterfaceType.InterfaceIsIUnknown)> _
-    <GuidAttribute("0000010B-0000-0000-C000-000000000046")> _
-    Public Interface IFileSaver
-
-        Sub GetClassID(<Out()> ByRef pClassID As Guid)
-
-        <PreserveSig()> _
-        Function IsDirty() As Integer
-
-        Sub Load(<MarshalAs(UnmanagedType.LPWStr)> ByVal pszFileName As String, _
-              ByVal dwMode As Integer)
-
-        Sub Save(<MarshalAs(UnmanagedType.LPWStr)> ByVal pszFile As String, _
-              ByVal fRemember As Integer)
-
-    End Interface
 
 #End Region
 

@@ -17,7 +17,7 @@ Friend Class ShellLink
     Public Function GetTargetPath() As String
         Dim target As New StringBuilder(260)
         Dim data As New ShellInterop.FileFindData()
-        CType(link, ShellInterop.IShortcutReader).GetPath(target, target.Capacity, data, 0)
+        CType(link, ShellInterop.IShellLinkA).GetPath(target, target.Capacity, data, 0)
         Return target.ToString()
     End Function
 
