@@ -141,7 +141,7 @@ Public Class ComRegistryChecker
         Dim value As String
         Try
             If keyPath.ToLower.EndsWith("\inprocserver32") Then
-                If HasEntries(Registry.ClassesRoot, keyPath) Then
+                If IsEmptyKey(Registry.ClassesRoot, keyPath) Then
                     LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", "Null InprocServer32", "key")
                 End If
                 Try

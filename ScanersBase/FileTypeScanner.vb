@@ -94,7 +94,7 @@ Public Class FileTypeScanner
     End Sub
 
     Private Sub CheckFileExtEntries(ByVal keyPath As String)
-        fileExtsValid = HasValidEntries(Registry.CurrentUser, keyPath)
+        fileExtsValid = HasNoValues(Registry.CurrentUser, keyPath)
     End Sub
 
     ''' <summary>
@@ -175,22 +175,22 @@ Public Class FileTypeScanner
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\shellnew") Then
-                    If HasEntries(Registry.ClassesRoot, keyPath) = True Then
+                    If IsEmptyKey(Registry.ClassesRoot, keyPath) = True Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2235, "Null ShellNew"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\open") Then
-                    If HasEntries(Registry.ClassesRoot, keyPath) = True Then
+                    If IsEmptyKey(Registry.ClassesRoot, keyPath) = True Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2236, "Null Open"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\print") Then
-                    If HasEntries(Registry.ClassesRoot, keyPath) = True Then
+                    If IsEmptyKey(Registry.ClassesRoot, keyPath) = True Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2237, "Null Print"))
                     End If
                 End If
                 If keyPath.ToLower.EndsWith("\printto") Then
-                    If HasEntries(Registry.ClassesRoot, keyPath) = True Then
+                    If IsEmptyKey(Registry.ClassesRoot, keyPath) = True Then
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2238, "Null PrintTo"))
                     End If
                 End If
@@ -319,7 +319,7 @@ Public Class FileTypeScanner
                     Else
                         SetStatus("File Type: ClassesRoot\" & BasePath)
                         ThrowIfStopped()
-                        If HasEntries(Registry.ClassesRoot, BasePath) = True Then
+                        If IsEmptyKey(Registry.ClassesRoot, BasePath) = True Then
                             LogEvent("HKEY_CLASSES_ROOT", BasePath, "", "", "Null FileType")
                         ElseIf BasePath.StartsWith(".") Then
                             RootKey = Registry.ClassesRoot.OpenSubKey(BasePath)
@@ -378,11 +378,11 @@ Public Class FileTypeScanner
                 Try
                     SetStatus("File Type: HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath)
                     ThrowIfStopped()
-                    ' When HasEntries reports the extension key, it is logged directly and its
+                    ' When IsEmptyKey reports the extension key, it is logged directly and its
                     ' subkeys are not walked.
-                    If HasEntries(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath) = True Then
+                    If IsEmptyKey(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath) = True Then
                         LogEvent("HKEY_CURRENT_USER", "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath, "", "", "Invalid FileExt")
-                    ElseIf HasValidEntries(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath) = True Then
+                    ElseIf HasNoValues(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath) = True Then
                         ' The extension is logged only if fileExtsValid is still True after its
                         ' whole subtree has been walked.
                         fileExtsValid = True
@@ -420,7 +420,7 @@ Public Class FileTypeScanner
             Dim extNames As String() = RootKey.GetSubKeyNames
             For i As Integer = 0 To extNames.Length - 1
                 ' These flags are reset per extension. They become True only when the matching
-                ' subkey exists and HasValidEntries returns False for it.
+                ' subkey exists and HasNoValues returns False for it.
                 Dim hasOpenWithList As Boolean = False
                 Dim hasOpenWithProgids As Boolean = False
                 BasePath = extNames(i)
@@ -429,7 +429,7 @@ Public Class FileTypeScanner
                 Try
                     Dim listKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithList")
                     If listKey IsNot Nothing Then
-                        If HasValidEntries(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithList") = False Then
+                        If HasNoValues(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithList") = False Then
                             hasOpenWithList = True
                             Dim entryNames As String() = listKey.GetValueNames
                             For index As Integer = 0 To entryNames.Length - 1
@@ -462,7 +462,7 @@ Public Class FileTypeScanner
                 Try
                     Dim progidsKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithProgids")
                     If progidsKey IsNot Nothing Then
-                        If HasValidEntries(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithProgids") = False Then
+                        If HasNoValues(Registry.CurrentUser, "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\" & BasePath & "\OpenWithProgids") = False Then
                             hasOpenWithProgids = True
                             ' In OpenWithProgids the value names are the ProgIDs. The data of
                             ' these values is not read.

@@ -161,7 +161,7 @@ Public Class RegistryAppPathScanner
 
     Private Sub CheckAppPathKey(ByVal root As RegistryKey, ByVal path As String)
         Try
-            If HasEntries(root, path) Then
+            If IsEmptyKey(root, path) Then
                 ' The hive name is fixed because callers pass only Registry.LocalMachine as root.
                 Me.LogEvent("HKEY_LOCAL_MACHINE", path, "", "", Localizator.SG.Get(2226, "Invalid AppPath"), "key")
             End If
@@ -203,7 +203,7 @@ Public Class RegistryAppPathScanner
         Try
             ' The result accumulates with And, so one False from this key or any descendant
             ' visited by ScanAppPathKeys keeps the flag False until ScanAppPaths resets it.
-            Me.pathsValid = Me.pathsValid And HasValidEntries(root, path)
+            Me.pathsValid = Me.pathsValid And HasNoValues(root, path)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception

@@ -19,26 +19,26 @@ Public MustInherit Class RegistryConfigBase
 
 #Region "Methods"
 
-    Protected Function HasEntries(ByVal key As Microsoft.Win32.RegistryKey, ByVal skey As String) As Boolean
+    Protected Function IsEmptyKey(ByVal key As Microsoft.Win32.RegistryKey, ByVal subKeyPath As String) As Boolean
 
         ' Locking on the type serialises these checks across every instance and subclass, not just
         ' this one.
         SyncLock GetType(RegistryConfigBase)
             Try
 
-                Using k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
-                    If k IsNot Nothing Then
+                Using subKey As Microsoft.Win32.RegistryKey = key.OpenSubKey(subKeyPath, False)
+                    If subKey IsNot Nothing Then
                         ' A key counts as empty only with no subkeys, at most one value, and that
                         ' value unnamed with an empty default.
-                        If k.SubKeyCount <> 0 Then Return False
-                        If k.ValueCount >= 2 Then Return False
+                        If subKey.SubKeyCount <> 0 Then Return False
+                        If subKey.ValueCount >= 2 Then Return False
                         ' Passing "" as the fallback makes a missing default value compare equal
                         ' to an empty one.
-                        If Not k.GetValue("", "") = "" Then Return False
+                        If Not subKey.GetValue("", "") = "" Then Return False
 
-                        Dim sa As String() = k.GetValueNames
-                        For Each ss As String In sa
-                            If ss <> "" Then
+                        Dim valueNames As String() = subKey.GetValueNames
+                        For Each name As String In valueNames
+                            If name <> "" Then
                                 Return False
                             End If
                         Next
@@ -58,21 +58,21 @@ Public MustInherit Class RegistryConfigBase
 
     End Function
 
-    Protected Function HasValidEntries(ByVal key As Microsoft.Win32.RegistryKey, ByVal skey As String) As Boolean
+    Protected Function HasNoValues(ByVal key As Microsoft.Win32.RegistryKey, ByVal subKeyPath As String) As Boolean
 
         SyncLock GetType(RegistryConfigBase)
             Try
 
-                Using k As Microsoft.Win32.RegistryKey = key.OpenSubKey(skey, False)
-                    If k Is Nothing Then Return False
+                Using subKey As Microsoft.Win32.RegistryKey = key.OpenSubKey(subKeyPath, False)
+                    If subKey Is Nothing Then Return False
 
-                    If k.ValueCount >= 2 Then Return False
-                    ' Unlike HasEntries, any default value here, even an empty string, counts as data.
-                    If k.GetValue("", Nothing) IsNot Nothing Then Return False
+                    If subKey.ValueCount >= 2 Then Return False
+                    ' Unlike IsEmptyKey, any default value here, even an empty string, counts as data.
+                    If subKey.GetValue("", Nothing) IsNot Nothing Then Return False
 
-                    Dim sa As String() = k.GetValueNames
-                    For Each ss As String In sa
-                        If ss <> "" Then
+                    Dim valueNames As String() = subKey.GetValueNames
+                    For Each name As String In valueNames
+                        If name <> "" Then
                             Return False
                         End If
                     Next

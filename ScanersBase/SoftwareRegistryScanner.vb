@@ -17,8 +17,8 @@ Public Class SoftwareRegistryScanner
             ThrowIfStopped()
             SetStatus("Software: " & keyPath) 'update status
             ' A single False anywhere in the subtree keeps this False until the reset. If
-            ' HasValidEntries throws, the value is left unchanged.
-            checkResult = checkResult And HasValidEntries(hive, keyPath)
+            ' HasNoValues throws, the value is left unchanged.
+            checkResult = checkResult And HasNoValues(hive, keyPath)
 
         Catch ex As CancelledException
             ' Cancellation is rethrown so a stop request leaves the whole recursion instead of
