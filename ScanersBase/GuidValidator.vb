@@ -10,21 +10,21 @@ Friend NotInheritable Class GuidValidator
 
     Public Shared Function IsMissingPath(ByVal text As String) As Boolean
         If text Is Nothing Then Return False
-        Dim p As String = Environment.ExpandEnvironmentVariables(text).Trim()
-        If p.StartsWith("""") Then
-            Dim closing As Integer = p.IndexOf(""""c, 1)
-            p = If(closing > 0, p.Substring(1, closing - 1), p.Substring(1))
+        Dim candidate As String = Environment.ExpandEnvironmentVariables(text).Trim()
+        If candidate.StartsWith("""") Then
+            Dim closing As Integer = candidate.IndexOf(""""c, 1)
+            candidate = If(closing > 0, candidate.Substring(1, closing - 1), candidate.Substring(1))
         End If
-        p = Regex.Replace(p, ",\s*-?\d+$", "")
-        If Not (Regex.IsMatch(p, "^[A-Za-z]:\\") OrElse (Path.DirectorySeparatorChar = "/"c AndAlso p.StartsWith("/"))) Then Return False
-        If p.IndexOfAny(Path.GetInvalidPathChars()) >= 0 Then Return False
-        If File.Exists(p) OrElse Directory.Exists(p) Then Return False
+        candidate = Regex.Replace(candidate, ",\s*-?\d+$", "")
+        If Not (Regex.IsMatch(candidate, "^[A-Za-z]:\\") OrElse (Path.DirectorySeparatorChar = "/"c AndAlso candidate.StartsWith("/"))) Then Return False
+        If candidate.IndexOfAny(Path.GetInvalidPathChars()) >= 0 Then Return False
+        If File.Exists(candidate) OrElse Directory.Exists(candidate) Then Return False
         ' An unquoted path may be followed by arguments: it exists when a part before a space does.
-        Dim space As Integer = p.IndexOf(" "c)
+        Dim space As Integer = candidate.IndexOf(" "c)
         While space > 0
-            Dim head As String = p.Substring(0, space)
+            Dim head As String = candidate.Substring(0, space)
             If File.Exists(head) OrElse Directory.Exists(head) Then Return False
-            space = p.IndexOf(" "c, space + 1)
+            space = candidate.IndexOf(" "c, space + 1)
         End While
         Return True
     End Function

@@ -10,8 +10,8 @@ Public Class HelpRegistryReader
   End Sub
 
   Public Sub ScanHelpFiles()
-    Dim strB As String = Nothing
-    Dim str As String = Nothing
+    Dim helpFile As String = Nothing
+    Dim folder As String = Nothing
 
     Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help")
     Me.ThrowIfStopped()
@@ -32,21 +32,21 @@ Public Class HelpRegistryReader
 
           Try
             ' A missing or empty value reads as "" and is reported as invalid with empty data.
-            str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+            folder = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
 
-            If (str = "") Then
+            If (folder = "") Then
               Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, "", "Invalid Help")
             Else
               ' Avoids a doubled separator, so "C:\Help\" and "C:\Help" both join with "a.hlp" to
               ' "C:\Help\a.hlp".
-              If (str.EndsWith("\") = True) Then
-                strB = str + Me.BasePath
+              If (folder.EndsWith("\") = True) Then
+                helpFile = folder + Me.BasePath
               Else
-                strB = str + "\" + Me.BasePath
+                helpFile = folder + "\" + Me.BasePath
               End If
 
-              If (GuidValidator.IsMissingPath(strB) = True) Then
-                Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, str, "Invalid Help")
+              If (GuidValidator.IsMissingPath(helpFile) = True) Then
+                Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, folder, "Invalid Help")
               End If
             End If
 
@@ -79,19 +79,19 @@ Public Class HelpRegistryReader
         Me.ThrowIfStopped()
 
         Try
-          str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+          folder = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
 
-          If (str = "") Then
+          If (folder = "") Then
             Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, "", "Invalid Help")
           Else
-            If (str.EndsWith("\") = True) Then
-              strB = str + Me.BasePath
+            If (folder.EndsWith("\") = True) Then
+              helpFile = folder + Me.BasePath
             Else
-              strB = str + "\" + Me.BasePath
+              helpFile = folder + "\" + Me.BasePath
             End If
 
-            If (GuidValidator.IsMissingPath(strB) = True) Then
-              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, str, "Invalid Help")
+            If (GuidValidator.IsMissingPath(helpFile) = True) Then
+              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, folder, "Invalid Help")
             End If
           End If
 

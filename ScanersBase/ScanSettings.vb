@@ -70,14 +70,14 @@ Partial Public NotInheritable Class ScanSettings
 
     Private Shared Sub initTempFiles()
         'set the invalid hidden file"
-        Dim c As String = vbCrLf & "*.tmp" & vbCrLf & "*.temp" & vbCrLf & "*.??$" & vbCrLf & "*.??~" & vbCrLf & "*.?~?" & vbCrLf & "*.___" & vbCrLf & "*.---" & vbCrLf & "*.$$$" & vbCrLf & "*.@@@" & vbCrLf & "*.^*" & vbCrLf & "*._dd" & vbCrLf & "*.~??" & vbCrLf & "*.~???" & vbCrLf & "~*.*" & vbCrLf & "*._mp" & vbCrLf & "*.~mp" & vbCrLf & "*.syd" & vbCrLf & "*.$db" & vbCrLf & "*.db$" & vbCrLf & "file????._dd" & vbCrLf & "*.ftg" & vbCrLf & "*.fts" & vbCrLf & "*.gid" & vbCrLf & "mscreate.dir" & vbCrLf & "twain???.mtx" & vbCrLf & "*.chk" & vbCrLf & "chklist.*" & vbCrLf & "*.#Res" & vbCrLf & "*.old" & vbCrLf & "*.wbk" & vbCrLf & "*.xlk" & vbCrLf & "*.cdr_" & vbCrLf & "suhdlog.dat" & vbCrLf & "scandisk.log" & vbCrLf & "*.err" & vbCrLf & "0???????.nch" & vbCrLf & "Thumbs.db" & vbCrLf
-        Dim d() As String
-        Dim e(0) As String
-        e(0) = vbCrLf
+        Dim patterns As String = vbCrLf & "*.tmp" & vbCrLf & "*.temp" & vbCrLf & "*.??$" & vbCrLf & "*.??~" & vbCrLf & "*.?~?" & vbCrLf & "*.___" & vbCrLf & "*.---" & vbCrLf & "*.$$$" & vbCrLf & "*.@@@" & vbCrLf & "*.^*" & vbCrLf & "*._dd" & vbCrLf & "*.~??" & vbCrLf & "*.~???" & vbCrLf & "~*.*" & vbCrLf & "*._mp" & vbCrLf & "*.~mp" & vbCrLf & "*.syd" & vbCrLf & "*.$db" & vbCrLf & "*.db$" & vbCrLf & "file????._dd" & vbCrLf & "*.ftg" & vbCrLf & "*.fts" & vbCrLf & "*.gid" & vbCrLf & "mscreate.dir" & vbCrLf & "twain???.mtx" & vbCrLf & "*.chk" & vbCrLf & "chklist.*" & vbCrLf & "*.#Res" & vbCrLf & "*.old" & vbCrLf & "*.wbk" & vbCrLf & "*.xlk" & vbCrLf & "*.cdr_" & vbCrLf & "suhdlog.dat" & vbCrLf & "scandisk.log" & vbCrLf & "*.err" & vbCrLf & "0???????.nch" & vbCrLf & "Thumbs.db" & vbCrLf
+        Dim parts() As String
+        Dim separators(0) As String
+        separators(0) = vbCrLf
         ' The leading and trailing vbCrLf produce empty pieces, which RemoveEmptyEntries drops. In
         ' the patterns, ? matches one character and * matches any run.
-        d = c.Split(e, StringSplitOptions.RemoveEmptyEntries)
-        Options.TempFilePatterns.AddRange(d)
+        parts = patterns.Split(separators, StringSplitOptions.RemoveEmptyEntries)
+        Options.TempFilePatterns.AddRange(parts)
     End Sub
 
     Public Shared Function FormatMegabytes(ByVal bytes As Long) As String

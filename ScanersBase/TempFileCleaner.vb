@@ -15,7 +15,7 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private rootPath As String
     Private resultCount As Int32
     Private MyLinkFile As ShellLink
-    Private MyTempFileExt As ArrayList
+    Private tempFolderPatterns As ArrayList
 
 
     Sub New(ByVal rootFolder As String)
@@ -25,10 +25,10 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
         resultFields = New String(3) {}
 
-        MyTempFileExt = New ArrayList
+        tempFolderPatterns = New ArrayList
         isInitialized = True
-        MyTempFileExt.Add("~*")
-        MyTempFileExt.Add("FOUND.00?")
+        tempFolderPatterns.Add("~*")
+        tempFolderPatterns.Add("FOUND.00?")
 
         allowThumbsDb = IsThumbsDbAllowed()
     End Sub
@@ -110,23 +110,23 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ' letters are compared as single characters and the comparison is case-sensitive.
             If (rootPath(0) = System.Environment.GetEnvironmentVariable("SystemRoot")(0)) Then
                 Dim MemoryDumpFile As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\MEMORY.DMP"
-                Dim DumpFile As New FileInfo(MemoryDumpFile)
-                If DumpFile.Exists Then
-                    AddResult(True, MemoryDumpFile, DumpFile.Length.ToString, Localizator.SG.Get(2200, "Memory Dump", New Object() {}))
+                Dim memoryDump As New FileInfo(MemoryDumpFile)
+                If memoryDump.Exists Then
+                    AddResult(True, MemoryDumpFile, memoryDump.Length.ToString, Localizator.SG.Get(2200, "Memory Dump", New Object() {}))
                 End If
 
                 Dim MinidumpDirectory As String = System.Environment.GetEnvironmentVariable("SystemRoot") + "\Minidump"
-                Dim DumpDir As New DirectoryInfo(MinidumpDirectory)
-                If (DumpDir.Exists) Then
-                    With DumpDir
-                        Dim DF As System.IO.FileInfo()
-                        DF = .GetFiles()
-                        Dim DumpFI As System.IO.FileInfo
-                        For i As Int32 = 0 To DF.Length - 1
-                            DumpFI = DF(i)
-                            SetStatus(DumpFI.FullName)
+                Dim minidumpFolder As New DirectoryInfo(MinidumpDirectory)
+                If (minidumpFolder.Exists) Then
+                    With minidumpFolder
+                        Dim dumpFiles As System.IO.FileInfo()
+                        dumpFiles = .GetFiles()
+                        Dim dumpFile As System.IO.FileInfo
+                        For i As Int32 = 0 To dumpFiles.Length - 1
+                            dumpFile = dumpFiles(i)
+                            SetStatus(dumpFile.FullName)
                             ThrowIfStopped()
-                            AddResult(True, DumpFI.FullName, DumpFI.Length.ToString, Localizator.SG.Get(2201, "Memory Mini Dump", New Object() {}))
+                            AddResult(True, dumpFile.FullName, dumpFile.Length.ToString, Localizator.SG.Get(2201, "Memory Mini Dump", New Object() {}))
                         Next
 
                     End With
@@ -147,22 +147,22 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             ' Only folders on the scanned drive are read. An empty or Nothing path throws here,
             ' and the error is caught and logged below.
             If (folderPath(0) = rootPath(0)) Then
-                Dim CDir As New DirectoryInfo(folderPath)
-                If CDir.Exists Then
-                    Dim CFiles As System.IO.FileInfo()
+                Dim folder As New DirectoryInfo(folderPath)
+                If folder.Exists Then
+                    Dim files As System.IO.FileInfo()
 
-                    With CDir
-                        CFiles = .GetFiles()
-                        Dim CFI As System.IO.FileInfo
-                        For n As Int32 = 0 To CFiles.Length - 1
-                            CFI = CFiles(n)
+                    With folder
+                        files = .GetFiles()
+                        Dim fileItem As System.IO.FileInfo
+                        For n As Int32 = 0 To files.Length - 1
+                            fileItem = files(n)
                             Try
-                                SetStatus(CFI.FullName)
+                                SetStatus(fileItem.FullName)
                                 ThrowIfStopped()
 
                                 ' Only files directly in this folder are listed one by one. Each
                                 ' subfolder is reported once as a whole, with its total size.
-                                AddResult(True, CFI.FullName, CFI.Length.ToString, description & Localizator.SG.Get(2202, " File", New Object() {}))
+                                AddResult(True, fileItem.FullName, fileItem.Length.ToString, description & Localizator.SG.Get(2202, " File", New Object() {}))
 
                             Catch ex As CancelledException
                                 Throw
@@ -171,14 +171,14 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                             End Try
 
                         Next
-                        Dim TDir As System.IO.DirectoryInfo()
+                        Dim subfolders As System.IO.DirectoryInfo()
 
-                        TDir = .GetDirectories()
-                        Dim CTI As System.IO.DirectoryInfo
-                        For n As Int32 = 0 To TDir.Length - 1
-                            CTI = TDir(n)
+                        subfolders = .GetDirectories()
+                        Dim subfolder As System.IO.DirectoryInfo
+                        For n As Int32 = 0 To subfolders.Length - 1
+                            subfolder = subfolders(n)
                             Try
-                                AddResult(False, CTI.FullName, GetDirectorySize(CTI).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
+                                AddResult(False, subfolder.FullName, GetDirectorySize(subfolder).ToString, description & Localizator.SG.Get(2203, " Directory", New Object() {}))
                             Catch ex As CancelledException
                                 Throw
                             Catch ex As Exception
@@ -205,19 +205,19 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     ''' </summary>
     Public Shared Function GetDirectorySize(ByVal DirInfo As DirectoryInfo) As Int64
         GetDirectorySize = 0
-        Dim FI As System.IO.FileInfo()
-        FI = DirInfo.GetFiles()
-        Dim FileInformation As System.IO.FileInfo
-        For n As Int32 = 0 To FI.Length - 1
-            FileInformation = FI(n)
-            GetDirectorySize += FileInformation.Length()
+        Dim files As System.IO.FileInfo()
+        files = DirInfo.GetFiles()
+        Dim fileItem As System.IO.FileInfo
+        For n As Int32 = 0 To files.Length - 1
+            fileItem = files(n)
+            GetDirectorySize += fileItem.Length()
         Next
-        Dim TI As System.IO.DirectoryInfo()
-        TI = DirInfo.GetDirectories()
-        Dim DirectoryInformation As System.IO.DirectoryInfo
-        For n As Int32 = 0 To TI.Length - 1
-            DirectoryInformation = TI(n)
-            GetDirectorySize += GetDirectorySize(DirectoryInformation)
+        Dim subfolders As System.IO.DirectoryInfo()
+        subfolders = DirInfo.GetDirectories()
+        Dim subfolder As System.IO.DirectoryInfo
+        For n As Int32 = 0 To subfolders.Length - 1
+            subfolder = subfolders(n)
+            GetDirectorySize += GetDirectorySize(subfolder)
         Next
 
     End Function
@@ -227,18 +227,18 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Try
             If IsFile = True Then
                 Dim FileInfo As New System.IO.FileInfo(ItemPath)
-                Dim D As Date = FileInfo.LastWriteTime
+                Dim written As Date = FileInfo.LastWriteTime
                 ' Items written less than seven days ago are dropped. A file written 3 days ago
-                ' gives D+7 four days in the future, so it is skipped. A file written exactly 7
+                ' gives written+7 four days in the future, so it is skipped. A file written exactly 7
                 ' days ago is kept.
-                If D.AddDays(7) <= Date.Now Then
+                If written.AddDays(7) <= Date.Now Then
                 Else
                     Return
                 End If
             Else
                 Dim DirInfo As New System.IO.DirectoryInfo(ItemPath)
-                Dim D As Date = DirInfo.LastWriteTime
-                If D.AddDays(7) <= Date.Now Then
+                Dim written As Date = DirInfo.LastWriteTime
+                If written.AddDays(7) <= Date.Now Then
                 Else
                     Return
                 End If
@@ -257,9 +257,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
             ' Size must be a decimal integer string. Anything else makes Convert.ToInt64 throw,
             ' and the item is logged and not reported.
-            Dim FI As New ScanResult(IsFile, ItemPath, Size, System.Convert.ToInt64(Size), Description, FileSystemHelper.GetLastAccessTime(ItemPath))
+            Dim result As New ScanResult(IsFile, ItemPath, Size, System.Convert.ToInt64(Size), Description, FileSystemHelper.GetLastAccessTime(ItemPath))
 
-            MyBase.Report(FI)
+            MyBase.Report(result)
             resultCount += 1
             ThrowIfStopped()
         Catch ex As CancelledException
@@ -387,11 +387,11 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
             Return False
         End If
         Try
-            For Each T As String In ScanSettings.Options.TempFilePatterns
+            For Each pattern As String In ScanSettings.Options.TempFilePatterns
                 Try
                     ' Both sides are lower-cased, so Like matches without regard to case. For
                     ' example, the pattern "*.tmp" matches "A.TMP".
-                    If System.IO.Path.GetFileName(filePath).ToLower Like T.ToLower Then
+                    If System.IO.Path.GetFileName(filePath).ToLower Like pattern.ToLower Then
                         Return True
                     End If
                 Catch ex As CancelledException
@@ -411,11 +411,11 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
     Private Function IsExcludedFolder(ByVal folderPath As String) As Boolean
         IsExcludedFolder = False
         Try
-            For Each T As String In ScanSettings.Options.ExcludedDirectories
+            For Each excluded As String In ScanSettings.Options.ExcludedDirectories
                 Try
                     ' Each exclusion is matched as a substring anywhere in the path. For example,
                     ' "cache" excludes "C:\x\mycache\y".
-                    If (InStr(folderPath.ToLower, T.ToLower) > 0) Then
+                    If (InStr(folderPath.ToLower, excluded.ToLower) > 0) Then
                         Return True
                     End If
                 Catch ex As CancelledException
@@ -451,9 +451,9 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         Try
             ' Only the last path segment is matched. "~*" matches names starting with "~", and
             ' "FOUND.00?" matches "FOUND.00" followed by any one character.
-            For Each s As String In MyTempFileExt
+            For Each pattern As String In tempFolderPatterns
                 Try
-                    If System.IO.Path.GetFileName(folderPath).ToLower Like s.ToLower Then
+                    If System.IO.Path.GetFileName(folderPath).ToLower Like pattern.ToLower Then
                         Return True
                     End If
                 Catch ex As CancelledException
@@ -471,31 +471,31 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
 
 
     Private Sub ScanFiles(ByVal folderPath As String)
-        Dim S As String
+        Dim filePath As String
         Try
             Dim FilesArray As String() = System.IO.Directory.GetFiles(folderPath, "*.*")
             For n As Int32 = 0 To FilesArray.Length - 1
-                S = FilesArray(n)
+                filePath = FilesArray(n)
                 Try
-                    SetStatus(S)
+                    SetStatus(filePath)
                     ThrowIfStopped()
-                    If (IsFileAllowed(S)) Then
+                    If (IsFileAllowed(filePath)) Then
                         ' These checks are exclusive and run in order. A custom-pattern match
                         ' wins, and when ScanInvalidShortcuts is set the zero-byte check never runs.
-                        If (MatchesCustomPattern(S)) Then
+                        If (MatchesCustomPattern(filePath)) Then
                             ' TrimStart strips the dot from the extension, so "a.tmp" gives "TMP
                             ' File", and a file with no extension gives " File".
-                            AddResult(True, S, FileSystemHelper.GetFileSize(S), System.IO.Path.GetExtension(S).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
+                            AddResult(True, filePath, FileSystemHelper.GetFileSize(filePath), System.IO.Path.GetExtension(filePath).ToUpper.TrimStart("."c) & Localizator.SG.Get(2202, " File", New Object() {}))
                         ElseIf (ScanSettings.Options.ScanInvalidShortcuts) Then
-                            If (IsBrokenLink(S)) Then
-                                AddResult(True, S, FileSystemHelper.GetFileSize(S), "Invalid Link")
+                            If (IsBrokenLink(filePath)) Then
+                                AddResult(True, filePath, FileSystemHelper.GetFileSize(filePath), "Invalid Link")
                             End If
                         ElseIf (ScanSettings.Options.ScanZeroByteFiles) Then
-                            If CDbl(FileSystemHelper.GetFileSize(S)) = 0 Then
+                            If CDbl(FileSystemHelper.GetFileSize(filePath)) = 0 Then
                                 ' A zero-byte file is skipped if "sendto" appears anywhere in its
                                 ' path.
-                                If InStr(S.ToLower, "sendto") = 0 Then
-                                    AddResult(True, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2206, "0 Byte file", New Object() {}))
+                                If InStr(filePath.ToLower, "sendto") = 0 Then
+                                    AddResult(True, filePath, Localizator.SG.Get(2204, "0", New Object() {}), Localizator.SG.Get(2206, "0 Byte file", New Object() {}))
                                 End If
                             End If
                         End If
@@ -522,26 +522,26 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
         End With
     End Sub
     Private Sub ScanSubfolders(ByVal folderPath As String)
-        Dim S As String
+        Dim subfolder As String
         Try
             Dim DirArray As String() = System.IO.Directory.GetDirectories(folderPath)
             For n As Int32 = 0 To DirArray.Length - 1
-                S = DirArray(n)
+                subfolder = DirArray(n)
                 Try
                     ' Skip and exclusion checks come first, so an excluded folder is never
                     ' reported or descended into.
-                    If FileSystemHelper.ShouldSkipFolder(S) Then
+                    If FileSystemHelper.ShouldSkipFolder(subfolder) Then
                         GoTo NextFolder
                     End If
-                    If IsExcludedFolder(S) Then
+                    If IsExcludedFolder(subfolder) Then
                         GoTo NextFolder
                     End If
                     Try
                         If ScanSettings.Options.ScanInvalidFolders Then
                             ' A folder matching a temp pattern is reported whole and is not
                             ' descended into.
-                            If MatchesTempPattern(S) Then
-                                AddResult(False, S, FileSystemHelper.GetFolderSize(S), "Invalid folder")
+                            If MatchesTempPattern(subfolder) Then
+                                AddResult(False, subfolder, FileSystemHelper.GetFolderSize(subfolder), "Invalid folder")
                                 GoTo NextFolder
                             End If
                         End If
@@ -551,12 +551,12 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                         ErrorLogger.c(ex)
                     End Try
                     If ScanSettings.Options.ScanEmptyFolders Then
-                        If IsSafeFolder(S) Then
+                        If IsSafeFolder(subfolder) Then
                             Try
                                 ' A folder counts as empty only when it has no files and no
                                 ' subfolders.
-                                If System.IO.Directory.GetFileSystemEntries(S).Length = 0 Then
-                                    AddResult(False, S, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, Localizator.SG.Get(2204, "0", New Object() {}), New Object() {}), New Object() {}), New Object() {}), Localizator.SG.Get(2207, "Empty folder", New Object() {}))
+                                If System.IO.Directory.GetFileSystemEntries(subfolder).Length = 0 Then
+                                    AddResult(False, subfolder, Localizator.SG.Get(2204, "0", New Object() {}), Localizator.SG.Get(2207, "Empty folder", New Object() {}))
                                     GoTo NextFolder
                                 End If
                             Catch ex As CancelledException
@@ -568,8 +568,8 @@ Public Class TempFileCleaner : Inherits ThreadedJob(Of ScanResult)
                     End If
 
                     ThrowIfStopped()
-                    ScanFiles(S)
-                    Me.ScanSubfolders(S)
+                    ScanFiles(subfolder)
+                    Me.ScanSubfolders(subfolder)
 
                 Catch ex As CancelledException
                     Throw

@@ -129,11 +129,11 @@ Public MustInherit Class ThreadedJob(Of T0 As EventArgs)
 
             DoWork()
 
-            SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+            SetStatus(Localizator.SG.Get(2181, "Done"))
 
         Catch ex As CancelledException
             If ex.GetCancelled() Then
-                SetStatus(Localizator.SG.Get(2181, Localizator.SG.Get(2181, "Done")))
+                SetStatus(Localizator.SG.Get(2181, "Done"))
                 Return
             Else
                 SetStatus(Localizator.SG.Get(2182, "Interrupted"))
