@@ -259,7 +259,7 @@ Public Class ComRegistryChecker
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2219, "Invalid TypeLib"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, Localizator.SG.Get(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, "Null TypeLib"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
@@ -372,10 +372,10 @@ Public Class ComRegistryChecker
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
-                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
+                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, "Invalid InprocServer"), "key")
                             End If
                         ElseIf GuidValidator.IsMissingPath(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, Localizator.SG.Get(2218, "Invalid InprocServer")), "key")
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizator.SG.Get(2218, "Invalid InprocServer"), "key")
                         End If
                     Else
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2217, "Null InprocServer"), "key")
@@ -461,7 +461,7 @@ Public Class ComRegistryChecker
                             End Try
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, Localizator.SG.Get(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizator.SG.Get(2209, "Null TypeLib"), "key")
                     End If
                 Catch ex As Exception
                     ErrorLogger.c(ex)

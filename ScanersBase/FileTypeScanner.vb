@@ -41,22 +41,22 @@ Public Class FileTypeScanner
             Dim valueNames As String() = RootKey.GetValueNames
             For i As Integer = 0 To valueNames.Length - 1
                 Dim name As String = valueNames(i)
-                ValueName = ""
+                ValueData = ""
                 Try
-                    ' Only REG_SZ values are read. For values of other kinds ValueName stays
+                    ' Only REG_SZ values are read. For values of other kinds ValueData stays
                     ' empty.
                     If RootKey.GetValueKind(name) = RegistryValueKind.String Then
-                        ValueName = RootKey.GetValue(name, "")
+                        ValueData = RootKey.GetValue(name, "")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
                     ErrorLogger.c(ex)
                 End Try
-                If ValueName <> "" Then
+                If ValueData <> "" Then
                     extensionHasValue = True
-                    If GuidValidator.IsMissingPath(ValueName) Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2229, "Invalid File Type"))
+                    If GuidValidator.IsMissingPath(ValueData) Then
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueData, Localizator.SG.Get(2229, "Invalid File Type"))
                     End If
                 End If
             Next
@@ -239,20 +239,20 @@ Public Class FileTypeScanner
             Dim valueNames As String() = RootKey.GetValueNames
             For i As Integer = 0 To valueNames.Length - 1
                 Dim name As String = valueNames(i)
-                ValueName = ""
+                ValueData = ""
                 Try
                     If RootKey.GetValueKind(name) = RegistryValueKind.String Then
-                        ValueName = RootKey.GetValue(name, "")
+                        ValueData = RootKey.GetValue(name, "")
                     End If
                 Catch ex As CancelledException
                     Throw
                 Catch ex As Exception
                     ErrorLogger.c(ex)
                 End Try
-                If ValueName <> "" Then
+                If ValueData <> "" Then
                     fileTypeHasValue = True
-                    If GuidValidator.IsMissingPath(ValueName) Then
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueName, Localizator.SG.Get(2239, "Invalid FileType"))
+                    If GuidValidator.IsMissingPath(ValueData) Then
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, name, ValueData, Localizator.SG.Get(2239, "Invalid FileType"))
                     End If
                 End If
             Next

@@ -17,16 +17,16 @@ Public Class HelpRegistryReader
     Me.ThrowIfStopped()
 
     Try
-      Dim subkeyNames As String() = Nothing
+      Dim valueNames As String() = Nothing
       Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Help")
 
       If (Me.RootKey IsNot Nothing) Then
         ' Value names are enumerated, not subkeys. Each name is a help file name and its data is
         ' the folder holding it.
-        subkeyNames = Me.RootKey.GetValueNames()
+        valueNames = Me.RootKey.GetValueNames()
 
-        For Each subKeyName As String In subkeyNames
-          Me.BasePath = subKeyName
+        For Each helpFileName As String In valueNames
+          Me.BasePath = helpFileName
           Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help\" + Me.BasePath)
           Me.ThrowIfStopped()
 
@@ -68,13 +68,13 @@ Public Class HelpRegistryReader
     End Try
 
     Try
-      Dim subkeyNames As String() = Nothing
+      Dim valueNames As String() = Nothing
       Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Html Help")
 
-      If (Me.RootKey Is Nothing) Then Return Else subkeyNames = Me.RootKey.GetValueNames()
+      If (Me.RootKey Is Nothing) Then Return Else valueNames = Me.RootKey.GetValueNames()
 
-      For Each subKeyName As String In subkeyNames
-        Me.BasePath = subKeyName
+      For Each helpFileName As String In valueNames
+        Me.BasePath = helpFileName
         Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Html Help\" + Me.BasePath)
         Me.ThrowIfStopped()
 

@@ -245,29 +245,29 @@ Public Class RegistryAppPathScanner
                     Try
                         ' Only String and ExpandString data is read; GetValue expands environment
                         ' variables in ExpandString data. For other kinds, and on a read error,
-                        ' ValueName is empty, so only the value name is tested.
+                        ' ValueData is empty, so only the value name is tested.
                         If RootKey.GetValueKind(entryName) = RegistryValueKind.String OrElse RootKey.GetValueKind(entryName) = RegistryValueKind.ExpandString Then
-                            ValueName = CType(RootKey.GetValue(entryName), String)
+                            ValueData = CType(RootKey.GetValue(entryName), String)
                         Else
-                            ValueName = ""
+                            ValueData = ""
                         End If
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
                         ErrorLogger.c(ex)
-                        ValueName = ""
+                        ValueData = ""
                     End Try
                     Try
                         ' The name is tested first and the data only when the name does not match,
                         ' so each value is logged at most once.
                         If GuidValidator.IsMissingPath(entryName) Then
-                            Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                            Me.LogEvent(root.Name, path, entryName, ValueData, Localizator.SG.Get(2227, "Invalid Path"), "value")
                             ' Cancellation is checked after each logged entry, so stopping takes
                             ' effect during long scans.
                             ThrowIfStopped()
-                        ElseIf ValueName <> "" Then
-                            If GuidValidator.IsMissingPath(ValueName) Then
-                                Me.LogEvent(root.Name, path, entryName, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                        ElseIf ValueData <> "" Then
+                            If GuidValidator.IsMissingPath(ValueData) Then
+                                Me.LogEvent(root.Name, path, entryName, ValueData, Localizator.SG.Get(2227, "Invalid Path"), "value")
                                 ThrowIfStopped()
                             End If
                         End If
@@ -418,9 +418,9 @@ Public Class RegistryAppPathScanner
                     SetStatus("Path: " & path & "\" & BasePath)
                     ThrowIfStopped()
                     Try
-                        ValueName = DecodeUserAssistName(BasePath)
-                        If GuidValidator.IsMissingPath(ValueName) Then
-                            Me.LogEvent(root.Name, path, BasePath, ValueName, Localizator.SG.Get(2227, Localizator.SG.Get(2227, Localizator.SG.Get(2227, "Invalid Path"))), "value")
+                        ValueData = DecodeUserAssistName(BasePath)
+                        If GuidValidator.IsMissingPath(ValueData) Then
+                            Me.LogEvent(root.Name, path, BasePath, ValueData, Localizator.SG.Get(2227, "Invalid Path"), "value")
                         End If
                     Catch ex As Exception
                         ErrorLogger.c(ex)

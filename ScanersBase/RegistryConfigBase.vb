@@ -4,7 +4,7 @@ Public MustInherit Class RegistryConfigBase
 #Region "Attributes"
 
     Protected BasePath As String
-    Protected ValueName As String
+    Protected ValueData As String
     Protected RootKey As Microsoft.Win32.RegistryKey
 
 #End Region
