@@ -69,17 +69,17 @@ Public Class DiskCleanerPage
         filter._countLabel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         Controls.AddRange(New Control() {deleteButton, filter._countLabel})
         AddHandler filter.ItemChanged, AddressOf ItemChanged
-        AddHandler filter.RefreshStarted, AddressOf Started
-        AddHandler filter.RefreshFinished, AddressOf Finished
+        AddHandler filter.WorkStarted, AddressOf Started
+        AddHandler filter.WorkFinished, AddressOf Finished
 
         resultList.Items.Clear()
         scanning = True
         stopButton.Enabled = True
-        filter.SetFilterActive(True)
+        filter.StartScan(True)
     End Sub
 
     Private Sub StopClick(ByVal sender As Object, ByVal e As EventArgs)
-        filter.ResumeFiltering()
+        filter.StopScan()
     End Sub
 
     ''' <summary>
@@ -98,8 +98,8 @@ Public Class DiskCleanerPage
             Return
         End If
         If sender IsNot filter Then Return
-        ' ResumeFiltering unlocks the drive box and Scan again.
-        filter.ResumeFiltering()
+        ' StopScan unlocks the drive box and Scan again.
+        filter.StopScan()
         scanning = False
         stopButton.Enabled = False
         deleteButton.Enabled = resultList.Items.Count > 0
@@ -107,10 +107,10 @@ Public Class DiskCleanerPage
     End Sub
 
     ''' <summary>
-    ''' A finding added to (IsExpanded) or removed from the FilterPanel, on the UI thread.
+    ''' A finding added to (IsListed) or removed from the FilterPanel, on the UI thread.
     ''' </summary>
     Private Sub ItemChanged(ByVal sender As Object, ByVal item As ScanResult)
-        If item.IsExpanded Then
+        If item.IsListed Then
             If resultList.Columns.Count = 0 Then resultList.Columns.AddRange(item.Columns())
             filling = True
             resultList.Items.Add(New ListViewItem(item.GetTags()) With {.Tag = item, .Checked = item.IsSelected})
@@ -142,7 +142,7 @@ Public Class DiskCleanerPage
             If row.Checked Then ticked.Add(DirectCast(row.Tag, IScanListItem))
         Next
         If resultList.Items.Count > 0 Then
-            deleteButton.Text = DirectCast(resultList.Items(0).Tag, IScanListItem).GetKeyFor(ticked.ToArray())
+            deleteButton.Text = DirectCast(resultList.Items(0).Tag, IScanListItem).GetFixText(ticked.ToArray())
         Else
             deleteButton.Text = Localizer.GetString(1106, "Delete")
         End If

@@ -185,7 +185,7 @@ class Launcher
                 Application.Run();
 
                 taskManager.Stop();
-                UnselectedItems.a();
+                UnselectedItems.SaveInstance();
                 Application.DoEvents();
                 ErrorLogger.LogInfo("Stoped.");
             }

@@ -33,7 +33,7 @@ Public Class RegistryAppPathScanner
 
     Public Shared Function IsChineseCharacter(ByVal ch As Char) As Boolean
         Try
-            If IsCjkIdeograph(ch) OrElse AddChanged(ch) Then
+            If IsCjkIdeograph(ch) OrElse IsCjkSymbol(ch) Then
                 Return True
             Else
                 Return False
@@ -57,7 +57,7 @@ Public Class RegistryAppPathScanner
         End If
     End Function
 
-    Public Shared Overloads Function AddChanged(ByVal ch As Char) As Boolean
+    Public Shared Function IsCjkSymbol(ByVal ch As Char) As Boolean
         ' Covers the CJK Symbols and Punctuation block, such as the ideographic space and
         ' brackets.
         If System.Text.RegularExpressions.Regex.IsMatch(ch.ToString(), "^\p{IsCJKSymbolsandPunctuation}$") Then
@@ -161,7 +161,7 @@ Public Class RegistryAppPathScanner
 
     Private Sub CheckAppPathKey(ByVal root As RegistryKey, ByVal path As String)
         Try
-            If HasEntries(root, path) Then
+            If IsEmptyKey(root, path) Then
                 ' The hive name is fixed because callers pass only Registry.LocalMachine as root.
                 Me.LogEvent("HKEY_LOCAL_MACHINE", path, "", "", Localizer.GetString(2226, "Invalid AppPath"), "key")
             End If
@@ -202,8 +202,8 @@ Public Class RegistryAppPathScanner
     Private Sub CheckAppPathEntries(ByVal root As RegistryKey, ByVal path As String)
         Try
             ' The result accumulates with And, so one False from this key or any descendant
-            ' visited by ScanAppPathKeys keeps the flag False until IsEnabled resets it.
-            Me.pathsValid = Me.pathsValid And HasValidEntries(root, path)
+            ' visited by ScanAppPathKeys keeps the flag False until ScanAppPaths resets it.
+            Me.pathsValid = Me.pathsValid And HasNoValues(root, path)
         Catch ex As CancelledException
             Throw
         Catch ex As Exception
@@ -245,29 +245,29 @@ Public Class RegistryAppPathScanner
                     Try
                         ' Only String and ExpandString data is read; GetValue expands environment
                         ' variables in ExpandString data. For other kinds, and on a read error,
-                        ' ValueName is empty, so only the value name is tested.
+                        ' ValueData is empty, so only the value name is tested.
                         If RootKey.GetValueKind(entryName) = RegistryValueKind.String OrElse RootKey.GetValueKind(entryName) = RegistryValueKind.ExpandString Then
-                            ValueName = CType(RootKey.GetValue(entryName), String)
+                            ValueData = CType(RootKey.GetValue(entryName), String)
                         Else
-                            ValueName = ""
+                            ValueData = ""
                         End If
                     Catch ex As CancelledException
                         Throw
                     Catch ex As Exception
                         ErrorLogger.LogError(ex)
-                        ValueName = ""
+                        ValueData = ""
                     End Try
                     Try
                         ' The name is tested first and the data only when the name does not match,
                         ' so each value is logged at most once.
-                        If GuidValidator.c(entryName) Then
-                            Me.LogEvent(root.Name, path, entryName, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
+                        If GuidValidator.IsMissingPath(entryName) Then
+                            Me.LogEvent(root.Name, path, entryName, ValueData, Localizer.GetString(2227, "Invalid Path"), "value")
                             ' Cancellation is checked after each logged entry, so stopping takes
                             ' effect during long scans.
                             ThrowIfStopped()
-                        ElseIf ValueName <> "" Then
-                            If GuidValidator.c(ValueName) Then
-                                Me.LogEvent(root.Name, path, entryName, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
+                        ElseIf ValueData <> "" Then
+                            If GuidValidator.IsMissingPath(ValueData) Then
+                                Me.LogEvent(root.Name, path, entryName, ValueData, Localizer.GetString(2227, "Invalid Path"), "value")
                                 ThrowIfStopped()
                             End If
                         End If
@@ -331,8 +331,8 @@ Public Class RegistryAppPathScanner
 
 #Region "Override"
 
-    Protected Overrides Sub Title()
-        Me.IsEnabled()
+    Protected Overrides Sub DoWork()
+        Me.ScanAppPaths()
         ' App Paths and Classes\Applications are checked first, then the current user's software
         ' tree, then the machine's.
         ScanHive(Microsoft.Win32.Registry.CurrentUser, "Software")
@@ -348,7 +348,7 @@ Public Class RegistryAppPathScanner
         ScanSubKeys(root, path)
     End Sub
 
-    Public Sub IsEnabled()
+    Public Sub ScanAppPaths()
         SetStatus("Applicaton Path: SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths")
         ThrowIfStopped()
 
@@ -418,9 +418,9 @@ Public Class RegistryAppPathScanner
                     SetStatus("Path: " & path & "\" & BasePath)
                     ThrowIfStopped()
                     Try
-                        ValueName = DecodeUserAssistName(BasePath)
-                        If GuidValidator.c(ValueName) Then
-                            Me.LogEvent(root.Name, path, BasePath, ValueName, Localizer.GetString(2227, Localizer.GetString(2227, Localizer.GetString(2227, "Invalid Path"))), "value")
+                        ValueData = DecodeUserAssistName(BasePath)
+                        If GuidValidator.IsMissingPath(ValueData) Then
+                            Me.LogEvent(root.Name, path, BasePath, ValueData, Localizer.GetString(2227, "Invalid Path"), "value")
                         End If
                     Catch ex As Exception
                         ErrorLogger.LogError(ex)

@@ -15,16 +15,16 @@ Partial Public NotInheritable Class ScanSettings
         Dim ScanFileFilter As String
         Dim ScanInvalidShortcuts As Boolean
         Dim ScanInvalidStartMenu As Boolean
-        Dim ScanFileHistory As Boolean
+        Dim ScanEmptyFolders As Boolean
         Dim ScanInvalidProgramFiles As Boolean
         Dim ScanQuick As Boolean
         Dim ScanForTempFiles As Boolean
-        Dim ScanEmptyFolders As Boolean
-        Dim ScanInvalidShortcutTargets As Boolean
+        Dim ScanInvalidFolders As Boolean
+        Dim ScanZeroByteFiles As Boolean
         Dim IgnoredDirectories As ArrayList 'location to ignore
         Dim ExcludedDirectories As ArrayList
-        Dim ScanLargeFiles As Boolean
-        Dim IsInitialized As Boolean
+        Dim SkipReadOnlyFiles As Boolean
+        Dim SkipSystemFiles As Boolean
     End Structure
 
     Public Shared Options As ScanOptions
@@ -43,7 +43,7 @@ Partial Public NotInheritable Class ScanSettings
         Options.ScanInvalidStartMenu = OptionChecker.getBooleanSetting("ScanForInvalidStartMenu")
         ' This reads the same setting as ScanInvalidShortcuts, so the two flags are always equal
         ' after Initialize.
-        Options.ScanInvalidShortcutTargets = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
+        Options.ScanZeroByteFiles = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
         Options.ScanQuick = OptionChecker.getBooleanSetting("ScanQuick")
         ' The list is created even when the setting is off, so callers get an empty list rather
         ' than Nothing.
@@ -58,7 +58,7 @@ Partial Public NotInheritable Class ScanSettings
 
         initDirectoriesToIgnore()
 
-        Options.IsInitialized = True
+        Options.SkipSystemFiles = True
     End Sub
 
     Private Shared Sub initDirectoriesToIgnore()
@@ -70,14 +70,14 @@ Partial Public NotInheritable Class ScanSettings
 
     Private Shared Sub initTempFiles()
         'set the invalid hidden file"
-        Dim c As String = vbCrLf & "*.tmp" & vbCrLf & "*.temp" & vbCrLf & "*.??$" & vbCrLf & "*.??~" & vbCrLf & "*.?~?" & vbCrLf & "*.___" & vbCrLf & "*.---" & vbCrLf & "*.$$$" & vbCrLf & "*.@@@" & vbCrLf & "*.^*" & vbCrLf & "*._dd" & vbCrLf & "*.~??" & vbCrLf & "*.~???" & vbCrLf & "~*.*" & vbCrLf & "*._mp" & vbCrLf & "*.~mp" & vbCrLf & "*.syd" & vbCrLf & "*.$db" & vbCrLf & "*.db$" & vbCrLf & "file????._dd" & vbCrLf & "*.ftg" & vbCrLf & "*.fts" & vbCrLf & "*.gid" & vbCrLf & "mscreate.dir" & vbCrLf & "twain???.mtx" & vbCrLf & "*.chk" & vbCrLf & "chklist.*" & vbCrLf & "*.#Res" & vbCrLf & "*.old" & vbCrLf & "*.wbk" & vbCrLf & "*.xlk" & vbCrLf & "*.cdr_" & vbCrLf & "suhdlog.dat" & vbCrLf & "scandisk.log" & vbCrLf & "*.err" & vbCrLf & "0???????.nch" & vbCrLf & "Thumbs.db" & vbCrLf
-        Dim d() As String
-        Dim e(0) As String
-        e(0) = vbCrLf
+        Dim patterns As String = vbCrLf & "*.tmp" & vbCrLf & "*.temp" & vbCrLf & "*.??$" & vbCrLf & "*.??~" & vbCrLf & "*.?~?" & vbCrLf & "*.___" & vbCrLf & "*.---" & vbCrLf & "*.$$$" & vbCrLf & "*.@@@" & vbCrLf & "*.^*" & vbCrLf & "*._dd" & vbCrLf & "*.~??" & vbCrLf & "*.~???" & vbCrLf & "~*.*" & vbCrLf & "*._mp" & vbCrLf & "*.~mp" & vbCrLf & "*.syd" & vbCrLf & "*.$db" & vbCrLf & "*.db$" & vbCrLf & "file????._dd" & vbCrLf & "*.ftg" & vbCrLf & "*.fts" & vbCrLf & "*.gid" & vbCrLf & "mscreate.dir" & vbCrLf & "twain???.mtx" & vbCrLf & "*.chk" & vbCrLf & "chklist.*" & vbCrLf & "*.#Res" & vbCrLf & "*.old" & vbCrLf & "*.wbk" & vbCrLf & "*.xlk" & vbCrLf & "*.cdr_" & vbCrLf & "suhdlog.dat" & vbCrLf & "scandisk.log" & vbCrLf & "*.err" & vbCrLf & "0???????.nch" & vbCrLf & "Thumbs.db" & vbCrLf
+        Dim parts() As String
+        Dim separators(0) As String
+        separators(0) = vbCrLf
         ' The leading and trailing vbCrLf produce empty pieces, which RemoveEmptyEntries drops. In
         ' the patterns, ? matches one character and * matches any run.
-        d = c.Split(e, StringSplitOptions.RemoveEmptyEntries)
-        Options.TempFilePatterns.AddRange(d)
+        parts = patterns.Split(separators, StringSplitOptions.RemoveEmptyEntries)
+        Options.TempFilePatterns.AddRange(parts)
     End Sub
 
     Public Shared Function FormatMegabytes(ByVal bytes As Long) As String

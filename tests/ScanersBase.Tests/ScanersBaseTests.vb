@@ -39,13 +39,13 @@ Public Class ScanersBaseTests
 
     Private Shared Function Scan(Of T As EventArgs)(ByVal job As IEventSource(Of T)) As List(Of T)
         Dim found As New List(Of T)
-        AddHandler job.onProgress, Sub(sender, e) found.Add(e)
-        job.AddChanged(False)
+        AddHandler job.ItemReported, Sub(sender, e) found.Add(e)
+        job.Start(False)
         Return found
     End Function
 
     Private Shared Function Keys(ByVal items As List(Of RegistryItem)) As String()
-        Return items.Select(Function(i) (i.Parent & "|" & i.Columns).ToLower()).ToArray()
+        Return items.Select(Function(i) (i.KeyPath & "|" & i.ValueName).ToLower()).ToArray()
     End Function
 
     <Fact>
@@ -74,7 +74,7 @@ Public Class ScanersBaseTests
         Const exts As String = "Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\"
         Put(Registry.CurrentUser, exts & ".hddoopen")
         Put(Registry.CurrentUser, exts & ".hddoopen\OpenWithList")
-        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.Parent & "|" & i.GetTags()(1)).ToList()
+        Dim found = Scan(New FileTypeScanner()).Select(Function(i) i.KeyPath & "|" & i.GetTags()(1)).ToList()
         Assert.Contains(exts & ".hddoopen|Invalid FileExt", found)
     End Sub
 
@@ -146,7 +146,7 @@ Public Class ScanersBaseTests
     <InlineData("", "key", False)>
     Public Sub FixingARegistryItemRemovesItsValueOrItsKey(ByVal name As String, ByVal kind As String, ByVal keyStays As Boolean)
         Put(Registry.LocalMachine, "SOFTWARE\HDDOFix", "Bad", Missing).SetValue("Other", "1")
-        CType(New RegistryItem("HKEY_LOCAL_MACHINE", "SOFTWARE\HDDOFix", name, Missing, "Invalid Path", kind), IScanListItem).Validate()
+        CType(New RegistryItem("HKEY_LOCAL_MACHINE", "SOFTWARE\HDDOFix", name, Missing, "Invalid Path", kind), IScanListItem).Fix()
         Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HDDOFix")
         Assert.Equal(keyStays, key IsNot Nothing)
         If keyStays Then Assert.Equal(New String() {"Other"}, key.GetValueNames())
@@ -162,7 +162,7 @@ Public Class ScanersBaseTests
         Else
             Directory.CreateDirectory(Path.Combine(target, "sub"))
         End If
-        CType(New ScanResult(isFile, target, "1", 1, "Temp File", ""), IScanListItem).Validate()
+        CType(New ScanResult(isFile, target, "1", 1, "Temp File", ""), IScanListItem).Fix()
         Assert.False(System.IO.File.Exists(target) OrElse Directory.Exists(target))
     End Sub
 
@@ -171,7 +171,7 @@ Public Class ScanersBaseTests
         Dim field = GetType(UnselectedItems).GetField("instance", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         field.SetValue(Nothing, Nothing)
         UnselectedItems.GetInstance(temp).SetExcluded(GetType(ScanResult), "C:\a.tmp", True)
-        UnselectedItems.a()
+        UnselectedItems.SaveInstance()
         field.SetValue(Nothing, Nothing)
         Dim loaded = UnselectedItems.GetInstance(temp)
         Assert.True(System.IO.File.Exists(Path.Combine(temp, "excls.exc")))
@@ -186,15 +186,15 @@ Public Class ScanersBaseTests
         Environment.SetEnvironmentVariable("TEMP", temp)
         Dim panel As New FilterPanel(Of ScanResult)(New Panel(), New ListView(), New Label(), New TempFileCleaner(temp), temp)
         Dim listed As New List(Of ScanResult)
-        AddHandler panel.ItemChanged, Sub(s, item) If item.IsExpanded Then listed.Add(item)
-        panel.SetFilterActive(False)
+        AddHandler panel.ItemChanged, Sub(s, item) If item.IsListed Then listed.Add(item)
+        panel.StartScan(False)
         Assert.True(panel.GetItemCount() >= 2)
         For Each item In listed
             item.IsSelected = Path.GetFileName(item.Path.Replace("\", "/")) = "one.tmp"
         Next
         Dim done As New Threading.ManualResetEvent(False)
-        AddHandler panel.RefreshFinished, Sub(s, e) done.Set()
-        panel.Refresh()
+        AddHandler panel.WorkFinished, Sub(s, e) done.Set()
+        panel.FixSelected()
         Assert.True(done.WaitOne(10000))
         Assert.Equal(0, panel.GetItemCount())
         Assert.False(System.IO.File.Exists(old1))
@@ -205,7 +205,7 @@ Public Class ScanersBaseTests
     Private Class FailingJob
         Inherits ThreadedJob(Of EventArgs)
 
-        Protected Overrides Sub Title()
+        Protected Overrides Sub DoWork()
             Throw New IOException("The drive is gone")
         End Sub
     End Class
@@ -215,11 +215,11 @@ Public Class ScanersBaseTests
         Dim job As New FailingJob()
         Dim worker As Threading.Thread = Nothing
         Dim ended As New Threading.ManualResetEvent(False)
-        job.AddStarted(Sub(s, e)
+        job.AddFinished(Sub(s, e)
                            worker = Threading.Thread.CurrentThread
                            ended.Set()
                        End Sub)
-        job.AddChanged(True)
+        job.Start(True)
         Assert.True(ended.WaitOne(10000))
         Assert.True(worker.Join(10000))
         Assert.False(job.IsRunning)

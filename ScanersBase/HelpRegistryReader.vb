@@ -5,48 +5,48 @@ Public Class HelpRegistryReader
 
 #Region "Methods"
 
-  Protected Overrides Sub Title()
-    Me.IsEnabled()
+  Protected Overrides Sub DoWork()
+    Me.ScanHelpFiles()
   End Sub
 
-  Public Sub IsEnabled()
-    Dim strB As String = Nothing
-    Dim str As String = Nothing
+  Public Sub ScanHelpFiles()
+    Dim helpFile As String = Nothing
+    Dim folder As String = Nothing
 
     Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help")
     Me.ThrowIfStopped()
 
     Try
-      Dim subkeyNames As String() = Nothing
+      Dim valueNames As String() = Nothing
       Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Help")
 
       If (Me.RootKey IsNot Nothing) Then
         ' Value names are enumerated, not subkeys. Each name is a help file name and its data is
         ' the folder holding it.
-        subkeyNames = Me.RootKey.GetValueNames()
+        valueNames = Me.RootKey.GetValueNames()
 
-        For Each subKeyName As String In subkeyNames
-          Me.BasePath = subKeyName
+        For Each helpFileName As String In valueNames
+          Me.BasePath = helpFileName
           Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Help\" + Me.BasePath)
           Me.ThrowIfStopped()
 
           Try
             ' A missing or empty value reads as "" and is reported as invalid with empty data.
-            str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+            folder = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
 
-            If (str = "") Then
+            If (folder = "") Then
               Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, "", "Invalid Help")
             Else
               ' Avoids a doubled separator, so "C:\Help\" and "C:\Help" both join with "a.hlp" to
               ' "C:\Help\a.hlp".
-              If (str.EndsWith("\") = True) Then
-                strB = str + Me.BasePath
+              If (folder.EndsWith("\") = True) Then
+                helpFile = folder + Me.BasePath
               Else
-                strB = str + "\" + Me.BasePath
+                helpFile = folder + "\" + Me.BasePath
               End If
 
-              If (GuidValidator.c(strB) = True) Then
-                Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, str, "Invalid Help")
+              If (GuidValidator.IsMissingPath(helpFile) = True) Then
+                Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Help", Me.BasePath, folder, "Invalid Help")
               End If
             End If
 
@@ -68,30 +68,30 @@ Public Class HelpRegistryReader
     End Try
 
     Try
-      Dim subkeyNames As String() = Nothing
+      Dim valueNames As String() = Nothing
       Me.RootKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\Html Help")
 
-      If (Me.RootKey Is Nothing) Then Return Else subkeyNames = Me.RootKey.GetValueNames()
+      If (Me.RootKey Is Nothing) Then Return Else valueNames = Me.RootKey.GetValueNames()
 
-      For Each subKeyName As String In subkeyNames
-        Me.BasePath = subKeyName
+      For Each helpFileName As String In valueNames
+        Me.BasePath = helpFileName
         Me.SetStatus("Help: SOFTWARE\Microsoft\Windows\Html Help\" + Me.BasePath)
         Me.ThrowIfStopped()
 
         Try
-          str = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
+          folder = CStr(Me.RootKey.GetValue(Me.BasePath, ""))
 
-          If (str = "") Then
+          If (folder = "") Then
             Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, "", "Invalid Help")
           Else
-            If (str.EndsWith("\") = True) Then
-              strB = str + Me.BasePath
+            If (folder.EndsWith("\") = True) Then
+              helpFile = folder + Me.BasePath
             Else
-              strB = str + "\" + Me.BasePath
+              helpFile = folder + "\" + Me.BasePath
             End If
 
-            If (GuidValidator.c(strB) = True) Then
-              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, str, "Invalid Help")
+            If (GuidValidator.IsMissingPath(helpFile) = True) Then
+              Me.LogEvent("HKEY_LOCAL_MACHINE", "SOFTWARE\Microsoft\Windows\Html Help", Me.BasePath, folder, "Invalid Help")
             End If
           End If
 

@@ -141,7 +141,7 @@ Public Class ComRegistryChecker
         Dim value As String
         Try
             If keyPath.ToLower.EndsWith("\inprocserver32") Then
-                If HasEntries(Registry.ClassesRoot, keyPath) Then
+                If IsEmptyKey(Registry.ClassesRoot, keyPath) Then
                     LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", "Null InprocServer32", "key")
                 End If
                 Try
@@ -155,12 +155,12 @@ Public Class ComRegistryChecker
                     serverKey.Close()
                     If value <> "" Then
                         ' A braced value is checked as a registered COM ID. Any other value goes
-                        ' to GuidValidator.c.
+                        ' to GuidValidator.IsMissingPath.
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
                                 LogEvent("HKEY_CLASSES_ROOT", "CLSID\" & clsid, "", value, "Invalid InprocServer32", "key")
                             End If
-                        ElseIf GuidValidator.c(value) Then
+                        ElseIf GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", "CLSID\" & clsid, "", value, "Invalid InprocServer32", "key")
                         End If
                     End If
@@ -259,7 +259,7 @@ Public Class ComRegistryChecker
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2219, "Invalid TypeLib"), "key")
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, Localizer.GetString(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, "Null TypeLib"), "key")
                     End If
                 Catch ex As CancelledException
                     Throw
@@ -269,7 +269,7 @@ Public Class ComRegistryChecker
             End If
 
             ' DefaultIcon, LocalServer32 and ToolboxBitmap32 values are never checked as IDs; a
-            ' non-empty value goes only to GuidValidator.c.
+            ' non-empty value goes only to GuidValidator.IsMissingPath.
             If keyPath.ToLower.EndsWith("\defaulticon") Then
                 Try
                     Dim iconKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(keyPath, False)
@@ -279,7 +279,7 @@ Public Class ComRegistryChecker
                     value = CStr(iconKey.GetValue("", ""))
                     iconKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2211, "Invalid DefaultIcon"), "key")
                         End If
                     Else
@@ -301,7 +301,7 @@ Public Class ComRegistryChecker
                     value = CStr(serverKey.GetValue("", ""))
                     serverKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, "Invalid LocalServer32", "key")
                         End If
                     Else
@@ -323,7 +323,7 @@ Public Class ComRegistryChecker
                     value = CStr(bitmapKey.GetValue("", ""))
                     bitmapKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2214, "Invalid ToolboxBitmap32"), "key")
                         End If
                     Else
@@ -372,10 +372,10 @@ Public Class ComRegistryChecker
                     If value <> "" Then
                         If value.StartsWith("{") AndAlso value.EndsWith("}") Then
                             If IsRegisteredGuid(value) = False Then
-                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, Localizer.GetString(2218, "Invalid InprocServer")), "key")
+                                LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, "Invalid InprocServer"), "key")
                             End If
-                        ElseIf GuidValidator.c(value) Then
-                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, Localizer.GetString(2218, "Invalid InprocServer")), "key")
+                        ElseIf GuidValidator.IsMissingPath(value) Then
+                            LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2218, "Invalid InprocServer"), "key")
                         End If
                     Else
                         LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2217, "Null InprocServer"), "key")
@@ -461,7 +461,7 @@ Public Class ComRegistryChecker
                             End Try
                         End If
                     Else
-                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, Localizer.GetString(2209, "Null TypeLib")), "key")
+                        LogEvent("HKEY_CLASSES_ROOT", keyPath, "", "", Localizer.GetString(2209, "Null TypeLib"), "key")
                     End If
                 Catch ex As Exception
                     ErrorLogger.LogError(ex)
@@ -544,7 +544,7 @@ Public Class ComRegistryChecker
                         If Path.GetFileName(value).Length = 1 Then
                             value = Path.GetDirectoryName(value)
                         End If
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2223, "Invalid Win32"), "key")
                         End If
                     Else
@@ -564,7 +564,7 @@ Public Class ComRegistryChecker
                     value = CStr(helpKey.GetValue("", ""))
                     helpKey.Close()
                     If value <> "" Then
-                        If GuidValidator.c(value) Then
+                        If GuidValidator.IsMissingPath(value) Then
                             LogEvent("HKEY_CLASSES_ROOT", keyPath, "", value, Localizer.GetString(2225, "Invalid HELPDIR"), "key")
                         End If
                     Else
@@ -611,7 +611,7 @@ Public Class ComRegistryChecker
     ''' <summary>
     ''' Entry point of this checker: runs the full COM registry scan.
     ''' </summary>
-    Protected Overrides Sub Title()
+    Protected Overrides Sub DoWork()
         ScanComRegistry()
     End Sub
 End Class
