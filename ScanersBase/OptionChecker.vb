@@ -8,8 +8,4 @@ Public NotInheritable Class OptionChecker
         Return AppSettings.GetValue(key, key <> "ScanQuick")
     End Function
 
-    Public Shared Function getBooleanSetting(ByVal key As String) As Boolean
-        Return IsOptionOn(key)
-    End Function
-
 End Class

@@ -37,18 +37,18 @@ Partial Public NotInheritable Class ScanSettings
         ' A fresh structure resets every field. Fields not assigned below, such as
         ' IgnoredDirectories and ScanFolderFilter, stay Nothing or False.
         Options = New ScanOptions()
-        Options.ScanInvalidShortcuts = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
-        Options.ScanForTempFiles = OptionChecker.getBooleanSetting("ScanForTempFiles")
-        Options.ScanInvalidProgramFiles = OptionChecker.getBooleanSetting("ScanForInvalidProgramFiles")
-        Options.ScanInvalidStartMenu = OptionChecker.getBooleanSetting("ScanForInvalidStartMenu")
+        Options.ScanInvalidShortcuts = OptionChecker.IsOptionOn("ScanForInvalidShortcuts")
+        Options.ScanForTempFiles = OptionChecker.IsOptionOn("ScanForTempFiles")
+        Options.ScanInvalidProgramFiles = OptionChecker.IsOptionOn("ScanForInvalidProgramFiles")
+        Options.ScanInvalidStartMenu = OptionChecker.IsOptionOn("ScanForInvalidStartMenu")
         ' This reads the same setting as ScanInvalidShortcuts, so the two flags are always equal
         ' after Initialize.
-        Options.ScanZeroByteFiles = OptionChecker.getBooleanSetting("ScanForInvalidShortcuts")
-        Options.ScanQuick = OptionChecker.getBooleanSetting("ScanQuick")
+        Options.ScanZeroByteFiles = OptionChecker.IsOptionOn("ScanForInvalidShortcuts")
+        Options.ScanQuick = OptionChecker.IsOptionOn("ScanQuick")
         ' The list is created even when the setting is off, so callers get an empty list rather
         ' than Nothing.
         Options.TempFilePatterns = New ArrayList
-        If OptionChecker.getBooleanSetting("ScanForTempFiles") Then
+        If OptionChecker.IsOptionOn("ScanForTempFiles") Then
             initTempFiles() 'initialize ths invalid hidden file like thumbs.db, *.tmp, etc
         End If
 
